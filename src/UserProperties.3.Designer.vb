@@ -1,0 +1,4 @@
+Partial Class UserProperties
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -338,28 +338,5 @@ Partial Public Class GenericClass
         End Try
     End Function
 
-    ''' <summary>
-    ''' Escapes the characters that have meaning in an LDAP filter value, so user input cannot
-    ''' change the filter's structure. For example, "a*b" becomes "a\2ab".
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        ' A null input is returned as is, not as an empty string.
-        If value Is Nothing Then Return value
-        Dim sb As New System.Text.StringBuilder(value.Length)
-        ' Each input character is handled once, so the backslash added by an escape is never
-        ' escaped again.
-        For Each c As Char In value
-            Select Case c
-                Case "\"c : sb.Append("\5c")
-                Case "*"c : sb.Append("\2a")
-                Case "("c : sb.Append("\28")
-                Case ")"c : sb.Append("\29")
-                Case ChrW(0) : sb.Append("\00")
-                Case Else : sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
 
 End Class

@@ -289,17 +289,6 @@ Partial Public Class GenericClass
 
     End Function
 
-    ''' <summary>
-    ''' Escapes the characters that have meaning inside an LDAP filter value, e.g. "a(b)*" becomes
-    ''' "a\28b\29\2a". Nothing is returned unchanged.
-    ''' </summary>
-    Private Shared Function EscaparFiltroLdap(ByVal valor As String) As String
-        If valor Is Nothing Then Return valor
-        ' The backslash is replaced first; done later, it would escape the backslashes added by
-        ' the other replacements.
-        Return valor.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
 #End Region
 
 End Class

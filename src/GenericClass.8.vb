@@ -322,17 +322,4 @@ Partial Public Class GenericClass
 
     End Sub
 
-    'escapa los caracteres especiales de un valor para usarlo en un filtro LDAP
-    Private Shared Function EscaparFiltroLdap(ByVal valor As String) As String
-
-        ' Nothing is passed through unchanged.
-        If valor Is Nothing Then Return valor
-
-        ' Backslash must be escaped first; otherwise the backslashes added by the later
-        ' replacements would be escaped again. Example: "a*b" becomes "a\2ab", and "a\b" becomes
-        ' "a\5cb".
-        Return valor.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-
-    End Function
-
 End Class

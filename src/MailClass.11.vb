@@ -403,12 +403,5 @@ Partial Public Class MailClass
 
     End Sub
 
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        ' Backslash is escaped first so the backslashes added by later replacements are not
-        ' escaped again. For example, "a*b" becomes "a\2ab". Nothing is returned unchanged.
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
 
 End Class

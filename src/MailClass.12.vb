@@ -7,17 +7,6 @@ Imports CDO
 Partial Public Class MailClass
 
 
-    ''' <summary>
-    ''' Backslash is escaped first so the backslashes added by the later replacements are not
-    ''' escaped again. Example: "a*b" becomes "a\2ab". Nothing is returned unchanged.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then
-            Return value
-        End If
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
     Public Shared Sub RemoveAces(ByVal User As String, ByVal logonU As String)
         Dim dsEntrySearch As New DirectoryServices.DirectoryEntry
 

@@ -363,17 +363,4 @@ Partial Public Class MailClass
         Return Hay
     End Function
 
-    ''' <summary>
-    ''' Turns filter-special characters into \xx escapes so the value cannot change the filter's
-    ''' structure. For example, "a*b(c)" becomes "a\2ab\28c\29".
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then
-            Return Nothing
-        End If
-        ' The backslash is replaced first so that the backslashes added by the later replacements
-        ' are not escaped again.
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(vbNullChar, "\00")
-    End Function
-
 End Class

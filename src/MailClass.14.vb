@@ -224,12 +224,4 @@ Partial Public Class MailClass
         End Try
     End Sub
 
-    ' Escapa los caracteres especiales de un valor usado en un filtro LDAP.
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        ' Nothing is returned as is, so the filter is built with an empty value.
-        If value Is Nothing Then Return value
-        ' Backslash must be replaced first. Otherwise the backslashes added by later replacements
-        ' get escaped again, so "(" would become "\28" and then "\5c28".
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
-    End Function
 End Class

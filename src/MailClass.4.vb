@@ -2,14 +2,6 @@ Imports System.DirectoryServices
 
 Partial Public Class MailClass
 
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        ' Backslash must be replaced first; otherwise the backslashes added by the later
-        ' replacements would be escaped again. For example, "a(b" becomes "a\28b" and not
-        ' "a\5c28b". Nothing is returned unchanged.
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
-    End Function
-
     ''' <summary>
     ''' Removes userDN2 from the allowed-senders list (authOrig) of the group whose sAMAccountName
     ''' is userDN.

@@ -264,13 +264,6 @@ Partial Public Class MailClass
 
 #Region "Which other users have access to a mailbox (ACL)"
 
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        ' Backslash must be replaced first. Otherwise the backslashes added for the other
-        ' characters would be escaped again. Example: "a*b" becomes "a\2ab", not "a\5c2ab".
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
-    End Function
-
     ''' <summary>
     ''' Returns the distinct account names found in the mailbox rights DACL of the user whose
     ''' sAMAccountName is User. Names are kept in the order they first appear.

@@ -16,32 +16,6 @@ Partial Public Class MailClass
     End Function
     'fin de validacion
 
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        ' Replaces the characters that are special in an LDAP filter with a backslash and their
-        ' two-digit hex code, so "a*b(" becomes "a\2ab\28". Each character passes through only
-        ' once, so the backslashes added here are never escaped again. Nothing in gives Nothing
-        ' out.
-        If value Is Nothing Then Return Nothing
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ChrW(0)
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
     'Con esta sub se habilita el correo a un usurio en exchange 
     Public Shared Sub User_MailEnable(ByVal UName As String, ByVal MailboxStoreName As String, ByVal Server As String)
         Dim sPath As String = Nothing

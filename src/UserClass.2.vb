@@ -5,29 +5,6 @@ Partial Public Class UserClass
 
 
     ''' <summary>
-    ''' Escapes the characters that have meaning inside an LDAP search filter, so that the value is
-    ''' matched literally. For example "O(B)*" becomes "O\28B\29\2a". A Nothing value becomes an
-    ''' empty string instead of throwing.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return ""
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                ' The backslash must be escaped as well, or it would read as the start of an
-                ' escape sequence.
-                Case "\"c : sb.Append("\5c")
-                Case "*"c : sb.Append("\2a")
-                Case "("c : sb.Append("\28")
-                Case ")"c : sb.Append("\29")
-                Case ChrW(0) : sb.Append("\00")
-                Case Else : sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
-    ''' <summary>
     ''' Finds the account by givenName, not by login name. Several accounts can share a first name,
     ''' and only results(0) is read. Returns "" when nothing matches or the attribute is empty, and
     ''' Nothing after a caught exception.

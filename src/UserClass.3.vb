@@ -499,26 +499,4 @@ Partial Public Class UserClass
 
     End Function
 
-    ''' <summary>
-    ''' Escapes the characters that have a special meaning in an LDAP search filter value
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        ' Nothing is passed back unchanged rather than escaped.
-        If value Is Nothing Then Return Nothing
-        Dim escaped As New System.Text.StringBuilder
-        ' Characters are escaped one at a time, so a backslash already in the input becomes \5c
-        ' and never starts an escape of its own. For example, "a(b" becomes "a\28b".
-        For Each ch As Char In value
-            Select Case ch
-                Case "\"c : escaped.Append("\5c")
-                Case "*"c : escaped.Append("\2a")
-                Case "("c : escaped.Append("\28")
-                Case ")"c : escaped.Append("\29")
-                Case ChrW(0) : escaped.Append("\00")
-                Case Else : escaped.Append(ch)
-            End Select
-        Next
-        Return escaped.ToString
-    End Function
-
 End Class

@@ -8,15 +8,6 @@ Imports System.IO
 Partial Public Class UserClass
 
     ''' <summary>
-    ''' Backslash is escaped first; otherwise the backslashes added by the later replacements would
-    ''' be escaped again. For example, "a*b" becomes "a\2ab". Nothing is returned as Nothing.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
-    End Function
-
-    ''' <summary>
     ''' Builds a 64-bit value from the high and low 32-bit halves by copying their bytes, not by
     ''' adding them, so the low half is never sign-extended. For example, HighPart = 1 and LowPart =
     ''' -1 give FF FF FF FF 01 00 00 00, which is 8589934591.

@@ -418,34 +418,6 @@ Partial Public Class UserClass
 
     End Sub
 
-    ''' <summary>
-    ''' Each filter metacharacter becomes a backslash followed by its two hex digits: "a*b(c)"
-    ''' becomes "a\2ab\28c\29". The backslash is escaped as well, so input such as "\2a" cannot act
-    ''' as an escape. Nothing is returned unchanged, and all other characters pass through as they
-    ''' are.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return value
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ChrW(0)
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
 
 #End Region
 

@@ -4,33 +4,6 @@ Imports System.Security.AccessControl
 Partial Public Class UserClass
 
 
-    ''' <summary>
-    ''' Escapes the characters that are special inside an LDAP filter value, so a user name cannot
-    ''' widen or break the search filter. A Nothing name returns Nothing, which concatenates as an
-    ''' empty value.
-    ''' </summary>
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If value Is Nothing Then Return Nothing
-        Dim sb As New System.Text.StringBuilder()
-        For Each c As Char In value
-            Select Case c
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ControlChars.NullChar
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
     Public Shared Function isUserPropertyString(ByVal UserName As String, ByVal UserProperty As String) As Boolean
         Dim isString As Boolean
         Dim DirE = New DirectoryEntry()

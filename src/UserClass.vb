@@ -10,33 +10,6 @@ Partial Public Class UserClass
         Return DirectoryE.Username
     End Function 'GetUName
 
-    ' Escapa los caracteres especiales de un valor que se inserta en un filtro LDAP
-    Private Shared Function EscapeLdapFilterValue(ByVal value As String) As String
-        If String.IsNullOrEmpty(value) Then
-            Return value
-        End If
-        Dim sb As New System.Text.StringBuilder()
-        For Each ch As Char In value
-            Select Case ch
-                ' The backslash must be escaped too, because it begins an escape sequence;
-                ' otherwise an input of "\2a" would reach the server as a wildcard.
-                Case "\"c
-                    sb.Append("\5c")
-                Case "*"c
-                    sb.Append("\2a")
-                Case "("c
-                    sb.Append("\28")
-                Case ")"c
-                    sb.Append("\29")
-                Case ChrW(0)
-                    sb.Append("\00")
-                Case Else
-                    sb.Append(ch)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
-
     ' Esta función devuelve el nombre de login de usuario, es un valor no obligatorio en le campo Username. 
     ' Se ha de pasar el DN al argumento, si no es válido el DN se propaga la excepción 
     Public Shared Function GetUserlogonN(ByVal UserDN As String) As String

@@ -58,3 +58,12 @@ Public Class DataGridViewRolloverCell
     End Sub
 
 End Class
+
+Public Class DataGridViewRolloverCellColumn
+    Inherits DataGridViewColumn
+
+    Public Sub New()
+        Me.CellTemplate = New DataGridViewRolloverCell()
+    End Sub
+
+End Class

@@ -322,4 +322,9 @@ Partial Public Class GenericClass
 
     End Sub
 
+    'Añade la línea al archivo de log
+    Private Shared Sub ErrorLog(ByVal sPathName As String, ByVal sMsg As String)
+        System.IO.File.AppendAllText(sPathName, Now & " " & sMsg & vbCrLf)
+    End Sub
+
 End Class

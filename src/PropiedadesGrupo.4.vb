@@ -13,6 +13,10 @@ Partial Public Class PropiedadesGrupo
     ''' every switcher too.
     ''' </summary>
     Private Sub MembersToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MembersToolStripButton.Click
+        SelectMembers()
+    End Sub
+
+    Private Sub SelectMembers()
         GeneralPanel.Visible = False
         MembersPanel.Dock = DockStyle.Fill
         MembersPanel.Visible = True
@@ -307,6 +311,10 @@ Partial Public Class PropiedadesGrupo
     End Sub
 
     Private Sub MemberOfToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MemberOfToolStripButton.Click
+        SelectMemberOf()
+    End Sub
+
+    Private Sub SelectMemberOf()
         GeneralPanel.Visible = False
         MemberOfPanel.Dock = DockStyle.Fill
         MembersPanel.Visible = False
@@ -320,6 +328,10 @@ Partial Public Class PropiedadesGrupo
     End Sub
 
     Private Sub GeneralStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles GeneralStripButton.Click
+        SelectGeneral()
+    End Sub
+
+    Private Sub SelectGeneral()
         GeneralPanel.Visible = True
         GeneralPanel.Dock = DockStyle.Fill
         MembersPanel.Visible = False
@@ -396,17 +408,21 @@ Partial Public Class PropiedadesGrupo
         ' The mail panels open only when the group has a mailbox. Otherwise the menu click does
         ' nothing.
         If tieneMAilbox = True Then
-            GeneralPanel.Visible = False
-            ExchGeneralPanel.Dock = DockStyle.Fill
-            MembersPanel.Visible = False
-            MemberOfPanel.Visible = False
-            ExchGeneralPanel.Visible = True
-            EchMailPanel.Visible = False
-            ExchAdvFeaturesPanel.Visible = False
-            ManagedByPanel.Visible = False
-            ObjectPanel.Visible = False
-            SecurityPanel.Visible = False
+            SelectExchGene()
         End If
+    End Sub
+
+    Private Sub SelectExchGene()
+        GeneralPanel.Visible = False
+        ExchGeneralPanel.Dock = DockStyle.Fill
+        MembersPanel.Visible = False
+        MemberOfPanel.Visible = False
+        ExchGeneralPanel.Visible = True
+        EchMailPanel.Visible = False
+        ExchAdvFeaturesPanel.Visible = False
+        ManagedByPanel.Visible = False
+        ObjectPanel.Visible = False
+        SecurityPanel.Visible = False
     End Sub
 
 
@@ -525,32 +541,40 @@ Partial Public Class PropiedadesGrupo
 
     Private Sub DireccionesDeCorreoToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DireccionesDeCorreoToolStripMenuItem.Click
         If tieneMAilbox = True Then
-            GeneralPanel.Visible = False
-            EchMailPanel.Dock = DockStyle.Fill
-            MembersPanel.Visible = False
-            MemberOfPanel.Visible = False
-            ExchGeneralPanel.Visible = False
-            EchMailPanel.Visible = True
-            ExchAdvFeaturesPanel.Visible = False
-            ManagedByPanel.Visible = False
-            ObjectPanel.Visible = False
-            SecurityPanel.Visible = False
+            SelectExchMail()
         End If
+    End Sub
+
+    Private Sub SelectExchMail()
+        GeneralPanel.Visible = False
+        EchMailPanel.Dock = DockStyle.Fill
+        MembersPanel.Visible = False
+        MemberOfPanel.Visible = False
+        ExchGeneralPanel.Visible = False
+        EchMailPanel.Visible = True
+        ExchAdvFeaturesPanel.Visible = False
+        ManagedByPanel.Visible = False
+        ObjectPanel.Visible = False
+        SecurityPanel.Visible = False
     End Sub
 
     Private Sub OpcionesAvanzadasToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpcionesAvanzadasToolStripMenuItem.Click
         If tieneMAilbox = True Then
-            GeneralPanel.Visible = False
-            ExchAdvFeaturesPanel.Dock = DockStyle.Fill
-            MembersPanel.Visible = False
-            MemberOfPanel.Visible = False
-            ExchGeneralPanel.Visible = False
-            EchMailPanel.Visible = False
-            ExchAdvFeaturesPanel.Visible = True
-            ManagedByPanel.Visible = False
-            ObjectPanel.Visible = False
-            SecurityPanel.Visible = False
+            SelectExchAdvancedFeatures()
         End If
+    End Sub
+
+    Private Sub SelectExchAdvancedFeatures()
+        GeneralPanel.Visible = False
+        ExchAdvFeaturesPanel.Dock = DockStyle.Fill
+        MembersPanel.Visible = False
+        MemberOfPanel.Visible = False
+        ExchGeneralPanel.Visible = False
+        EchMailPanel.Visible = False
+        ExchAdvFeaturesPanel.Visible = True
+        ManagedByPanel.Visible = False
+        ObjectPanel.Visible = False
+        SecurityPanel.Visible = False
     End Sub
 
     Private Sub changeButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles changeButton.Click

@@ -27,6 +27,10 @@ Partial Public Class PropiedadesGrupo
     ''' handler lists every panel, so a new panel must be added to all of them.
     ''' </summary>
     Private Sub ManagedByToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ManagedByToolStripButton.Click
+        SelectManagedBy()
+    End Sub
+
+    Private Sub SelectManagedBy()
         'Pasamos a la pantalla de manager
         GeneralPanel.Visible = False
         ManagedByPanel.Dock = DockStyle.Fill
@@ -509,6 +513,10 @@ Partial Public Class PropiedadesGrupo
     ''' Same page switching, showing the security page.
     ''' </summary>
     Private Sub SecurityToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SecurityToolStripButton.Click
+        SelectSecurity()
+    End Sub
+
+    Private Sub SelectSecurity()
         'Mostramos la pantalla de seguridad
         GeneralPanel.Visible = False
         SecurityPanel.Dock = DockStyle.Fill

@@ -230,7 +230,7 @@ Partial Public Class UserClass
             ' VB array bounds are inclusive, so bytes(7) holds eight bytes, the size of one Int64.
             Dim bytes(7) As Byte
             Try
-                Dim bcaADsLargeInteger As UserClass.IADsLargeInteger = CType(deUser.Properties(UserProperty).Value, UserClass.IADsLargeInteger)
+                Dim bcaADsLargeInteger As ActiveDs.IADsLargeInteger = CType(deUser.Properties(UserProperty).Value, ActiveDs.IADsLargeInteger)
                 Dim low As Integer = bcaADsLargeInteger.LowPart
                 Dim high As Integer = bcaADsLargeInteger.HighPart
                 ' The two halves are joined through bytes rather than by arithmetic because

@@ -17,7 +17,7 @@ Partial Public Class UserClass
         Dim i8 As Long
         ' The cast is outside the Try, so a value that is not an IADsLargeInteger throws to the
         ' caller.
-        Dim li As UserClass.IADsLargeInteger = CType(largeInteger, UserClass.IADsLargeInteger)
+        Dim li As ActiveDs.IADsLargeInteger = CType(largeInteger, ActiveDs.IADsLargeInteger)
 
         Dim Low As Integer = CInt(li.LowPart)
         Dim High As Integer = CInt(li.HighPart)

@@ -541,7 +541,7 @@ Partial Public Class UserProperties
 
                 If OptionsCheckedListBox.GetItemChecked(3) Then 'Still checked so user should be disabled
                     Try
-                        DisableAccount(Usuario)
+                        GenericClass.DisableAccount(Usuario)
                     Catch ex As Exception
                         cambiosrealizados = True
                         MsgBox("Error al deshabilitar el usuario " & ex.Message)

@@ -1430,7 +1430,7 @@ Public Class groupClass
         Dim resultCol As SearchResultCollection = mySearcher.FindAll()
         Dim LLow As Integer
         Dim LHigh As Integer
-        Dim eAccountExpires As groupClass.IADsLargeInteger
+        Dim eAccountExpires As ActiveDs.IADsLargeInteger
         Dim de As DirectoryEntry
         Dim LAccountExpires As Int64
         Dim ByteArray As Byte()
@@ -1443,7 +1443,7 @@ Public Class groupClass
             ' The attribute must be set on the group. This cast and the reads of LowPart and
             ' HighPart run before the Try and before the IsNot Nothing test, so none of the Catch
             ' clauses below cover them.
-            eAccountExpires = CType(de.Properties(GProperty).Value, groupClass.IADsLargeInteger)
+            eAccountExpires = CType(de.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
             LLow = eAccountExpires.LowPart
             LHigh = eAccountExpires.HighPart
             ' The two halves are put back together as one 64-bit value. LowPart fills bytes 0 to 3

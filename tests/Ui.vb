@@ -1,0 +1,81 @@
+Imports System.Reflection
+
+' Drives the program's windows from a test: scripted steps run when a window of a given type is
+' shown (inside modal loops too), message boxes are answered and their texts kept.
+Public Module Ui
+
+    Private ReadOnly Pending As New List(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly Answers As New Queue(Of DialogResult)
+    Private WithEvents Ticker As New Timer With {.Interval = 40}
+    Private ReadOnly Handled As New HashSet(Of Form)
+    Private Failure As Exception
+    Public ReadOnly Messages As New List(Of String)
+
+    ' Each test starts from the seed directory and with no window open.
+    Public Sub Reset()
+        CloseAll()
+        Pending.Clear() : Answers.Clear() : Messages.Clear() : Handled.Clear() : Failure = Nothing
+        Directory.Reset()
+        Ticker.Start()
+    End Sub
+
+    ' Runs the step on the next window of type T that is shown.
+    Public Sub OnShown(Of T As Form)(stepToRun As Action(Of T))
+        Pending.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) stepToRun(DirectCast(f, T))))
+    End Sub
+
+    ' The next message box is answered with this button (OK when none is queued).
+    Public Sub Answer(result As DialogResult)
+        Answers.Enqueue(result)
+    End Sub
+
+    ' Fails the test when a step failed inside a modal loop.
+    Public Sub Check()
+        If Failure IsNot Nothing Then
+            Dim f = Failure : Failure = Nothing
+            Throw New Exception("A step inside a dialog failed", f)
+        End If
+    End Sub
+
+    Public Sub Pump()
+        For i = 1 To 5 : Application.DoEvents() : Next
+    End Sub
+
+    Public Sub CloseAll()
+        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Close()
+            f.Dispose()
+        Next
+    End Sub
+
+    Private Sub Tick(sender As Object, e As EventArgs) Handles Ticker.Tick
+        Handled.RemoveWhere(Function(f) Not f.Visible)
+        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse Not Handled.Add(f) Then Continue For
+            If f.GetType().Name = "MessageBoxForm" Then
+                Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)))
+                f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+                Continue For
+            End If
+            Dim i = Pending.FindIndex(Function(p) p.Key Is f.GetType())
+            If i < 0 Then Handled.Remove(f) : Continue For
+            Dim stepToRun = Pending(i).Value
+            Pending.RemoveAt(i)
+            Try
+                stepToRun(f)
+            Catch ex As Exception
+                If Failure Is Nothing Then Failure = ex
+                f.Close()
+            End Try
+        Next
+    End Sub
+
+    Public Sub Same(expected As Object, actual As Object, what As String)
+        If Not Object.Equals(expected, actual) Then Throw New Exception(what & ": expected <" & CStr(expected) & "> but was <" & CStr(actual) & ">")
+    End Sub
+
+    Public Sub Holds(condition As Boolean, what As String)
+        If Not condition Then Throw New Exception("Not so: " & what)
+    End Sub
+
+End Module

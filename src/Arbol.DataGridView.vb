@@ -47,15 +47,6 @@ Public Class DataGridViewRolloverCell
         graphics.DrawString(Me.DataGridView.Item("HiddenName", rowIndex).Value, New Font("Microsoft Sans Serif", 8), newbrush, New PointF(cellBounds.X + 32, cellBounds.Y + 10))
 
     End Sub
-    Protected Overrides Sub OnDoubleClick(ByVal e As DataGridViewCellEventArgs)
-        Dim distinguishedName As String = Arbol.DataGridView1.Item("distinguishedName", e.RowIndex).Value.ToString
-
-        If Arbol.DataGridView1.Item("objectCategory", e.RowIndex).Value.ToString() = "CONTAINER" Or Arbol.DataGridView1.Item("objectCategory", e.RowIndex).Value.ToString() = "ORGANIZATIONAL-UNIT" Then
-            ' The lookup starts from the node currently selected in the tree.
-            Arbol.TreeView1.SelectedNode = Arbol.GetNode(distinguishedName, Arbol.TreeView1.SelectedNode)
-        End If
-        MyBase.OnDoubleClick(e)
-    End Sub
 
 End Class
 

@@ -619,7 +619,8 @@ Public Class Arbol
                 NuevoNombreUsuario.ShowDialog()
                 ActualizarContenedor(Actual_OU)
             ElseIf (objectClass = "GROUP") Or (objectClass = "COMPUTER") Then
-
+                nombre = ""
+                NuevoNombre.loadtipo(objectClass)
                 NuevoNombre.ShowDialog()
 
                 ' An empty name means nothing is renamed. The header line is still logged.

@@ -400,7 +400,7 @@ Partial Public Class GenericClass
             Dim flags As Integer = CInt(userEntry.Properties("userAccountControl").Value)
             Dim newVal As Integer
             'En esta operación 1 es el SCRIPT, 2 es la ACCOUNTDISABLE, 512 es la NormalAccount, 10 es la HomeDirRequired y 65536 es la DontExpirePassword
-            userEntry.Properties("userAccountControl").Value = flags Or 1
+            userEntry.Properties("userAccountControl").Value = flags
 
             Try
                 userEntry.CommitChanges()
@@ -417,8 +417,7 @@ Partial Public Class GenericClass
             End Try
 
 
-            ' Reads back the value cached by the first write, so the second change starts from the
-            ' flags that write set.
+            ' Reads back the value cached by the first write, which left the flags as they were.
             newVal = CInt(userEntry.Properties("userAccountControl").Value)
 
             ' Clears only bit 2, the account-disabled flag, and keeps every other bit; for example

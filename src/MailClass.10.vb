@@ -218,7 +218,7 @@ Partial Public Class MailClass
                 ace.AceType = 6
             End If
         ElseIf (tipoAccess = "public") Then
-            ace.objectType = "{E48C0154-BCF8-11D1-8702-00C04FB96050}"
+            ace.objectType = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
             If (tipo = "Allow") Then
                 ace.AceType = 5
             Else

@@ -414,7 +414,7 @@ Partial Public Class MailClass
         End If
 
         If tipoPermisoN = "public" Then
-            guid = "{E48C0154-BCF8-11D1-8702-00C04FB96050}"
+            guid = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
             If tipo = "Allow" Then
 
                 tipoPermisoE = 5

@@ -198,9 +198,9 @@ Partial Public Class MailClass
             mySearchResultColl = mySearcher.FindOne
 
             myLDAPConnection2 = mySearchResultColl.GetDirectoryEntry
-            myLDAPConnection.Username = Settings.adminLogon
-            myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection2.Username = Settings.adminLogon
+            myLDAPConnection2.Password = Settings.adminPassword
+            myLDAPConnection2.AuthenticationType = AuthenticationTypes.Delegation
 
             'Añadimos al usuario a la propiedad de antiguos permisos de envio de mensajes
             Dim lNewList As New List(Of String)

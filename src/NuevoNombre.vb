@@ -8,8 +8,7 @@ Public Class NuevoNombre
     Private Sub AcceptButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AcceptButton.Click
         If NombreTextBox.Text <> "" Then
             Dim canContinue As Boolean = True
-            ' Any other type, including one never set through loadtipo, gets the computer-name
-            ' rule; the match is case-sensitive.
+            ' Any other type gets the computer-name rule; the match is case-sensitive.
             If tipoObjeto = "GROUP" Then
                 If checkRejexUName(NombreTextBox.Text) = False Then
                     canContinue = False

@@ -30,11 +30,11 @@ Partial Public Class PropiedadesEquipo
                     ' because a tick on row 0 stands for all rows.
                     If Col = 2 Then
                         PermisListView.Items(0).SubItems(1).Text = Chr(168)
-                        TodosPermisos(0).perms(Row).allow = False
+                        TodosPermisos(posi).perms(0).allow = False
                         TodosPermisos(posi).perms(Row).allow = False
                     Else
                         PermisListView.Items(0).SubItems(2).Text = Chr(168)
-                        TodosPermisos(0).perms(Row).deny = False
+                        TodosPermisos(posi).perms(0).deny = False
                         TodosPermisos(posi).perms(Row).deny = False
                     End If
                     bOWCheck(Row) = False
@@ -183,7 +183,7 @@ Partial Public Class PropiedadesEquipo
             If (TodosPermisos(posi).modificado = False) Then
                 Dim PermisosNews As New Permissions
                 PermisosNews.usuario = TodosPermisos(posi).usuario
-                PermisosNews.modificado = False
+                PermisosNews.modificado = True
                 PermisosNews.perms = TodosPermisos(posi).perms
                 TodosPermisos.RemoveAt(posi)
                 TodosPermisos.Add(PermisosNews)
@@ -301,7 +301,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(posi).perms(i).deny = True Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(i).fijoA Then
+                        If TodosPermisos(posi).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -329,7 +329,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(posi).perms(i).deny = True Then
                         PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(posi).perms(i).fijoA Then
+                        If TodosPermisos(posi).perms(i).fijoD Then
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i).SubItems(2).ForeColor = Color.Black

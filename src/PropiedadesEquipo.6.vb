@@ -445,6 +445,7 @@ Partial Public Class PropiedadesEquipo
                 ' read below replaces it.
                 Dim perm(1) As Boolean
                 For i As Integer = 0 To UsersGroupsListView.Items.Count - 1
+                    yaEsta = False
                     For j As Integer = 0 To users2.Count - 1
                         If users2(j) = UsersGroupsListView.Items(i).Text Then
                             yaEsta = True

@@ -116,7 +116,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(cual).perms(k).deny Then
                         PermisListView.Items(k).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(cual).perms(k).fijoA Then
+                        If TodosPermisos(cual).perms(k).fijoD Then
                             PermisListView.Items(k).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(k).SubItems(2).ForeColor = Color.Black
@@ -142,7 +142,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(cual).perms(i2).deny Then
                         PermisListView.Items(i2).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(cual).perms(i2).fijoA Then
+                        If TodosPermisos(cual).perms(i2).fijoD Then
                             PermisListView.Items(i2).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i2).SubItems(2).ForeColor = Color.Black
@@ -223,7 +223,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(cual).perms(k).deny Then
                         PermisListView.Items(k).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(cual).perms(k).fijoA Then
+                        If TodosPermisos(cual).perms(k).fijoD Then
                             PermisListView.Items(k).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(k).SubItems(2).ForeColor = Color.Black
@@ -249,7 +249,7 @@ Partial Public Class PropiedadesEquipo
                     End If
                     If TodosPermisos(cual).perms(i2).deny Then
                         PermisListView.Items(i2).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(cual).perms(i2).fijoA Then
+                        If TodosPermisos(cual).perms(i2).fijoD Then
                             PermisListView.Items(i2).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(i2).SubItems(2).ForeColor = Color.Black

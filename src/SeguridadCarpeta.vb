@@ -389,10 +389,10 @@ Public Class SeguridadCarpeta
                         UsersView.Items(cell.Row).SubItems(cell.Col - 1).Text = Chr(168)
                         UsersView.Items(0).SubItems(cell.Col - 1).Text = Chr(168)
                         If cell.Col = 2 Then
-                            TodosPermisos.Item(0).perms(cell.Row).allow = False
+                            TodosPermisos.Item(pos).perms(0).allow = False
                             TodosPermisos.Item(pos).perms(cell.Row).allow = False
                         Else
-                            TodosPermisos.Item(0).perms(cell.Row).deny = False
+                            TodosPermisos.Item(pos).perms(0).deny = False
                             TodosPermisos.Item(pos).perms(cell.Row).deny = False
                         End If
                         ' Clearing cascades by row index. Row 1, 2 or 3 also clears rows 1 up to
@@ -706,9 +706,9 @@ Public Class SeguridadCarpeta
             pasos = "---------Permisos Buzón---------" & vbNewLine & "Cambios al hacer click en el botón aplicar (Propiedades Usuario)"
             usuarioNuevo = ""
             pasos += vbNewLine & "Dirección de la carpeta:" & carpeta
-            ' An account counts as new when its shown text is not among the names getElementsP
-            ' returns now. For each row Allow wins over Deny, so only one of them is sent, and
-            ' rows with neither are not sent.
+            ' An account counts as new when its shown text is not the part after "\" of any name
+            ' getElementsP returns now. For each row Allow wins over Deny, so only one of them is
+            ' sent, and rows with neither are not sent.
             If usersadd Then
                 pasos += vbNewLine & "Añadir permisos a:"
                 Dim lista As IList(Of String)
@@ -716,7 +716,7 @@ Public Class SeguridadCarpeta
                 For j = 0 To UsersListView.Items.Count - 1
                     Dim esta As Boolean = False
                     For i = 0 To lista.Count - 1
-                        If lista(i) = UsersListView.Items(j).Text Then
+                        If lista(i).Split("\"c).Last = UsersListView.Items(j).Text Then
                             esta = True
                         End If
                     Next
@@ -758,8 +758,9 @@ Public Class SeguridadCarpeta
                 lista = WMIClass.getElementsP(carpeta)
                 Dim esta As Boolean = False
                 For j = 0 To UsersListView.Items.Count - 1
+                    esta = False
                     For i = 0 To lista.Count - 1
-                        If lista(i) = UsersListView.Items(j).Text Then
+                        If lista(i).Split("\"c).Last = UsersListView.Items(j).Text Then
                             esta = True
                         End If
                     Next
@@ -880,7 +881,7 @@ Public Class SeguridadCarpeta
                 For j = 0 To UsersListView.Items.Count - 1
                     Dim esta As Boolean = False
                     For i = 0 To lista.Count - 1
-                        If lista(i) = UsersListView.Items(j).Text Then
+                        If lista(i).Split("\"c).Last = UsersListView.Items(j).Text Then
                             esta = True
                         End If
                     Next
@@ -919,8 +920,9 @@ Public Class SeguridadCarpeta
                 lista = WMIClass.getElementsP(carpeta)
                 Dim esta As Boolean = False
                 For j = 0 To UsersListView.Items.Count - 1
+                    esta = False
                     For i = 0 To lista.Count - 1
-                        If lista(i) = UsersListView.Items(j).Text Then
+                        If lista(i).Split("\"c).Last = UsersListView.Items(j).Text Then
                             esta = True
                         End If
                     Next

@@ -154,7 +154,6 @@ Public Class TareasExch
                     'Según la tarea elegida lanza el panel correspondiente
                     If TareasListView.SelectedItems(0).Text = "Crear Buzón" Then
                         GeneralPanel.Visible = False
-                        CargarNuevoBuzonPanel()
                         NuevoBuzónPanel.Visible = True
                         NuevoBuzónPanel.Dock = DockStyle.Fill
                         MoverPanel.Visible = False
@@ -162,18 +161,19 @@ Public Class TareasExch
                         EndPanel.Visible = False
                         MovingPanel.Visible = False
                         BackButton.Enabled = True
+                        CargarNuevoBuzonPanel()
 
                     ElseIf TareasListView.SelectedItems(0).Text = "Mover Buzón" Then
 
                         GeneralPanel.Visible = False
                         NuevoBuzónPanel.Visible = False
-                        CargarMoverPanel()
                         MoverPanel.Dock = DockStyle.Fill
                         MoverPanel.Visible = True
                         DeletePanel.Visible = False
                         EndPanel.Visible = False
                         MovingPanel.Visible = False
                         BackButton.Enabled = True
+                        CargarMoverPanel()
 
                     ElseIf TareasListView.SelectedItems(0).Text = "Eliminar Buzón" Then
 
@@ -188,7 +188,6 @@ Public Class TareasExch
 
                     ElseIf TareasListView.SelectedItems(0).Text = "Establecer correo" Then
                         GeneralPanel.Visible = False
-                        CargarMailPanel()
                         MailPanel.Visible = True
                         MailPanel.Dock = DockStyle.Fill
                         MoverPanel.Visible = False
@@ -196,6 +195,7 @@ Public Class TareasExch
                         EndPanel.Visible = False
                         MovingPanel.Visible = False
                         BackButton.Enabled = True
+                        CargarMailPanel()
 
 
                     ElseIf TareasListView.SelectedItems(0).Text = "Eliminar correo" Then
@@ -504,11 +504,11 @@ Public Class TareasExch
 
                 ActualMailboxTextBox.Text = Servidor + "/" + ou + "/" + mailbox
 
-                ' The admin group is the second "/"-separated field of legacyExchangeDN, with any
-                ' "ou=" text removed.
+                ' legacyExchangeDN begins with "/", so element 0 is empty and the admin group is
+                ' element 2, with any "ou=" text removed.
                 Dim partes2 As String() = CorreoExchangeDN.Split("/")
 
-                Dim adminGroup As String = partes2(1).Replace("ou=", "")
+                Dim adminGroup As String = partes2(2).Replace("ou=", "")
 
                 Dim Servers As New List(Of String)
                 Servers = GenericClass.CargarServidoresExchMove(adminGroup)

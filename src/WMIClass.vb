@@ -558,8 +558,8 @@ Public Class WMIClass
     End Function
 
     Public Shared Function GetPermission(carpeta As String, user As String, permis As String) As Boolean()
-        ' Result slots: (0) a matching Allow rule exists, (1) a matching Deny rule exists, (2) at
-        ' least one matching rule is inherited. Slot (3) is never set here and stays False. An
+        ' Result slots: (0) a matching Allow rule exists, (1) a matching Deny rule exists, (2) a
+        ' matching Allow rule is inherited, (3) a matching Deny rule is inherited. An
         ' unrecognised permis leaves all four False.
         Dim permission(3) As Boolean
         permission(0) = False
@@ -591,7 +591,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
                             End If
                         ElseIf permis = "Modificar" Then
@@ -601,7 +601,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
                             End If
                         ElseIf permis = "Lectura y ejecución" Then
@@ -611,7 +611,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
                             End If
                         ElseIf permis = "Mostrar el contenido de la carpeta" Then
@@ -621,7 +621,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
                             End If
                         ElseIf permis = "Leer" Then
@@ -633,7 +633,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
 
                             End If
@@ -645,7 +645,7 @@ Public Class WMIClass
                                     If FSAccessRule.IsInherited Then permission(2) = True
                                 ElseIf FSAccessRule.AccessControlType = AccessControlType.Deny Then
                                     permission(1) = True
-                                    If FSAccessRule.IsInherited Then permission(2) = True
+                                    If FSAccessRule.IsInherited Then permission(3) = True
                                 End If
                             End If
 

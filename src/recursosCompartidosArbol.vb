@@ -98,8 +98,8 @@ Public Class recursosCompartidosArbol
     End Sub
 
     ''' <summary>
-    ''' This loads a node's direct subfolders on demand. dn is the node's FullPath without the
-    ''' leading "\\". Paths containing ".LOG" are never expanded.
+    ''' This loads a node's direct subfolders on demand. dn is the node's UNC path, "\\" and its
+    ''' FullPath. Paths containing ".LOG" are never expanded.
     ''' </summary>
     Private Sub crearArbolF(ByVal dn As String, ByRef NodoPadre As TreeNode)
         Dim aux As String
@@ -136,7 +136,7 @@ Public Class recursosCompartidosArbol
         ' Children are fetched only while the node has none, so a folder with no subfolders is
         ' queried again on every select.
         If e.Node.Nodes.Count = 0 Then
-            crearArbolF(carpeta, TreeView1.SelectedNode)
+            crearArbolF("\\" & carpeta, TreeView1.SelectedNode)
         End If
         subcarpeta = carpeta.Split("\"c)
         If (Not WMIClass.isDirectory("\\" & carpeta)) Then

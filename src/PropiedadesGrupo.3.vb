@@ -566,8 +566,8 @@ Partial Public Class PropiedadesGrupo
                         If groupClass.GetGroupPropertyObject(Grupo, "authOrig").GetType Is GetType(String) Then
                             TempNode = New ListViewItem(GenericClass.GetlogonN(groupClass.GetGroupPropertyObject(Grupo, "authOrig").ToString))
                             UsersListView.Items.Add(TempNode)
-                            ExceptfromRadioButton.Checked = True
-                            OnlyFromRadioButton.Checked = False
+                            ExceptfromRadioButton.Checked = False
+                            OnlyFromRadioButton.Checked = True
                             AddExGenButton.Enabled = True
                             RemoveExGenButton.Enabled = False
                         Else
@@ -586,8 +586,8 @@ Partial Public Class PropiedadesGrupo
                         If groupClass.GetGroupPropertyObject(Grupo, "unauthOrig").GetType Is GetType(String) Then
                             TempNode = New ListViewItem(GenericClass.GetlogonN(groupClass.GetGroupPropertyObject(Grupo, "unauthOrig").ToString))
                             UsersListView.Items.Add(TempNode)
-                            ExceptfromRadioButton.Checked = False
-                            OnlyFromRadioButton.Checked = True
+                            ExceptfromRadioButton.Checked = True
+                            OnlyFromRadioButton.Checked = False
                             AddExGenButton.Enabled = True
                             RemoveExGenButton.Enabled = False
                         Else

@@ -351,8 +351,8 @@ Partial Public Class PropiedadesGrupo
         Añadir.ShowDialog()
         If Objeto <> "" Then
             Dim trau As Boolean = True
-            For a = 0 To UsersGroupsListView.Items.Count - 1
-                If UsersGroupsListView.Items.Item(a).Text = Objeto Then
+            For a = 0 To UsersListView.Items.Count - 1
+                If UsersListView.Items.Item(a).Text = Objeto Then
                     trau = False
                 End If
             Next

@@ -91,17 +91,17 @@ Partial Public Class PropiedadesGrupo
                     If miCelda.Col = 2 Then
                         PermisListView.Items(0).SubItems(1).Text = Chr(168)
                         Dim cadena As Permissions
-                        cadena = TodosPermisos.Item(0)
+                        cadena = TodosPermisos.Item(PermisEditar)
                         ' perms is an array, so writing through the copy in cadena changes the
                         ' array held by the list entry.
-                        cadena.perms(miCelda.Row).allow = False
+                        cadena.perms(0).allow = False
                         cadena = TodosPermisos.Item(PermisEditar)
                         cadena.perms(miCelda.Row).allow = False
                     Else
                         PermisListView.Items(0).SubItems(2).Text = Chr(168)
                         Dim cadena As Permissions
-                        cadena = TodosPermisos.Item(0)
-                        cadena.perms(miCelda.Row).deny = False
+                        cadena = TodosPermisos.Item(PermisEditar)
+                        cadena.perms(0).deny = False
                         cadena = TodosPermisos.Item(PermisEditar)
                         cadena.perms(miCelda.Row).deny = False
                     End If

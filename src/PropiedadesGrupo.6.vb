@@ -46,9 +46,7 @@ Partial Public Class PropiedadesGrupo
                     logMessage &= vbCrLf & "Error: al asignar un nuevo nombre al grupo, el nombre ya existe en el dominio"
                     ErrorContainer = True
                     Call SelectGeneral()
-                ElseIf Not checkRejexUName(NameTextBox.Text) Then 'El cn del nuevo usuario debe tener una forma adecuada
-                    ' This branch runs only when checkRejexUName returns False. A True result
-                    ' leads to the format error in the Else below.
+                ElseIf checkRejexUName(NameTextBox.Text) Then 'El cn del nuevo usuario debe tener una forma adecuada
                     logMessage = logMessage & vbCrLf & "nombre:" & NameTextBox.Text
                     'La primera strategia es cambiar el cn si ha cambiado el nombre y cambiar el nombre de login despues
                     'Al cambiar el cn de la entrada en active directory y cambiar se asegura que el indicador no cambien de valor
@@ -95,6 +93,7 @@ Partial Public Class PropiedadesGrupo
                     Call SelectGeneral()
 
                 End If
+                generalchange = False
             End If
 
 
@@ -155,7 +154,7 @@ Partial Public Class PropiedadesGrupo
                 Else
                     groupClass.ClearGroupProperty(Grupo, "mail")
                 End If
-                generalchange = False
+                descriptionchange = False
 
             End If
 
@@ -263,7 +262,8 @@ Partial Public Class PropiedadesGrupo
 
                 'La primera acción que debemos realizar es obtener el grupo principal del grupo
                 Dim primaryGroupID As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
-                Dim primaryGroupDN As String = UserClass.GetPrimaryGroup(primaryGroupID, Grupo)
+                Dim primaryGroupDN As String = ""
+                If primaryGroupID <> "" Then primaryGroupDN = UserClass.GetPrimaryGroup(primaryGroupID, Grupo)
                 ' Listtoremove is read once, before any removal, so the loop below works on that
                 ' snapshot.
                 Dim Listtoremove As List(Of String) = groupClass.GetGroupGroups(Grupo)

@@ -41,8 +41,8 @@ Partial Public Class PropiedadesGrupo
             'cambios en los atributos del bloque general
             If generalchange Then
                 ' The checks run in this order: empty name, then a name already used by a group,
-                ' user or computer, then format. checkRejexUName returning False is the accepted
-                ' case; True falls through to the format error. A name is written only when all
+                ' user or computer, then format. checkRejexUName returning True is the accepted
+                ' case; False falls through to the format error. A name is written only when all
                 ' three checks pass.
                 If NameTextBox.Text = "" Then
                     MsgBox("El grupo debe tener algún nombre")
@@ -80,7 +80,7 @@ Partial Public Class PropiedadesGrupo
                     ObjectPanel.Visible = False
                     SecurityPanel.Visible = False
 
-                ElseIf checkRejexUName(NameTextBox.Text) = False Then
+                ElseIf checkRejexUName(NameTextBox.Text) = True Then
                     LogString = LogString & vbNewLine & "nombre:" & NameTextBox.Text
 
                     Try
@@ -312,7 +312,8 @@ Partial Public Class PropiedadesGrupo
                 ' rather than the member attribute, so it cannot be dropped like an ordinary
                 ' membership.
                 Dim val As String = groupClass.GetGroupPropertyRefresh(Grupo, "primaryGroupID")
-                Dim val2 As String = UserClass.GetPrimaryGroup(val, Grupo)
+                Dim val2 As String = ""
+                If val <> "" Then val2 = UserClass.GetPrimaryGroup(val, Grupo)
 
                 Dim membership As List(Of String)
                 Dim i As Integer

@@ -336,6 +336,15 @@ Partial Public Class PropiedadesGrupo
         End If
     End Sub
 
+    Private Sub AuthentifiedOnlyCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AuthentifiedOnlyCheckBox.CheckedChanged
+        If primera = False Then
+            AcceptButton.Enabled = True
+            ApplyButton.Enabled = True
+            CancelButton.Enabled = True
+            exchgeneralres = True
+        End If
+    End Sub
+
     ''' <summary>
     ''' Remove is usable only while at least one exception row is selected.
     ''' </summary>

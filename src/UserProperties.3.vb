@@ -79,12 +79,12 @@ Partial Public Class UserProperties
     End Sub
     Private Sub SecurityToolStripButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SecurityToolStripButton.Click
         Dim logMsg As String
-        primera = True
         ' The security data is built only while PrimeraSeguridad is True, and it is cleared at the
         ' end. Errors caught inside the load do not stop it, so later clicks only switch panels
         ' even after a partial load. The columns added to PermisListView below depend on this
         ' guard to be added just once.
         If PrimeraSeguridad Then
+            primera = True
             Me.Cursor = Cursors.WaitCursor
             Dim DN As String = GenericClass.GetDN(Usuario)
             UsersGroupsListView.ShowItemToolTips = True

@@ -699,10 +699,9 @@ Partial Public Class UserProperties
                 End If
             End If
 
-            ' The comparison uses the checkbox's Enabled state, not Checked. The only action is an
-            ' unlock, taken when the box is enabled and unchecked. No branch here locks an
-            ' account, and locked is reset only after an unlock.
-            If locked <> LockedCheckBox.Enabled Then
+            ' The only action is an unlock, taken when the box is enabled and unchecked. No branch
+            ' here locks an account, and locked is reset only after an unlock.
+            If locked <> LockedCheckBox.Checked Then
                 If LockedCheckBox.Enabled = True And LockedCheckBox.Checked = False Then
                     Cambios = Cambios + vbCrLf + "El usuario se ha desbloqueado"
                     Try
@@ -1615,9 +1614,9 @@ Partial Public Class UserProperties
                     Me.SecurityPanel.Visible = False
                 End Try
                 If (ExchFeaturesListView.Items(5).SubItems(1).Text = "Enabled") Then
-                    newvs = "HTTP" + "§" + "1" + "§" + "1" + "§" + "§" + "§" + "§" + "§" + "§" + "§"
+                    newvs = "HTTP" + "§" + "1" + "§" + "1" + "§" + "§" + "§" + "§" + "§" + "§"
                 Else
-                    newvs = "HTTP" + "§" + "0" + "§" + "1" + "§" + "§" + "§" + "§" + "§" + "§" + "§"
+                    newvs = "HTTP" + "§" + "0" + "§" + "1" + "§" + "§" + "§" + "§" + "§" + "§"
                 End If
                 Try
                     UserClass.SetUserPropertyInsert(Usuario, "protocolSettings", newvs, 2)
@@ -2095,6 +2094,7 @@ Partial Public Class UserProperties
                 ' Recorre la lista de permisos totales
                 For k = 0 To TodosPermisos.Count - 1
                     Dim k1 As Integer = 0
+                    found = False
                     ' Recorre los usuario que tienen permisos en el objeto
                     For j = 0 To usersnamesdacl.Count - 1
                         ' Comprueba que existe el usuario al que se han cambiado lop permisos, es decir, en la lista de permisos del objeto

@@ -758,8 +758,7 @@ Partial Public Class UserProperties
                 End If
             End If
 
-            ' This step compares with the checkbox's Enabled state, not its Checked state.
-            If Not locked = LockedCheckBox.Enabled Then
+            If Not locked = LockedCheckBox.Checked Then
 
                 ' Only unlocking is possible here; a checked box never locks the account. The
                 ' locked flag is not updated afterwards.
@@ -2272,6 +2271,7 @@ Partial Public Class UserProperties
 
                 For l = 0 To TodosPermisos.Count - 1 'Loop that checks that the user has the permisions
                     USerIndex = 0
+                    UserHaMP = False
 
                     For m = 0 To Frei.Count - 1
                         If TodosPermisos(l).usuario = Frei(m) Then 'Asigning index for the user if there exist

@@ -254,7 +254,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(itemencontrado).perms(n).deny = True Then
                         PermisListView.Items(n).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(itemencontrado).perms(n).fijoA = True Then
+                        If TodosPermisos(itemencontrado).perms(n).fijoD = True Then
                             PermisListView.Items(n).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
@@ -279,7 +279,7 @@ Partial Public Class UserProperties
                     End If
                     If TodosPermisos(itemencontrado).perms(n).deny = True Then
                         PermisListView.Items(n).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(itemencontrado).perms(n).fijoA = True Then
+                        If TodosPermisos(itemencontrado).perms(n).fijoD = True Then
                             PermisListView.Items(n).SubItems(2).ForeColor = Color.DarkGray
                         Else
                             PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
@@ -387,7 +387,7 @@ Partial Public Class UserProperties
                 End If
                 If TodosPermisos(0).perms(n).deny = True Then
                     PermisListView.Items(n).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(n).fijoA = True Then
+                    If TodosPermisos(0).perms(n).fijoD = True Then
                         PermisListView.Items(n).SubItems(2).ForeColor = Color.DarkGray
                     Else
                         PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
@@ -430,6 +430,14 @@ Partial Public Class UserProperties
     End Sub
 
     Private Sub HideEchCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HideEchCheckBox.CheckedChanged
+        If primera = False Then
+            AcceptButton.Enabled = True
+            CancelButton.Enabled = True
+            ApplyButton.Enabled = True
+        End If
+    End Sub
+
+    Private Sub LockedCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LockedCheckBox.CheckedChanged
         If primera = False Then
             AcceptButton.Enabled = True
             CancelButton.Enabled = True

@@ -259,7 +259,7 @@ Namespace System.DirectoryServices
                 Stubs.DirectoryStore.Create(Dn(), NewClass, changes)
                 NewClass = Nothing
                 _loaded = False
-            Else
+            ElseIf changes.Count > 0 Then
                 Stubs.DirectoryStore.Modify(Bind(), changes)
             End If
             For Each p As PropertyValueCollection In Cache.Values

@@ -155,7 +155,7 @@ Namespace Stubs
 #End Region
 
 #Region "Names"
-        ''' <summary>Splits a DN into its RDNs (an escaped comma stays inside its RDN).</summary>
+        ''' <summary>Splits a DN into its RDNs; as AD does, it takes ; as a separator too (RFC 1779). An escaped one stays in its RDN.</summary>
         Friend Shared Function SplitDn(ByVal dn As String) As List(Of String)
             Dim parts As New List(Of String)
             If String.IsNullOrEmpty(dn) Then Return parts
@@ -165,7 +165,7 @@ Namespace Stubs
                 If dn(i) = "\"c AndAlso i + 1 < dn.Length Then
                     sb.Append(dn(i)).Append(dn(i + 1))
                     i += 1
-                ElseIf dn(i) = ","c Then
+                ElseIf dn(i) = ","c OrElse dn(i) = ";"c Then
                     parts.Add(NormRdn(sb.ToString()))
                     sb.Length = 0
                 Else

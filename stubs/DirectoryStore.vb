@@ -238,14 +238,6 @@ Namespace Stubs
             Return DnsName(dom).Split("."c)(0).ToUpperInvariant()
         End Function
 
-        ''' <summary>The naming context head (domain or configuration) that holds dn.</summary>
-        Private Shared Function NamingContext(ByVal dn As String) As String
-            Dim key As String = DnKey(dn)
-            Return Objects().Where(Function(o) o.IsA("domainDNS") OrElse o.IsA("configuration")).
-                Select(Function(o) DnKey(o.Dn)).Where(Function(k) key = k OrElse key.EndsWith("," & k, StringComparison.Ordinal)).
-                OrderByDescending(Function(k) k.Length).FirstOrDefault()
-        End Function
-
         Friend Shared Function Canonical(ByVal dn As String) As String
             Dim parts As List(Of String) = SplitDn(dn)
             Dim path = parts.Where(Function(p) Not p.StartsWith("DC=", StringComparison.OrdinalIgnoreCase)).Reverse().Select(Function(p) RdnValue(p).Replace("/", "\/"))
@@ -294,7 +286,7 @@ Namespace Stubs
         Private Const TimeAttrs As String = "|whencreated|whenchanged|"
         Private Const BinAttrs As String = "|objectsid|objectguid|netbootguid|msexchmailboxguid|securityprotocol|sidhistory|msexchmasteraccountsid|unicodepwd|"
         Private Const SdAttrs As String = "|ntsecuritydescriptor|msexchmailboxsecuritydescriptor|"
-        Private Const DnAttrs As String = "|member|managedby|manager|authorig|unauthorig|publicdelegates|altrecipient|homemdb|homemta|msexchowningserver|dlmemsubmitperms|dlmemrejectperms|"
+        Private Const DnAttrs As String = "|member|memberof|managedby|manager|authorig|unauthorig|publicdelegates|altrecipient|homemdb|homemta|msexchowningserver|dlmemsubmitperms|dlmemrejectperms|"
         Private Const SystemAttrs As String = "|objectsid|objectguid|whencreated|whenchanged|usncreated|usnchanged|distinguishedname|name|cn|ou|dc|memberof|canonicalname|primarygrouptoken|objectcategory|objectclass|samaccounttype|unicodepwd|instancetype|"
 
         ''' <summary>The attribute's syntax: 8 Integer8, i Integer, b Boolean, t time, x octets, s security descriptor, d DN, space for text.</summary>
@@ -454,15 +446,21 @@ Namespace Stubs
 #End Region
 
 #Region "Search"
+        ''' <summary>The objects in scope that match; a search stays in the naming context (domain or configuration) of its base.</summary>
         Friend Shared Function Search(ByVal base As DirObject, ByVal scope As System.DirectoryServices.SearchScope, ByVal filter As LdapFilter) As List(Of DirObject)
-            Dim nc As String = NamingContext(base.Dn)
+            Dim heads As List(Of String) = Objects().Where(Function(o) o.IsA("domainDNS") OrElse o.IsA("configuration")).Select(Function(o) DnKey(o.Dn)).OrderByDescending(Function(k) k.Length).ToList()
+            Dim ncOf = Function(dn As String) As String
+                           Dim key As String = DnKey(dn)
+                           Return heads.FirstOrDefault(Function(k) key = k OrElse key.EndsWith("," & k, StringComparison.Ordinal))
+                       End Function
+            Dim nc As String = ncOf(base.Dn), baseKey As String = DnKey(base.Dn)
             Dim found As New List(Of DirObject)
             For Each o As DirObject In Objects()
                 Dim inScope As Boolean
                 Select Case scope
                     Case System.DirectoryServices.SearchScope.Base : inScope = o Is base
-                    Case System.DirectoryServices.SearchScope.OneLevel : inScope = DnKey(ParentDn(o.Dn)) = DnKey(base.Dn) AndAlso NamingContext(o.Dn) = nc
-                    Case Else : inScope = o Is base OrElse (IsUnder(o.Dn, base.Dn) AndAlso NamingContext(o.Dn) = nc)
+                    Case System.DirectoryServices.SearchScope.OneLevel : inScope = DnKey(ParentDn(o.Dn)) = baseKey AndAlso ncOf(o.Dn) = nc
+                    Case Else : inScope = o Is base OrElse (IsUnder(o.Dn, base.Dn) AndAlso ncOf(o.Dn) = nc)
                 End Select
                 If inScope AndAlso filter.Match(o) Then found.Add(o)
             Next
@@ -488,7 +486,7 @@ Namespace Stubs
         Private Shared Sub Apply(ByVal o As DirObject, ByVal changes As IEnumerable(Of KeyValuePair(Of String, List(Of Object))), ByVal creating As Boolean)
             Dim ready As New List(Of KeyValuePair(Of String, List(Of Object)))
             For Each c In changes
-                Dim name As String = If(o.Attrs.Keys.FirstOrDefault(Function(k) k.Equals(c.Key, StringComparison.OrdinalIgnoreCase)), c.Key)
+                Dim name As String = If(Objects().Prepend(o).SelectMany(Function(x) x.Attrs.Keys).FirstOrDefault(Function(k) k.Equals(c.Key, StringComparison.OrdinalIgnoreCase)), c.Key)
                 If SystemAttrs.Contains("|" & name.ToLowerInvariant() & "|") AndAlso Not (creating AndAlso Values(o, name).SequenceEqual(c.Value)) Then Throw ComError(Unwilling)
                 Dim vals As New List(Of Object)
                 For Each v As Object In c.Value

@@ -98,20 +98,60 @@ Namespace ActiveDs
     Public Class SecurityDescriptor
         Implements IADsSecurityDescriptor
 
+        Private _text As String, _owner As String, _group As String
+        Private _dacl As Object = New AccessControlList()
+
         Public Property Revision As Integer = 1 Implements IADsSecurityDescriptor.Revision
         Public Property Control As Integer = &H8C04 Implements IADsSecurityDescriptor.Control
+
         Public Property Owner As String Implements IADsSecurityDescriptor.Owner
+            Get
+                Expand()
+                Return _owner
+            End Get
+            Set(ByVal value As String)
+                Expand()
+                _owner = value
+            End Set
+        End Property
+
         Public Property Group As String Implements IADsSecurityDescriptor.Group
-        Public Property DiscretionaryAcl As Object = New AccessControlList() Implements IADsSecurityDescriptor.DiscretionaryAcl
+            Get
+                Expand()
+                Return _group
+            End Get
+            Set(ByVal value As String)
+                Expand()
+                _group = value
+            End Set
+        End Property
+
+        Public Property DiscretionaryAcl As Object Implements IADsSecurityDescriptor.DiscretionaryAcl
+            Get
+                Expand()
+                Return _dacl
+            End Get
+            Set(ByVal value As Object)
+                Expand()
+                _dacl = value
+            End Set
+        End Property
 
         Public Function CopySecurityDescriptor() As Object Implements IADsSecurityDescriptor.CopySecurityDescriptor
+            If _text IsNot Nothing Then Return FromText(_text)
             Return New SecurityDescriptor With {.Revision = Revision, .Control = Control, .Owner = Owner, .Group = Group,
                 .DiscretionaryAcl = CType(DiscretionaryAcl, AccessControlList).CopyAccessList()}
         End Function
 
-        ''' <summary>Reads the stand-in's text form: O:sid G:sid D:(type;flags;mask;objectType;inheritedObjectType;sid)...</summary>
+        ''' <summary>The stand-in's text form, O:sid G:sid D:(type;flags;mask;objectType;inheritedObjectType;sid)..., read when first used.</summary>
         Friend Shared Function FromText(ByVal text As String) As SecurityDescriptor
-            Dim sd As New SecurityDescriptor
+            Return New SecurityDescriptor With {._text = text}
+        End Function
+
+        Private Sub Expand()
+            If _text Is Nothing Then Return
+            Dim text As String = _text
+            _text = Nothing
             Dim part = Function(tag As String, stopAt As String) As String
                            Dim i As Integer = text.IndexOf(tag, StringComparison.Ordinal)
                            If i < 0 Then Return Nothing
@@ -119,20 +159,19 @@ Namespace ActiveDs
                            Return text.Substring(i + 2, If(e < 0, text.Length, e) - i - 2)
                        End Function
             Dim o As String = part("O:", "G:"), g As String = part("G:", "D:")
-            If o IsNot Nothing Then sd.Owner = Stubs.DirectoryStore.SidToName(o)
-            If g IsNot Nothing Then sd.Group = Stubs.DirectoryStore.SidToName(g)
-            Dim acl As AccessControlList = CType(sd.DiscretionaryAcl, AccessControlList)
+            If o IsNot Nothing Then _owner = Stubs.DirectoryStore.SidToName(o)
+            If g IsNot Nothing Then _group = Stubs.DirectoryStore.SidToName(g)
             For Each f As String() In Stubs.DirectoryStore.AceFields(text)
                 Dim ace As New AccessControlEntry With {.AceType = CInt(f(0)), .AceFlags = Convert.ToInt32(f(1), 16), .AccessMask = Convert.ToInt32(f(2), 16),
                     .ObjectType = f(3), .InheritedObjectType = f(4), .Trustee = Stubs.DirectoryStore.SidToName(f(5))}
                 ace.Flags = If(f(3) <> "", 1, 0) Or If(f(4) <> "", 2, 0)
-                acl.AddAce(ace)
+                CType(_dacl, AccessControlList).AddAce(ace)
             Next
-            Return sd
-        End Function
+        End Sub
 
         ''' <summary>The text form; a trustee the directory cannot resolve is refused as ADSI refuses it.</summary>
         Friend Function ToText() As String
+            If _text IsNot Nothing Then Return _text
             Dim sb As New System.Text.StringBuilder
             If Owner <> "" Then sb.Append("O:" & Sid(Owner))
             If Group <> "" Then sb.Append("G:" & Sid(Group))

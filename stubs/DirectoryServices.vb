@@ -378,7 +378,7 @@ Namespace System.DirectoryServices
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim key As String = Stubs.DirectoryStore.DnKey(_parent.Bind().Dn)
-            Return Stubs.DirectoryStore.Objects().Where(Function(o) Stubs.DirectoryStore.DnKey(Stubs.DirectoryStore.ParentDn(o.Dn)) = key).
+            Return Stubs.DirectoryStore.Objects().Where(Function(o) o.ParentKey = key).
                 Select(Function(o) New DirectoryEntry(_parent.PathOf(o.Dn), _parent.Username, _parent.Password, _parent.AuthenticationType)).ToList().GetEnumerator()
         End Function
     End Class

@@ -10,7 +10,7 @@ Namespace Stubs
 
         Private Shared _path As String
         Private Shared _objects As List(Of DirObject)
-        Private Shared _stamp As Date
+        Private Shared _stamp As Date, _checked As Date
         Private Shared ReadOnly Gate As New Object
 
         Public Shared Property ServerName As String = "localhost"
@@ -85,7 +85,9 @@ Namespace Stubs
 #Region "File"
         Friend Shared Function Objects() As List(Of DirObject)
             SyncLock Gate
-                If _objects Is Nothing OrElse (System.IO.File.Exists(FilePath) AndAlso System.IO.File.GetLastWriteTimeUtc(FilePath) <> _stamp) Then Load()
+                ' A file changed behind the stand-in's back is seen within half a second.
+                If _objects Is Nothing OrElse ((Date.UtcNow - _checked).TotalMilliseconds > 500 AndAlso System.IO.File.Exists(FilePath) AndAlso System.IO.File.GetLastWriteTimeUtc(FilePath) <> _stamp) Then Load()
+                _checked = Date.UtcNow
                 Return _objects
             End SyncLock
         End Function
@@ -116,6 +118,7 @@ Namespace Stubs
                     Dim bytes As Byte() = Convert.FromBase64String(CStr(value))
                     value = If(Syntax(name) = "x"c, CObj(bytes), System.Text.Encoding.UTF8.GetString(bytes))
                 End If
+                If Syntax(name) = "d"c Then value = NormDn(CStr(value))
                 If name.Equals("dn", StringComparison.OrdinalIgnoreCase) Then
                     cur = New DirObject With {.Dn = NormDn(CStr(value))}
                     list.Add(cur)
@@ -124,6 +127,7 @@ Namespace Stubs
                 End If
             Next
             _objects = list
+            _generation += 1
             _stamp = System.IO.File.GetLastWriteTimeUtc(FilePath)
         End Sub
 
@@ -140,6 +144,7 @@ Namespace Stubs
                     Next
                 Next
                 System.IO.File.WriteAllText(FilePath, sb.ToString())
+                _generation += 1
                 _stamp = System.IO.File.GetLastWriteTimeUtc(FilePath)
             End SyncLock
         End Sub
@@ -206,25 +211,43 @@ Namespace Stubs
             Return sb.ToString()
         End Function
 
-        Friend Shared Function IsUnder(ByVal dn As String, ByVal baseDn As String) As Boolean
-            Return DnKey(dn).EndsWith("," & DnKey(baseDn), StringComparison.Ordinal)
-        End Function
-
         Friend Shared Function Find(ByVal dn As String) As DirObject
             If String.IsNullOrEmpty(dn) Then Return Nothing
             Dim key As String = DnKey(dn)
-            Return Objects().FirstOrDefault(Function(o) DnKey(o.Dn) = key)
+            Return Objects().FirstOrDefault(Function(o) o.Key = key)
         End Function
 
-        Friend Shared Function DomainDn() As String
-            Dim d As DirObject = Objects().FirstOrDefault(Function(o) o.IsA("domainDNS"))
+        ' What is worked out from the whole directory, kept until the next load or save.
+        Private Shared _generation As Integer, _known As Integer = -1
+        Private Shared _domainDn As String, _configDn As String, _memberOf As Dictionary(Of String, List(Of Object))
+
+        Private Shared Sub Survey()
+            Dim all As List(Of DirObject) = Objects()
+            If _known = _generation Then Return
+            Dim d As DirObject = all.FirstOrDefault(Function(o) o.IsA("domainDNS"))
             If d Is Nothing Then Throw Unreachable()
-            Return d.Dn
+            _domainDn = d.Dn
+            Dim c As DirObject = all.FirstOrDefault(Function(o) o.IsA("configuration"))
+            _configDn = If(c Is Nothing, "CN=Configuration," & _domainDn, c.Dn)
+            _memberOf = New Dictionary(Of String, List(Of Object))
+            For Each g As DirObject In all.Where(Function(x) x.IsA("group"))
+                For Each m As Object In g.Values("member")
+                    Dim k As String = CStr(m).ToUpperInvariant()
+                    If Not _memberOf.ContainsKey(k) Then _memberOf(k) = New List(Of Object)
+                    _memberOf(k).Add(g.Dn)
+                Next
+            Next
+            _known = _generation
+        End Sub
+
+        Friend Shared Function DomainDn() As String
+            Survey()
+            Return _domainDn
         End Function
 
         Friend Shared Function ConfigDn() As String
-            Dim c As DirObject = Objects().FirstOrDefault(Function(o) o.IsA("configuration"))
-            Return If(c Is Nothing, "CN=Configuration," & DomainDn(), c.Dn)
+            Survey()
+            Return _configDn
         End Function
 
         Friend Shared Function DnsName(ByVal dn As String) As String
@@ -289,17 +312,21 @@ Namespace Stubs
         Private Const DnAttrs As String = "|member|memberof|managedby|manager|authorig|unauthorig|publicdelegates|altrecipient|homemdb|homemta|msexchowningserver|dlmemsubmitperms|dlmemrejectperms|"
         Private Const SystemAttrs As String = "|objectsid|objectguid|whencreated|whenchanged|usncreated|usnchanged|distinguishedname|name|cn|ou|dc|memberof|canonicalname|primarygrouptoken|objectcategory|objectclass|samaccounttype|unicodepwd|instancetype|"
 
+        Private Shared ReadOnly Syntaxes As New Dictionary(Of String, Char)(StringComparer.OrdinalIgnoreCase)
+
         ''' <summary>The attribute's syntax: 8 Integer8, i Integer, b Boolean, t time, x octets, s security descriptor, d DN, space for text.</summary>
         Friend Shared Function Syntax(ByVal name As String) As Char
+            Dim syn As Char
+            If Syntaxes.TryGetValue(name, syn) Then Return syn
             Dim key As String = "|" & name.ToLowerInvariant() & "|"
-            If Int8Attrs.Contains(key) Then Return "8"c
-            If IntAttrs.Contains(key) Then Return "i"c
-            If BoolAttrs.Contains(key) Then Return "b"c
-            If TimeAttrs.Contains(key) Then Return "t"c
-            If BinAttrs.Contains(key) Then Return "x"c
-            If SdAttrs.Contains(key) Then Return "s"c
-            If DnAttrs.Contains(key) Then Return "d"c
-            Return " "c
+            syn = " "c
+            For Each t In {Int8Attrs, IntAttrs, BoolAttrs, TimeAttrs, BinAttrs, SdAttrs, DnAttrs}.Zip("8ibtxsd", Function(list, c) New With {list, c})
+                If t.list.Contains(key) Then syn = t.c
+            Next
+            SyncLock Syntaxes
+                Syntaxes(name) = syn
+            End SyncLock
+            Return syn
         End Function
 
         ''' <summary>A stored value as ADSI hands it over.</summary>
@@ -367,7 +394,7 @@ Namespace Stubs
         ''' objectCategory, memberOf, and (asked for by name only) canonicalName and primaryGroupToken.
         ''' </summary>
         Friend Shared Function Values(ByVal o As DirObject, ByVal name As String, Optional ByVal asked As Boolean = False) As List(Of Object)
-            Dim rdn As String = SplitDn(o.Dn)(0)
+            Dim rdn As String = o.Rdn
             Dim one = Function(v As Object) New List(Of Object) From {v}
             Select Case name.ToLowerInvariant()
                 Case "distinguishedname" : Return one(o.Dn)
@@ -375,8 +402,8 @@ Namespace Stubs
                 Case "cn", "ou", "dc" : If rdn.StartsWith(name & "=", StringComparison.OrdinalIgnoreCase) Then Return one(RdnValue(rdn))
                 Case "objectcategory" : Return one(CategoryDn(CStr(o.Classes().Last())))
                 Case "memberof"
-                    Dim key As String = DnKey(o.Dn)
-                    Return Objects().Where(Function(g) g.IsA("group") AndAlso g.Values("member").Any(Function(m) DnKey(CStr(m)) = key)).Select(Function(g) CObj(g.Dn)).ToList()
+                    Survey()
+                    Return If(_memberOf.ContainsKey(o.Key), New List(Of Object)(_memberOf(o.Key)), New List(Of Object))
                 Case "canonicalname" : If asked Then Return one(Canonical(o.Dn))
                 Case "primarygrouptoken" : If asked AndAlso o.IsA("group") Then Return one(Rid(o).ToString())
                 Case "unicodepwd" : Return New List(Of Object)
@@ -387,8 +414,9 @@ Namespace Stubs
         ''' <summary>The attribute names a GetInfo returns for the object.</summary>
         Friend Shared Function Names(ByVal o As DirObject) As List(Of String)
             Dim all As New List(Of String)(o.Attrs.Keys.Where(Function(k) Not k.Equals("unicodePwd", StringComparison.OrdinalIgnoreCase)))
-            all.AddRange({"distinguishedName", "name", "objectCategory", SplitDn(o.Dn)(0).Split("="c)(0).ToLowerInvariant(), "memberOf"})
-            Return all.Distinct(StringComparer.OrdinalIgnoreCase).Where(Function(n) Values(o, n).Count > 0).ToList()
+            all.AddRange({"distinguishedName", "name", "objectCategory", o.Rdn.Split("="c)(0).ToLowerInvariant()})
+            If Values(o, "memberOf").Count > 0 Then all.Add("memberOf")
+            Return all.Distinct(StringComparer.OrdinalIgnoreCase).ToList()
         End Function
 
         Friend Shared Function Rid(ByVal o As DirObject) As Integer
@@ -448,19 +476,18 @@ Namespace Stubs
 #Region "Search"
         ''' <summary>The objects in scope that match; a search stays in the naming context (domain or configuration) of its base.</summary>
         Friend Shared Function Search(ByVal base As DirObject, ByVal scope As System.DirectoryServices.SearchScope, ByVal filter As LdapFilter) As List(Of DirObject)
-            Dim heads As List(Of String) = Objects().Where(Function(o) o.IsA("domainDNS") OrElse o.IsA("configuration")).Select(Function(o) DnKey(o.Dn)).OrderByDescending(Function(k) k.Length).ToList()
-            Dim ncOf = Function(dn As String) As String
-                           Dim key As String = DnKey(dn)
+            Dim heads As List(Of String) = Objects().Where(Function(o) o.IsA("domainDNS") OrElse o.IsA("configuration")).Select(Function(o) o.Key).OrderByDescending(Function(k) k.Length).ToList()
+            Dim ncOf = Function(key As String) As String
                            Return heads.FirstOrDefault(Function(k) key = k OrElse key.EndsWith("," & k, StringComparison.Ordinal))
                        End Function
-            Dim nc As String = ncOf(base.Dn), baseKey As String = DnKey(base.Dn)
+            Dim nc As String = ncOf(base.Key), baseKey As String = base.Key
             Dim found As New List(Of DirObject)
             For Each o As DirObject In Objects()
                 Dim inScope As Boolean
                 Select Case scope
                     Case System.DirectoryServices.SearchScope.Base : inScope = o Is base
-                    Case System.DirectoryServices.SearchScope.OneLevel : inScope = DnKey(ParentDn(o.Dn)) = baseKey AndAlso ncOf(o.Dn) = nc
-                    Case Else : inScope = o Is base OrElse (IsUnder(o.Dn, base.Dn) AndAlso ncOf(o.Dn) = nc)
+                    Case System.DirectoryServices.SearchScope.OneLevel : inScope = o.ParentKey = baseKey AndAlso ncOf(o.Key) = nc
+                    Case Else : inScope = o Is base OrElse (o.Key.EndsWith("," & baseKey, StringComparison.Ordinal) AndAlso ncOf(o.Key) = nc)
                 End Select
                 If inScope AndAlso filter.Match(o) Then found.Add(o)
             Next
@@ -575,7 +602,7 @@ Namespace Stubs
 
         ''' <summary>Deletes a leaf object; links to it (member, managedBy, homeMDB...) go with it.</summary>
         Friend Shared Sub Delete(ByVal o As DirObject)
-            If Objects().Any(Function(x) DnKey(ParentDn(x.Dn)) = DnKey(o.Dn)) Then Throw ComError(NotLeaf)
+            If Objects().Any(Function(x) x.ParentKey = o.Key) Then Throw ComError(NotLeaf)
             If (CLng(Val(o.Text("systemFlags"))) And &H80000000L) <> 0 Then Throw ComError(Unwilling)
             Objects().Remove(o)
             Dim key As String = DnKey(o.Dn)
@@ -678,7 +705,7 @@ Namespace Stubs
                 Dim own = AceFields(sd).Where(Function(a) (Convert.ToInt32(a(1), 16) And &H10) = 0).Select(Function(a) "(" & String.Join(";", a) & ")")
                 o.Attrs("nTSecurityDescriptor") = New List(Of Object) From {sd.Substring(0, d + 2) & String.Join("", own) & InheritedAces(parent)}
             End If
-            For Each child As DirObject In Objects().Where(Function(x) DnKey(ParentDn(x.Dn)) = DnKey(o.Dn)).ToList()
+            For Each child As DirObject In Objects().Where(Function(x) x.ParentKey = o.Key).ToList()
                 Reinherit(child, o)
             Next
         End Sub
@@ -688,7 +715,22 @@ Namespace Stubs
 
     ''' <summary>One directory object: its DN and its stored values (String, or Byte() for octet attributes).</summary>
     Friend Class DirObject
-        Public Dn As String
+        Private _dn As String
+
+        Public Property Dn As String
+            Get
+                Return _dn
+            End Get
+            Set(ByVal value As String)
+                _dn = value
+                Key = DirectoryStore.DnKey(value)
+                Rdn = DirectoryStore.SplitDn(value)(0)
+                ParentKey = DirectoryStore.DnKey(DirectoryStore.ParentDn(value))
+            End Set
+        End Property
+
+        ''' <summary>The DN and the parent's DN, normalized and upper case, for lookups.</summary>
+        Public Key As String, ParentKey As String, Rdn As String
         Public ReadOnly Attrs As New Dictionary(Of String, List(Of Object))(StringComparer.OrdinalIgnoreCase)
 
         Public Sub Add(ByVal name As String, ByVal value As Object)
@@ -724,6 +766,7 @@ Namespace Stubs
         Private Attr As String
         Private Raw As String
         Private ReadOnly Kids As New List(Of LdapFilter)
+        Private _want As String, _isDn As Boolean
 
         Public Shared Function Parse(ByVal text As String) As LdapFilter
             Dim s As String = If(text, "").Trim()
@@ -842,20 +885,25 @@ Namespace Stubs
                 Next
                 Return have.Length - at >= parts.Last().Length AndAlso have.EndsWith(parts.Last(), StringComparison.Ordinal)
             End If
-            Dim text As String = Decode(Raw)
-            If Attr.Equals("objectCategory", StringComparison.OrdinalIgnoreCase) AndAlso Not text.Contains("=") Then text = DirectoryStore.CategoryDn(text).ToUpperInvariant()
+            If _want Is Nothing Then
+                _want = Decode(Raw)
+                If Attr.Equals("objectCategory", StringComparison.OrdinalIgnoreCase) AndAlso Not _want.Contains("=") Then _want = DirectoryStore.CategoryDn(_want)
+                _isDn = syn = "d"c OrElse Attr.Equals("distinguishedName", StringComparison.OrdinalIgnoreCase) OrElse Attr.Equals("objectCategory", StringComparison.OrdinalIgnoreCase)
+                If _isDn Then
+                    Try
+                        _want = DirectoryStore.DnKey(_want)
+                    Catch ex As System.Runtime.InteropServices.COMException
+                    End Try
+                End If
+                _want = _want.ToUpperInvariant()
+            End If
             Dim cmp As Integer
             Dim a, b As Long
-            If (syn = "i"c OrElse syn = "8"c) AndAlso Long.TryParse(have, a) AndAlso Long.TryParse(text, b) Then
+            If (syn = "i"c OrElse syn = "8"c) AndAlso Long.TryParse(have, a) AndAlso Long.TryParse(_want, b) Then
                 cmp = a.CompareTo(b)
-            ElseIf syn = "d"c OrElse Attr.Equals("distinguishedName", StringComparison.OrdinalIgnoreCase) OrElse Attr.Equals("objectCategory", StringComparison.OrdinalIgnoreCase) Then
-                Try
-                    cmp = String.CompareOrdinal(DirectoryStore.DnKey(have), DirectoryStore.DnKey(text))
-                Catch ex As System.Runtime.InteropServices.COMException
-                    cmp = 1
-                End Try
             Else
-                cmp = String.CompareOrdinal(have, text)
+                ' Stored DNs are kept normalized, so their upper-case text is their key.
+                cmp = String.CompareOrdinal(have, _want)
             End If
             Select Case Op
                 Case ">=" : Return cmp >= 0

@@ -19,6 +19,15 @@ Public Module Ui
         Ticker.Start()
     End Sub
 
+    ' Starts the program as its user does: AdminTool, the area picked in the combo, Aceptar.
+    ' Returns when the area's window closes.
+    Public Sub Open(area As Integer)
+        Dim admin = WindowsApplication1.My.MyProject.Forms.AdminTool
+        admin.Show()
+        admin.PrincipalComboBox.SelectedIndex = area
+        admin.AcceptButton.PerformClick()
+    End Sub
+
     ' Runs the step on the next window of type T that is shown.
     Public Sub OnShown(Of T As Form)(stepToRun As Action(Of T))
         Pending.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) stepToRun(DirectCast(f, T))))

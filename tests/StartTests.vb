@@ -7,16 +7,22 @@ Public Class StartTests
         Same("localhost", WindowsApplication1.Settings.ldapServerName, "server")
         Same("CORP\administrator", WindowsApplication1.Settings.adminLogon, "admin logon")
         Same("DC=corp,DC=example", WindowsApplication1.Settings.ADRoot, "AD root")
-        Dim opened As New List(Of String)
-        Ui.OnShown(Of Arbol)(Sub(f) opened.Add(f.Name) : f.Close())
-        Ui.OnShown(Of recursosCompartidosArbol)(Sub(f) opened.Add(f.Name) : f.Close())
-        Ui.OnShown(Of IExplorer)(Sub(f) opened.Add(f.Name) : f.Close())
-        Ui.OnShown(Of RenombrarPerfil)(Sub(f) opened.Add(f.Name) : f.Close())
+        Ui.OnShown(Of Arbol)(AddressOf Note)
+        Ui.OnShown(Of recursosCompartidosArbol)(AddressOf Note)
+        Ui.OnShown(Of IExplorer)(AddressOf Note)
+        Ui.OnShown(Of RenombrarPerfil)(AddressOf Note)
         For i = 0 To 3
             admin.PrincipalComboBox.SelectedIndex = i
             admin.AcceptButton.PerformClick()
         Next
         Same("Arbol recursosCompartidosArbol IExplorer RenombrarPerfil", String.Join(" ", opened), "areas opened")
+    End Sub
+
+    Private ReadOnly opened As New List(Of String)
+
+    Private Sub Note(f As Form)
+        opened.Add(f.Name)
+        f.Close()
     End Sub
 
 End Class

@@ -15,7 +15,9 @@ Public Module Ui
     Public Sub Reset()
         CloseAll()
         Pending.Clear() : Answers.Clear() : Messages.Clear() : Handled.Clear() : Failure = Nothing
-        Directory.Reset()
+        Dim copy = Path.Combine(Path.GetTempPath(), "Directory-test.ldif")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Directory.ldif"), copy, True)
+        Stubs.DirectoryStore.FilePath = copy
         Ticker.Start()
     End Sub
 
@@ -70,13 +72,19 @@ Public Module Ui
             If i < 0 Then Handled.Remove(f) : Continue For
             Dim stepToRun = Pending(i).Value
             Pending.RemoveAt(i)
-            Try
-                stepToRun(f)
-            Catch ex As Exception
-                If Failure Is Nothing Then Failure = ex
-                f.Close()
-            End Try
+            ' Run outside the timer's handler, so that the timer goes on answering the message
+            ' boxes the step opens.
+            f.BeginInvoke(New MethodInvoker(Sub() RunStep(stepToRun, f)))
         Next
+    End Sub
+
+    Private Sub RunStep(stepToRun As Action(Of Form), f As Form)
+        Try
+            stepToRun(f)
+        Catch ex As Exception
+            If Failure Is Nothing Then Failure = ex
+            f.Close()
+        End Try
     End Sub
 
     Public Sub Same(expected As Object, actual As Object, what As String)

@@ -78,6 +78,34 @@ Public Module Ui
         Next
     End Sub
 
+    ' Arbol: selects the tree node of a container (its DN), opening the nodes above it as a user does.
+    Public Sub Container(a As Arbol, dn As String)
+        Dim node = a.TreeView1.Nodes(0)
+        a.TreeView1.SelectedNode = node
+        Dim parts = dn.Split(","c)
+        For i = parts.Length - node.Name.Split(","c).Length - 1 To 0 Step -1
+            node = node.Nodes(String.Join(",", parts.Skip(i)))
+            a.TreeView1.SelectedNode = node
+        Next
+    End Sub
+
+    ' Arbol: selects the grid row of the object whose CN is given.
+    Public Sub Row(a As Arbol, cn As String)
+        a.DataGridView1.ClearSelection()
+        Dim r = a.DataGridView1.Rows.Cast(Of DataGridViewRow)().First(Function(x) CStr(x.Cells("distinguishedName").Value).StartsWith("CN=" & cn & ","))
+        r.Selected = True
+    End Sub
+
+    ' Arbol: the row's context menu, built by the grid's handler as a right click would, and the
+    ' item with this text clicked.
+    Public Sub RowMenu(a As Arbol, cn As String, item As String)
+        Row(a, cn)
+        Dim rowIndex = a.DataGridView1.SelectedRows(0).Index
+        Dim e = DirectCast(Activator.CreateInstance(GetType(DataGridViewCellContextMenuStripNeededEventArgs), BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, New Object() {0, rowIndex}, Nothing), DataGridViewCellContextMenuStripNeededEventArgs)
+        GetType(Arbol).GetMethod("DataGridView1_CellContextMenuStripNeeded", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a, New Object() {a.DataGridView1, e})
+        e.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(x) x.Text = item).PerformClick()
+    End Sub
+
     Private Sub RunStep(stepToRun As Action(Of Form), f As Form)
         Try
             stepToRun(f)

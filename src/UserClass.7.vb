@@ -72,7 +72,7 @@ Partial Public Class UserClass
         Dim protocol As Object
 
         ' When this test fails, nothing is assigned, so the function returns its default of False.
-        If obDirE.securityProtocol(3) IsNot Nothing Then
+        If src(0).Properties("securityProtocol").Count > 0 Then
             'I have to analyze the array to see if it has x400downgraded
             protocol = obDirE.securityProtocol
             ' This must match the four bytes that x400downgrad writes, 0, 0, 0, 128. Any other

@@ -1,0 +1,374 @@
+Public Class UserPropertiesTests
+
+    Private Const Empresa As String = "OU=Empresa,DC=corp,DC=example"
+
+    ' Opens the user's properties from Arbol's row menu once per step, closing each window after its
+    ' step, then closes Arbol.
+    Private Sub Props(cn As String, ParamArray steps As Action(Of UserProperties)())
+        Dim arbol As Arbol = Nothing
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 arbol = a
+                                 Ui.Container(a, Empresa)
+                                 Ui.RowMenu(a, cn, "Propiedades")
+                             End Sub)
+        For i = 0 To steps.Length - 1
+            Dim last = (i = steps.Length - 1), stepToRun = steps(i)
+            Ui.OnShown(Of UserProperties)(Sub(f)
+                                              Try
+                                                  stepToRun(f)
+                                              Finally
+                                                  If Not f.IsDisposed Then f.Close()
+                                                  If last Then arbol.Close() Else Ui.RowMenu(arbol, cn, "Propiedades")
+                                              End Try
+                                          End Sub)
+        Next
+        Ui.Open(0)
+    End Sub
+
+    ' J9 General: office, telephone and description saved with Aplicar, shown on reopening.
+    Public Sub GeneralPanelSavesAndShows()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.OfficeTextBox.Text = "Sevilla"
+                  f.TelephoneTextBox.Text = "+34 955 000 000"
+                  f.DescriptionTextBox.Text = ""
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.OfficeTextBox.Text & "|" & f.TelephoneTextBox.Text & "|" & f.DescriptionTextBox.Text)
+        Same("Sevilla", UserClass.GetUserProperty("agarcia", "physicalDeliveryOfficeName"), "office")
+        Same("Sevilla|+34 955 000 000|", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J10 Account: cannot change password, never expires, disabled and an expiry date, saved with
+    ' Aceptar (which closes the window), shown on reopening.
+    Public Sub AccountPanelSavesAndShows()
+        Dim expiry = Date.Today.AddDays(30), closed = False, shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.AccountToolStripButton.PerformClick()
+                  For Each i In {1, 2, 3}
+                      f.OptionsCheckedListBox.SetItemChecked(i, True)
+                      f.OptionsCheckedListBox.SelectedIndex = i
+                  Next
+                  f.AcExEofRadioButton.PerformClick()
+                  f.ExDateTimePicker.Value = expiry
+                  f.AcceptButton.PerformClick()
+                  closed = f.IsDisposed
+              End Sub,
+              Sub(f) shown = String.Join(" ", f.OptionsCheckedListBox.CheckedIndices.Cast(Of Integer)()) & " " & f.AcExEofRadioButton.Checked & " " & f.ExDateTimePicker.Value.Date)
+        Holds(closed, "Aceptar closed the window")
+        Holds(UserClass.isDisabled("agarcia"), "disabled")
+        Holds(UserClass.ChangePasswordDenied(UserClass.getUserDirectoryEntry("agarcia")), "cannot change password")
+        Holds(UserClass.ExpirePassword(UserClass.getUserDirectoryEntry("agarcia")), "password never expires")
+        Same(expiry, UserClass.GetExpirationTime("agarcia").Date, "account expires")
+        Same("1 2 3 True " & expiry, shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J10 Account: unchecking "Cuenta bloqueada" alone enables Aplicar and unlocks; "must change
+    ' password" sets pwdLastSet to 0.
+    Public Sub AccountPanelUnlocksAndForcesPasswordChange()
+        Dim applyEnabled = False
+        Props("Marta Ruiz",
+              Sub(f)
+                  f.AccountToolStripButton.PerformClick()
+                  f.LockedCheckBox.Checked = False
+                  applyEnabled = f.ApplyButton.Enabled
+                  f.OptionsCheckedListBox.SetItemChecked(0, True)
+                  f.OptionsCheckedListBox.SelectedIndex = 0
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Holds(applyEnabled, "unchecking the lock enables Aplicar")
+        Holds(Not UserClass.isUserlocked("mruiz"), "unlocked")
+        Same(0L, CLng(UserClass.GetUserPropertyInt("mruiz", "pwdLastSet")), "pwdLastSet")
+        Quiet()
+    End Sub
+
+    ' J11 Profile: profile path, logon script and a local home folder (which clears the home drive).
+    Public Sub ProfilePanelSavesAndShows()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.ProfileToolStripButton.PerformClick()
+                  f.DirpefilTextBox.Text = "C:\Perfiles\agarcia"
+                  f.scriptdirTextBox.Text = "C:\Scripts\ventas"
+                  f.LocalPathRadioButton.Checked = True
+                  f.HlocPathTextBox.Text = "D:\Home\agarcia"
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.DirpefilTextBox.Text & "|" & f.scriptdirTextBox.Text & "|" & f.LocalPathRadioButton.Checked & "|" & f.HlocPathTextBox.Text)
+        Same("", UserClass.GetUserProperty("agarcia", "homeDrive"), "home drive cleared")
+        Same("C:\Perfiles\agarcia|C:\Scripts\ventas|True|D:\Home\agarcia", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J12 Exchange general: the alias.
+    Public Sub ExchangeGeneralSavesAlias()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.CaracteristicasDeExchangeToolStripMenuItem.PerformClick()
+                  Same("FS01/First Storage Group/Mailbox Store (FS01)", f.MailboxSTextBox.Text, "mailbox store")
+                  f.AliasTextBox.Text = "ana.garcia"
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.AliasTextBox.Text)
+        Same("ana.garcia", UserClass.GetUserProperty("agarcia", "mailNickname"), "mailNickname")
+        Same("ana.garcia", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J13 E-mail addresses: a new address through the email dialog, made primary.
+    Public Sub EmailAddressesAddAndSetPrimary()
+        Dim shown = ""
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "ana@ventas.corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Props("Ana Garcia",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  f.NewmailButton.PerformClick()
+                  f.emailListView.Items.Cast(Of ListViewItem)().Last().Selected = True
+                  f.OPrimarymailButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = String.Join(" ", f.emailListView.Items.Cast(Of ListViewItem)().Select(Function(i) If(i.ForeColor = Drawing.Color.MediumTurquoise, "*", "") & i.Text)))
+        Same("agarcia@corp.example ana.garcia@corp.example *ana@ventas.corp.example", shown, "shown on reopening")
+        Same("ana@ventas.corp.example", UserClass.GetUserProperty("agarcia", "mail"), "mail")
+        Holds(CType(UserClass.GetUserPropertyObject("agarcia", "proxyAddresses"), Object()).Contains("SMTP:ana@ventas.corp.example"), "primary proxy address")
+        Quiet()
+    End Sub
+
+    ' J14 Exchange features: OWA, POP3 and Outlook Mobile Access disabled.
+    Public Sub ExchangeFeaturesSaveAndShow()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.OpcionesGeneralesToolStripMenuItem.PerformClick()
+                  For Each i In {1, 5, 6}
+                      f.ExchFeaturesListView.SelectedItems.Clear()
+                      f.ExchFeaturesListView.Items(i).Selected = True
+                      Link(f.ExchDisableLabel)
+                  Next
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = String.Join(" ", {1, 2, 3, 5, 6, 7}.Select(Function(i) f.ExchFeaturesListView.Items(i).SubItems(1).Text)))
+        Same(2, UserClass.GetUserPropertyInteger("agarcia", "msExchOmaAdminWirelessEnable"), "msExchOmaAdminWirelessEnable")
+        Same("Disabled Enabled Enabled Disabled Disabled Enabled", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J15 Exchange advanced: simple display name, hidden from address lists, X.400 downgrade.
+    Public Sub ExchangeAdvancedSavesAndShows()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.OpcionesAvanzadasToolStripMenuItem.PerformClick()
+                  Same("First Administrative Group", f.AdministrativeGroupLabel.Text, "administrative group")
+                  f.SimpleDisplayNameTextBox.Text = "Ana G"
+                  f.HideEchCheckBox.Checked = True
+                  f.ALtaPX400CheckBox.Checked = True
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.SimpleDisplayNameTextBox.Text & " " & f.HideEchCheckBox.Checked & " " & f.ALtaPX400CheckBox.Checked)
+        Same("Ana G True True", shown, "shown on reopening")
+        Holds(UserClass.GetUserPropertyBool("agarcia", "msExchHideFromAddressLists"), "hidden from address lists")
+        Quiet()
+    End Sub
+
+    ' J16 Member Of: a group picked with Añadir is joined, a removed one left.
+    Public Sub MemberOfAddsAndRemovesGroups()
+        Dim shown = ""
+        Pick("Soporte")
+        Props("Ana Garcia",
+              Sub(f)
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.GroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Ventas").Selected = True
+                  f.RemoveMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = String.Join(" ", f.GroupsListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)))
+        Same("Domain Users Soporte", String.Join(" ", UserClass.GetUserGroups("agarcia")), "groups")
+        Same("Domain Users Soporte", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J17 Object: canonical name, class, creation and USNs; a saved change raises uSNChanged.
+    Public Sub ObjectPanelShowsTheEntry()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.ObjectToolStripButton.PerformClick()
+                  shown = f.canonicoTextBox.Text & "|" & f.ObjClassLabel.Text & "|" & f.uSNCreatedLabel.Text & "|" & f.uSNChangedLabel.Text
+                  f.WebTextBox.Text = "http://ventas.corp.example"
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) Holds(CLng(f.uSNChangedLabel.Text) > 4017, "uSNChanged raised: " & f.uSNChangedLabel.Text))
+        Same("corp.example/Empresa/Ana Garcia|user|4017|4017", shown, "object panel")
+        Quiet()
+    End Sub
+
+    ' J18 Security: a trustee picked with Añadir gets read rights on the user object.
+    Public Sub SecurityAddsTrustee()
+        Dim shown = ""
+        Pick("lmartin")
+        Props("Ana Garcia",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  f.AddPButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  shown = String.Join(" ", f.UsersGroupsListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+              End Sub)
+        Holds(MailClass.GetAcePermissionUserNT("lmartin", GenericClass.GetDN("agarcia"), "Lectura")(0), "read allowed")
+        Holds(shown.Contains("lmartin"), "shown on reopening: " & shown)
+        Quiet()
+    End Sub
+
+    ' J19 Delivery restrictions: sizes, authenticated senders only and "only from" a sender added
+    ' through UsuarioA, saved with Aceptar and shown on reopening.
+    Public Sub DeliveryRestrictionsSaveAndShow()
+        Dim shown = ""
+        Ui.OnShown(Of RestriccionesEnvio)(Sub(d)
+                                              d.SendKBRadioButton.Checked = True
+                                              d.SendKBTextBox.Text = "2048"
+                                              d.ReceiveKBRadioButton.Checked = True
+                                              d.ReceiveKBTextBox.Text = "4096"
+                                              d.AuthOnlyCheckBox.Checked = True
+                                              d.OnlyFromRadioButton.Checked = True
+                                              d.AddButton.PerformClick()
+                                              d.AcceptButton.PerformClick()
+                                          End Sub)
+        Ui.OnShown(Of UsuarioA)(Sub(d)
+                                    d.UsuTextBox.Text = "lmartin"
+                                    d.AcceptButton.PerformClick()
+                                End Sub)
+        Ui.OnShown(Of RestriccionesEnvio)(Sub(d)
+                                              shown = d.SendKBTextBox.Text & " " & d.ReceiveKBTextBox.Text & " " & d.AuthOnlyCheckBox.Checked & " " & d.OnlyFromRadioButton.Checked & " " & d.UsersListView.Items(0).Text
+                                              d.Close()
+                                          End Sub)
+        Props("Ana Garcia",
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryRestrictionsButton),
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryRestrictionsButton))
+        Same(2048, UserClass.GetUserPropertyInteger("agarcia", "submissionContLength"), "submissionContLength")
+        Same(4096, UserClass.GetUserPropertyInteger("agarcia", "delivContLength"), "delivContLength")
+        Same("CN=Luis Martin,OU=Empresa,DC=corp,DC=example", UserClass.GetUserProperty("agarcia", "authOrig"), "authOrig")
+        Same("2048 4096 True True lmartin", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J20 Delivery options: a delegate picked with Añadir, forwarding to another mailbox and a
+    ' recipient limit, saved with Aceptar and shown on reopening.
+    Public Sub DeliveryOptionsSaveAndShow()
+        Dim shown = ""
+        Ui.OnShown(Of OpcionesEnvio)(Sub(d)
+                                         d.AddButton.PerformClick()
+                                         d.MaxRecipientsRadioButton.Checked = True
+                                         d.MaxRecipientsTextBox.Text = "50"
+                                         d.AcceptButton.PerformClick()
+                                     End Sub)
+        Pick("agarcia")
+        Ui.OnShown(Of OpcionesEnvio)(Sub(d)
+                                         shown = d.UsersListView.Items(0).Text & " " & d.MaxRecipientsTextBox.Text
+                                         d.Close()
+                                     End Sub)
+        Props("Ana Garcia",
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryOptionsButton),
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryOptionsButton))
+        Same("CN=Ana Garcia,OU=Empresa,DC=corp,DC=example", UserClass.GetUserProperty("agarcia", "publicDelegates"), "publicDelegates")
+        Same(50, UserClass.GetUserPropertyInteger("agarcia", "msExchRecipLimit"), "msExchRecipLimit")
+        Same("agarcia 50", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J21 Storage limits: own limits instead of the store's defaults.
+    Public Sub StorageLimitsSaveAndShow()
+        Dim shown = ""
+        Ui.OnShown(Of LimitesAlmacenamiento)(Sub(d)
+                                                 Click(d.DefaultLimitsCheckBox)
+                                                 Click(d.WarningIssueCheckBox)
+                                                 d.WarningIssueTextBox.Text = "90000"
+                                                 Click(d.DeniedSendLimitCheckBox)
+                                                 d.DeniedSendLimitTextBox.Text = "100000"
+                                                 d.AcceptButton.PerformClick()
+                                             End Sub)
+        Ui.OnShown(Of LimitesAlmacenamiento)(Sub(d)
+                                                 shown = d.DefaultLimitsCheckBox.Checked & " " & d.WarningIssueTextBox.Text & " " & d.DeniedSendLimitTextBox.Text & " " & d.DeniedSendReciveLimitCheckBox.Checked
+                                                 d.Close()
+                                             End Sub)
+        Props("Ana Garcia",
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.StorageLimitsButton),
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.StorageLimitsButton))
+        Holds(Not UserClass.GetUserPropertyBool("agarcia", "mDBUseDefaults"), "store defaults not used")
+        Same(90000, UserClass.GetUserPropertyInteger("agarcia", "mDBStorageQuota"), "mDBStorageQuota")
+        Same("False 90000 100000 False", shown, "shown on reopening")
+        Quiet()
+    End Sub
+
+    ' J22 Mailbox rights (a window shown without waiting): a user picked with Añadir is given full
+    ' mailbox access with Aplicar, shown on reopening.
+    Public Sub MailboxRightsAddTrustee()
+        Dim shown = ""
+        Pick("plopez")
+        Props("Ana Garcia",
+              Sub(f)
+                  Dialog(f.OpcionesAvanzadasToolStripMenuItem, f.MailboxRightsButton)
+                  Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  d.AddButton.PerformClick()
+                  Cell(d.UsersView, 4, 230)
+                  d.ApplyButton.PerformClick()
+                  d.Close()
+                  f.MailboxRightsButton.PerformClick()
+                  d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  shown = String.Join(" ", d.UsersListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                  d.Close()
+              End Sub)
+        Holds(MailClass.GetAcePermission("plopez", "agarcia", "Acceso total al buzón")(0), "full mailbox access")
+        Holds(shown.Contains("plopez"), "shown on reopening: " & shown)
+        Quiet()
+    End Sub
+
+    ' Añadir: the next picker searches for the name and accepts it.
+    Private Sub Pick(name As String)
+        Ui.OnShown(Of Añadir)(Sub(p)
+                                  p.SearchTextBox.Text = name
+                                  p.SearchButton.PerformClick()
+                                  p.ObjectsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = name).Selected = True
+                                  p.AcceptButton.PerformClick()
+                              End Sub)
+    End Sub
+
+    ' Shows the Exchange panel that holds the button and clicks it.
+    Private Sub Dialog(panel As ToolStripMenuItem, b As Button)
+        panel.PerformClick()
+        b.PerformClick()
+    End Sub
+
+    ' A user's click on a check box or radio button.
+    Private Sub Click(c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ' A click at x on the given row of a permissions grid.
+    Private Sub Cell(lv As ListView, row As Integer, x As Integer)
+        lv.FocusedItem = lv.Items(row)
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lv, {New MouseEventArgs(MouseButtons.Left, 1, x, 5, 0)})
+    End Sub
+
+    ' A click on a link label.
+    Private Sub Link(l As LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(l, {New LinkLabelLinkClickedEventArgs(l.Links(0))})
+    End Sub
+
+    ' No message box was shown (errors of the program show one).
+    Private Sub Quiet()
+        Same("", String.Join(" | ", Ui.Messages), "message boxes")
+    End Sub
+
+End Class

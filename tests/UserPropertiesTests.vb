@@ -334,6 +334,143 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' After the Security panel is opened twice, an edit still enables Aplicar; Cancelar drops it.
+    Public Sub EditsEnableApplyAfterSecurityTwiceAndCancelDrops()
+        Dim applyEnabled = False
+        Props("Ana Garcia",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  f.SecurityToolStripButton.PerformClick()
+                  f.GeneralStripButton.PerformClick()
+                  f.OfficeTextBox.Text = "Bilbao"
+                  applyEnabled = f.ApplyButton.Enabled
+                  f.CancelButton.PerformClick()
+              End Sub)
+        Holds(applyEnabled, "Aplicar enabled")
+        Same("Madrid", UserClass.GetUserProperty("agarcia", "physicalDeliveryOfficeName"), "office kept")
+        Quiet()
+    End Sub
+
+    ' Refused input: "must change password" with "never expires", an expiry date that is not in the
+    ' future, a profile path in the wrong form. Nothing of it is written.
+    Public Sub AccountAndProfileRefuseWrongInput()
+        Dim mustChange = True
+        Props("Ana Garcia",
+              Sub(f)
+                  f.AccountToolStripButton.PerformClick()
+                  f.OptionsCheckedListBox.SetItemChecked(2, True)
+                  f.OptionsCheckedListBox.SelectedIndex = 2
+                  f.OptionsCheckedListBox.SetItemChecked(0, True)
+                  f.OptionsCheckedListBox.SelectedIndex = 0
+                  mustChange = f.OptionsCheckedListBox.GetItemChecked(0)
+                  f.AcExEofRadioButton.PerformClick()
+                  f.ExDateTimePicker.Value = Date.Today
+                  f.DirpefilTextBox.Text = "\\FS01\Perfiles\ana"
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Holds(Not mustChange, "must change unchecked")
+        Same("Has establecido que el password nunca expira." & vbCrLf & "El usuario no deberá cambiar el password al acceder la siguiente vez.|La fecha en la que la cuenta puede expirar debe ser por lo menos mañana|La dirección del perfil no se ha asignado porque no tiene el formato adecuado", String.Join("|", Ui.Messages), "messages")
+        Holds(UserClass.GetUserPropertyInt("agarcia", "pwdLastSet") <> 0, "no forced change")
+        Holds(UserClass.GetExpirationTime("agarcia") < Date.Today, "account does not expire")
+        Same("\\FS01\Perfiles\agarcia", UserClass.GetUserProperty("agarcia", "profilePath"), "profile path kept")
+    End Sub
+
+    ' Refused list edits: an address used by another object, a malformed address, removing the
+    ' primary address or the primary group, a group the user is in already.
+    Public Sub ListsRefuseWrongEdits()
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "todos@corp.example"
+                                 d.AcceptButton.PerformClick()
+                                 d.mailTextBox.Text = "ana.corp"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Pick("Ventas")
+        Props("Ana Garcia",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  f.NewmailButton.PerformClick()
+                  f.emailListView.Items(0).Selected = True
+                  f.RemovemailButton.PerformClick()
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.GroupsListView.Items(0).Selected = True
+                  f.RemoveMemberOfButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("El email ya está siendo utilizado|El formato del mail no es el adecuado|No se puede eliminar la dirección de correo primaria|No se puede eliminar el grupo primario|El usuario ya pertenece a ese grupo", String.Join("|", Ui.Messages), "messages")
+        Same("SMTP:agarcia@corp.example smtp:ana.garcia@corp.example", String.Join(" ", CType(UserClass.GetUserPropertyObject("agarcia", "proxyAddresses"), Object())), "addresses kept")
+        Same("Domain Users Ventas", String.Join(" ", UserClass.GetUserGroups("agarcia")), "groups kept")
+    End Sub
+
+    ' Mobile features: disabling User Initiated Synchronization disables Up-To-Date Notifications,
+    ' which cannot be enabled again without it.
+    Public Sub UpToDateNotificationsNeedSynchronization()
+        Props("Ana Garcia",
+              Sub(f)
+                  f.OpcionesGeneralesToolStripMenuItem.PerformClick()
+                  f.ExchFeaturesListView.Items(2).Selected = True
+                  Link(f.ExchDisableLabel)
+                  f.ExchFeaturesListView.SelectedItems.Clear()
+                  f.ExchFeaturesListView.Items(3).Selected = True
+                  Link(f.EchEnableLabel)
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("Para habilitar Up-To-Date Notifications, User Initiated Synchronization debe estar habilitado", String.Join("|", Ui.Messages), "messages")
+        Same(5, UserClass.GetUserPropertyInteger("agarcia", "msExchOmaAdminWirelessEnable"), "msExchOmaAdminWirelessEnable")
+    End Sub
+
+    ' Security: an inherited Deny is shown greyed and cannot be changed.
+    Public Sub InheritedDenyIsGreyed()
+        Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
+        Dim i = text.IndexOf("nTSecurityDescriptor:", text.IndexOf("dn: CN=Ana Garcia,"))
+        i = text.IndexOf(vbLf, i)
+        File.WriteAllText(Stubs.DirectoryStore.FilePath, text.Insert(i, "(1;0x12;0x20014;;;S-1-5-32-548)"))
+        Stubs.DirectoryStore.Reload()
+        Dim shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  Dim trustee = f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "Account Operators")
+                  trustee.Selected = True
+                  Click(f.UsersGroupsListView)
+                  Cell(f.PermisListView, 1, 360)
+                  shown = f.PermisListView.Items(1).SubItems(2).ForeColor.Name & " " & AscW(f.PermisListView.Items(1).SubItems(2).Text) & " " & f.ApplyButton.Enabled
+              End Sub)
+        Same("DarkGray 254 False", shown, "inherited deny")
+        Quiet()
+    End Sub
+
+    ' Delivery restrictions: a missing size keeps the dialog open with nothing written; going from
+    ' "only from" to "everyone except" moves the senders to the other list.
+    Public Sub DeliveryRestrictionsRefuseMissingSizeAndSwapLists()
+        Dim stayedOpen = False
+        Ui.OnShown(Of RestriccionesEnvio)(Sub(d)
+                                              d.SendKBRadioButton.Checked = True
+                                              d.AuthOnlyCheckBox.Checked = True
+                                              d.AcceptButton.PerformClick()
+                                              stayedOpen = d.Visible
+                                              d.SendDefaultRadioButton.Checked = True
+                                              d.OnlyFromRadioButton.Checked = True
+                                              d.AddButton.PerformClick()
+                                              d.AcceptButton.PerformClick()
+                                          End Sub)
+        Ui.OnShown(Of UsuarioA)(Sub(d)
+                                    d.UsuTextBox.Text = "lmartin"
+                                    d.AcceptButton.PerformClick()
+                                End Sub)
+        Ui.OnShown(Of RestriccionesEnvio)(Sub(d)
+                                              d.ExceptFromRadioButton.Checked = True
+                                              d.AcceptButton.PerformClick()
+                                          End Sub)
+        Props("Ana Garcia",
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryRestrictionsButton),
+              Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryRestrictionsButton))
+        Holds(stayedOpen, "dialog stayed open")
+        Same("Falta el tamaño máximo en KB de los mensajes", String.Join("|", Ui.Messages), "messages")
+        Same("", UserClass.GetUserProperty("agarcia", "authOrig"), "authOrig")
+        Same("CN=Luis Martin,OU=Empresa,DC=corp,DC=example", UserClass.GetUserProperty("agarcia", "unauthOrig"), "unauthOrig")
+    End Sub
+
     ' Añadir: the next picker searches for the name and accepts it.
     Private Sub Pick(name As String)
         Ui.OnShown(Of Añadir)(Sub(p)

@@ -430,9 +430,7 @@ Public Class UserPropertiesTests
         Props("Ana Garcia",
               Sub(f)
                   f.SecurityToolStripButton.PerformClick()
-                  Dim trustee = f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "Account Operators")
-                  trustee.Selected = True
-                  Click(f.UsersGroupsListView)
+                  Same("Account Operators", f.UGNameLabel.Text, "first trustee shown")
                   Cell(f.PermisListView, 1, 360)
                   shown = f.PermisListView.Items(1).SubItems(2).ForeColor.Name & " " & AscW(f.PermisListView.Items(1).SubItems(2).Text) & " " & f.ApplyButton.Enabled
               End Sub)

@@ -29,7 +29,10 @@ Module Program
             Next
         Next
         Console.WriteLine(passed & " passed, " & failed & " failed")
-        Return If(failed = 0, 0, 1)
+        ' Ends here: the windows left for the finalizer fail to dispose once their owners are gone.
+        Console.Out.Flush()
+        Environment.Exit(If(failed = 0, 0, 1))
+        Return 0
     End Function
 
 End Module

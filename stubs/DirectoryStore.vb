@@ -518,6 +518,11 @@ Namespace Stubs
                 Dim vals As New List(Of Object)
                 For Each v As Object In c.Value
                     Dim s As Object = ToStored(name, v)
+                    ' pwdLastSet takes 0 (change at next logon) or -1, which AD turns into the current time.
+                    If name.Equals("pwdLastSet", StringComparison.OrdinalIgnoreCase) AndAlso CStr(s) <> "0" Then
+                        If CStr(s) <> "-1" Then Throw ComError(Unwilling)
+                        s = Date.UtcNow.ToFileTimeUtc().ToString()
+                    End If
                     If Syntax(name) = "d"c Then
                         Dim target As DirObject = Find(CStr(s))
                         If target Is Nothing Then Throw ComError(NoSuchObject)

@@ -350,11 +350,10 @@ Partial Public Class UserClass
             Dim tz As TimeZone = TimeZone.CurrentTimeZone
             ' Example at UTC+2: a Dat of 10/06 01:00 local becomes 09/06 23:00 UTC, is cut to
             ' 09/06 00:00 and then moved to 10/06 00:00. The stored date follows the UTC day, not
-            ' the local one. The day/month/year string below is parsed with the current culture,
-            ' so its parts are read in the order that culture expects.
+            ' the local one.
             dat2 = tz.ToUniversalTime(dat2)
             'Once we have dat2 in universal time
-            myDou = CDate(dat2.Day & "/" & dat2.Month & "/" & dat2.Year & " 00:00:00")
+            myDou = dat2.Date
             'We are adding 1 day as an adiustment
             myDou = myDou.AddDays(1)
             'asignning that value to the object

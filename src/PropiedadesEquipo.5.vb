@@ -38,8 +38,8 @@ Partial Public Class PropiedadesEquipo
                 If NameTextBox.Text <> "" Then
                     'comprovació de que el nuevo nombre no exista y que cumpla con la polítca LDAP
                     If Not (UserClass.UserNameExists(NameTextBox.Text) Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text)) Then
-                        ' The name is rejected when checkRejexCName returns True.
-                        If Not checkRejexCName(NameTextBox.Text) Then
+                        ' The name is rejected when checkRejexCName returns False.
+                        If checkRejexCName(NameTextBox.Text) Then
                             clog = clog & Chr(13) & Chr(10) & "nombre:" & NameTextBox.Text
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")

@@ -29,9 +29,9 @@ Partial Public Class PropiedadesEquipo
                     ' Or does not short-circuit, so all three lookups always run. The name is
                     ' refused if it is already used by a user, a computer or a group.
                     If Not (UserClass.UserNameExists(NameTextBox.Text) Or GenericClass.ComputerExists(NameTextBox.Text) Or groupClass.GroupExists(NameTextBox.Text)) Then
-                        ' checkRejexCName returns True when the name does not have the accepted
+                        ' checkRejexCName returns False when the name does not have the accepted
                         ' format, which sends it to the Else branch.
-                        If Not checkRejexCName(NameTextBox.Text) Then
+                        If checkRejexCName(NameTextBox.Text) Then
                             registro = registro + vbNewLine + "nombre:" + NameTextBox.Text
                             Try
                                 GenericClass.Rename(Equipo, NameTextBox.Text, "computer")

@@ -22,7 +22,7 @@ Partial Public Class PropiedadesEquipo
                 Next
             Next
             seleccionado = 0
-            UGNameLabel.Text = UsersGroupsListView.Items(0).Text
+            UGNameLabel.Text = TodosPermisos(0).usuario
             ' 0 to 19 covers the 20 rows built on the first security visit. Chr(254) marks a set
             ' permission and Chr(168) an unset one, drawn in the Wingdings font of those cells.
             For i = 0 To 19

@@ -190,4 +190,22 @@ Public Class ComputerPropertiesTests
         Holds(Not MailClass.GetDaclNamesNT("PC01$").Contains("Account Operators"), "Account Operators removed")
     End Sub
 
+    ' Unticking a right of a trustee also unticks its full control (row 0), which Aceptar then removes.
+    Public Sub SecurityUntickingARightDropsFullControl()
+        Props(Sub(f)
+                  f.SecurityStripButton.PerformClick()
+                  f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Domain Admins").Selected = True
+                  Raise(f.UsersGroupsListView, "OnClick", EventArgs.Empty)
+                  f.PermisListView.FocusedItem = f.PermisListView.Items(3)
+                  For i = 1 To 2
+                      Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 300, 5, 0))
+                  Next
+                  f.AcceptButton.PerformClick()
+              End Sub)
+        Dim full = MailClass.GetAcePermissionComputerNT("Domain Admins", PC01, "Control total")
+        Dim create = MailClass.GetAcePermissionComputerNT("Domain Admins", PC01, "Crear todos los objetos hijo")
+        Dim read = MailClass.GetAcePermissionComputerNT("Domain Admins", PC01, "Lectura")
+        Same("False False True", full(0) & " " & create(0) & " " & read(0), "full control, create, read")
+    End Sub
+
 End Class

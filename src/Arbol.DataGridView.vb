@@ -11,7 +11,8 @@ Public Class DataGridViewRolloverCell
         Dim Objetos As String = Arbol.DataGridView1.Item("objectCategory", rowIndex).Value
         If Objetos = "COMPUTER" Then
             Dim name As String = GenericClass.GetlogonN(Arbol.DataGridView1.Item("distinguishedName", rowIndex).Value)
-            If GenericClass.isDisabled(name) Then
+            ' "No hay Datos": the row's object was moved or deleted since the grid was filled.
+            If name <> "No hay Datos" AndAlso GenericClass.isDisabled(name) Then
                 indx = 16
             Else
                 indx = 15
@@ -20,7 +21,9 @@ Public Class DataGridViewRolloverCell
             Dim name As String = GenericClass.GetlogonN(Arbol.DataGridView1.Item("distinguishedName", rowIndex).Value)
             ' Disabled is checked before locked, so a user who is both disabled and locked shows
             ' the disabled image.
-            If GenericClass.isDisabled(name) = True Then
+            If name = "No hay Datos" Then
+                indx = 12
+            ElseIf GenericClass.isDisabled(name) = True Then
                 indx = 13
             ElseIf UserClass.isUserlocked(name) Then
                 indx = 14

@@ -1,0 +1,305 @@
+Public Class RowActionsTests
+
+    Private Const Empresa As String = "OU=Empresa,DC=corp,DC=example"
+    Private Const Madrid As String = "OU=Madrid,OU=Empresa,DC=corp,DC=example"
+
+    ' Runs the steps on Arbol with OU=Empresa selected, then closes Arbol.
+    Private Sub InEmpresa(steps As Action(Of Arbol))
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 steps(a)
+                                 a.Close()
+                             End Sub)
+        Ui.Open(0)
+    End Sub
+
+    ' Keeps what a window showed and closes it.
+    Private Sub Closed(f As Form, shown As List(Of String), text As String)
+        shown.Add(text)
+        f.Close()
+    End Sub
+
+    ' Lets the windows shown by a step run their own steps (up to ten seconds), and lets Ui see a
+    ' closed dialog hidden before the same dialog is shown again.
+    Private Sub WaitUntil(condition As Func(Of Boolean), Optional seconds As Double = 10)
+        Dim t = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < t
+            Application.DoEvents() : Threading.Thread.Sleep(10)
+        End While
+    End Sub
+
+    Private Sub Settle()
+        WaitUntil(Function() False, 0.2)
+    End Sub
+
+    ' J7 Properties: the row's own properties window opens for a user, a group and a computer.
+    Public Sub PropertiesOpensTheRowsWindow()
+        Dim shown As New List(Of String)
+        Ui.OnShown(Of UserProperties)(Sub(f) Closed(f, shown, f.FirstNameTextBox.Text))
+        Ui.OnShown(Of PropiedadesGrupo)(Sub(f) Closed(f, shown, f.NameTextBox.Text))
+        Ui.OnShown(Of PropiedadesEquipo)(Sub(f) Closed(f, shown, f.NameTextBox.Text))
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Luis Martin", "Propiedades")
+                      Ui.RowMenu(a, "Ventas", "Propiedades")
+                      Ui.RowMenu(a, "FS01", "Propiedades")
+                      WaitUntil(Function() shown.Count = 3)
+                  End Sub)
+        Same("Luis|Ventas|FS01", String.Join("|", shown), "windows shown")
+    End Sub
+
+    ' J7 Move: Mover moves the user into the container picked in its tree.
+    Public Sub MoveRowActionMovesTheObject()
+        Ui.OnShown(Of Mover)(Sub(f)
+                                 f.TreeView1.SelectedNode = f.TreeView1.Nodes(0).Nodes(Empresa)
+                                 f.TreeView1.SelectedNode = f.TreeView1.SelectedNode.Nodes(Madrid)
+                                 f.AcceptButton.PerformClick()
+                             End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Mover"))
+        Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
+    End Sub
+
+    ' J7 Delete: a user, once disabled, is deleted with its mailbox.
+    Public Sub DeleteRowActionDeletesTheUserAndMailbox()
+        Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Ana Garcia", "Deshabilitar")
+                      Ui.RowMenu(a, "Ana Garcia", "Eliminar")
+                  End Sub)
+        Same("", GenericClass.GetDN("agarcia"), "user left")
+    End Sub
+
+    ' J7 Enable/Disable: the account is disabled and enabled again; the other flags stay (issue 10.3).
+    Public Sub DisableAndEnableKeepTheOtherFlags()
+        Dim flags As New List(Of String)
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Madrid)
+                                 Ui.RowMenu(a, "Carlos Diaz", "Deshabilitar")
+                                 flags.Add(UserClass.GetUserProperty("cdiaz", "userAccountControl"))
+                                 Ui.RowMenu(a, "Carlos Diaz", "Habilitar")
+                                 flags.Add(UserClass.GetUserProperty("cdiaz", "userAccountControl"))
+                                 a.Close()
+                             End Sub)
+        Ui.Open(0)
+        Same("66050 66048", String.Join(" ", flags), "userAccountControl after disable, enable")
+    End Sub
+
+    Private Function PasswordSetAgo(logon As String) As TimeSpan
+        Return Date.UtcNow - Date.FromFileTimeUtc(UserClass.GetUserPropertyInt(logon, "pwdLastSet"))
+    End Function
+
+    ' J7 Reset password: the directory sets the new password (pwdLastSet is now).
+    Public Sub ResetPasswordSetsThePassword()
+        Ui.OnShown(Of ResetPassword)(Sub(f)
+                                          f.PasswordTextBox.Text = "Nueva.Clave1"
+                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave1"
+                                          f.AcceptButton.PerformClick()
+                                      End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Reseteo Contraseña"))
+        Holds(PasswordSetAgo("lmartin").TotalMinutes < 1, "password set now: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J7 Rename user: NuevoNombreUsuario changes the logon name, names and full name (the CN).
+    Public Sub RenameUserRenamesLogonAndFullName()
+        Ui.OnShown(Of NuevoNombreUsuario)(Sub(f)
+                                               f.UserLogNameTextBox.Text = "lmartin2"
+                                               f.SurNameTextBox.Text = "Martin Gil"
+                                               f.FullNameTextBox.Text = "Luis Martin Gil"
+                                               f.AcceptButton.PerformClick()
+                                           End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Cambiar nombre"))
+        Same("CN=Luis Martin Gil," & Empresa, GenericClass.GetDN("lmartin2"), "new DN")
+        Same("lmartin2@corp.example Martin Gil", UserClass.GetUserProperty("lmartin2", "userPrincipalName") & " " & UserClass.GetUserProperty("lmartin2", "sn"), "UPN and surname")
+    End Sub
+
+    ' J7 Rename group/computer: NuevoNombre renames a group (a space is allowed) and a computer (issue 10.1).
+    Public Sub RenameGroupAndComputer()
+        Ui.OnShown(Of NuevoNombre)(Sub(f)
+                                        f.NombreTextBox.Text = "Ventas Sur"
+                                        f.AcceptButton.PerformClick()
+                                    End Sub)
+        Ui.OnShown(Of NuevoNombre)(Sub(f)
+                                        f.NombreTextBox.Text = "FS02"
+                                        f.AcceptButton.PerformClick()
+                                    End Sub)
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Ventas", "Cambiar nombre")
+                      Settle()
+                      Ui.RowMenu(a, "FS01", "Cambiar nombre")
+                  End Sub)
+        Same("CN=Ventas Sur," & Empresa, GenericClass.GetDN("Ventas"), "group DN")
+        Same("CN=FS02," & Empresa, GenericClass.GetDN("FS01$"), "computer DN")
+    End Sub
+
+    ' J7 Copy: a user, a group and a computer are copied into the current container.
+    Public Sub CopyMakesACopyOfEachKind()
+        Dim before = 0, after = 0
+        InEmpresa(Sub(a)
+                      before = a.DataGridView1.Rows.Count
+                      Ui.RowMenu(a, "Luis Martin", "Copiar")
+                      Ui.RowMenu(a, "Ventas", "Copiar")
+                      Ui.RowMenu(a, "FS01", "Copiar")
+                      after = a.DataGridView1.Rows.Count
+                  End Sub)
+        Same(before + 3, after, "rows after copying")
+        Same("Comercial|Departamento de ventas|Servidor de ficheros y correo", UserClass.GetUserProperty("Copia de lmartin", "description") & "|" & groupClass.GetGroupProperty("Copia de Ventas", "description") & "|" & GenericClass.GetComputerProperty("Copia de FS01$", "description"), "copies' descriptions")
+    End Sub
+
+    Private Const Store As String = "CN=Mailbox Store (FS01),CN=First Storage Group,CN=InformationStore,CN=FS01,CN=Servers,CN=First Administrative Group,CN=Administrative Groups,CN=Corp,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=corp,DC=example"
+
+    ' Opens the row's Exchange tasks, picks the task and runs the given panel steps.
+    Private Sub ExchangeTask(cn As String, task As String, steps As Action(Of TareasExch))
+        Ui.OnShown(Of TareasExch)(Sub(f)
+                                       f.TareasListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = task).Selected = True
+                                       f.NextButton.PerformClick()
+                                       steps(f)
+                                   End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, cn, "Tareas Exchange"))
+    End Sub
+
+    Private Function Items(c As ComboBox) As String
+        Return String.Join(",", c.Items.Cast(Of Object)())
+    End Function
+
+    ' J8: a user without a mailbox gets one in the store picked from the seed's server (issue 14.1).
+    Public Sub ExchangeTaskCreatesAMailbox()
+        Dim listed As String = ""
+        ExchangeTask("Luis Martin", "Crear Buzón", Sub(f)
+                                                         listed = Items(f.ServerComboBox)
+                                                         f.ServerComboBox.SelectedItem = "FS01"
+                                                         listed &= " " & Items(f.MailboxStoreComboBox)
+                                                         f.MailboxStoreComboBox.SelectedItem = "First Storage Group/Mailbox Store (FS01)"
+                                                         f.AliasTextBox.Text = "luis.martin"
+                                                         f.NextButton.PerformClick()
+                                                         f.NextButton.PerformClick()
+                                                     End Sub)
+        Same("FS01 First Storage Group/Mailbox Store (FS01),First Storage Group/Archive Store (FS01)", listed, "servers and stores listed")
+        Same(Store, UserClass.GetUserProperty("lmartin", "homeMDB"), "homeMDB")
+        Same("luis.martin", UserClass.GetUserProperty("lmartin", "mailNickname"), "alias")
+    End Sub
+
+    ' J8: a mailbox is moved to the server's other store (issue 14.1-2).
+    Public Sub ExchangeTaskMovesTheMailbox()
+        Dim listed As String = ""
+        ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
+                                                        listed = f.ActualMailboxTextBox.Text & " " & Items(f.ServerMComboBox)
+                                                        f.ServerMComboBox.SelectedItem = "FS01"
+                                                        listed &= " " & Items(f.MailboxMComboBox)
+                                                        f.MailboxMComboBox.SelectedIndex = 0
+                                                        f.NextButton.PerformClick()
+                                                        f.NextButton.PerformClick()
+                                                        f.NextButton.PerformClick()
+                                                    End Sub)
+        Same("FS01/First Storage Group/Mailbox Store (FS01) FS01 First Storage Group/Archive Store (FS01)", listed, "current store, servers and stores listed")
+        Same(Store.Replace("Mailbox Store", "Archive Store"), UserClass.GetUserProperty("agarcia", "homeMDB"), "homeMDB")
+    End Sub
+
+    ' J8: the user's mailbox is deleted.
+    Public Sub ExchangeTaskDeletesTheMailbox()
+        ExchangeTask("Ana Garcia", "Eliminar Buzón", Sub(f)
+                                                           f.NextButton.PerformClick()
+                                                           f.NextButton.PerformClick()
+                                                       End Sub)
+        Same("", UserClass.GetUserProperty("agarcia", "homeMDB") & UserClass.GetUserProperty("agarcia", "legacyExchangeDN"), "mailbox attributes")
+    End Sub
+
+    ' J8: a group gets mail in the administrative group picked from the seed (issue 14.1).
+    Public Sub ExchangeTaskMailEnablesAGroup()
+        Dim listed As String = ""
+        ExchangeTask("Soporte", "Establecer correo", Sub(f)
+                                                           listed = Items(f.AdminGroupComboBox)
+                                                           f.AdminGroupComboBox.SelectedIndex = 0
+                                                           f.AliasSinBuzonTextBox.Text = "soporte"
+                                                           f.NextButton.PerformClick()
+                                                           f.NextButton.PerformClick()
+                                                       End Sub)
+        Same("First Administrative Group", listed, "administrative groups listed")
+        Same("/o=Corp/ou=First Administrative Group/cn=Recipients/cn=soporte", groupClass.GetGroupProperty("Soporte", "legacyExchangeDN"), "legacyExchangeDN")
+        Same("soporte", groupClass.GetGroupProperty("Soporte", "mailNickname"), "alias")
+    End Sub
+
+    ' J8: a mail-enabled group loses its mail.
+    Public Sub ExchangeTaskMailDisablesAGroup()
+        ExchangeTask("Todos", "Eliminar correo", Sub(f)
+                                                       f.NextButton.PerformClick()
+                                                       f.NextButton.PerformClick()
+                                                   End Sub)
+        Same("", groupClass.GetGroupProperty("Todos", "legacyExchangeDN") & groupClass.GetGroupProperty("Todos", "mailNickname"), "mail attributes")
+    End Sub
+
+    ' Rules: ResetPassword refuses a mismatched confirmation (nothing set), then sets the password
+    ' with "must change at next logon" (pwdLastSet 0).
+    Public Sub ResetPasswordRefusesMismatchAndCanForceAChange()
+        Dim afterMismatch As TimeSpan
+        Ui.OnShown(Of ResetPassword)(Sub(f)
+                                          f.PasswordTextBox.Text = "Nueva.Clave1"
+                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave2"
+                                          f.AcceptButton.PerformClick()
+                                          afterMismatch = PasswordSetAgo("lmartin")
+                                          f.PasswordTextBox.Text = "Nueva.Clave1"
+                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave1"
+                                          f.PassChangeCheckBox.Checked = True
+                                          f.AcceptButton.PerformClick()
+                                      End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Reseteo Contraseña"))
+        Holds(Ui.Messages(0).Contains("no coinciden") AndAlso afterMismatch.TotalDays > 1, "mismatch refused")
+        Same(0L, UserClass.GetUserPropertyInt("lmartin", "pwdLastSet"), "pwdLastSet")
+    End Sub
+
+    ' Rules: an enabled user cannot be deleted; a group needs no such step.
+    Public Sub DeleteNeedsADisabledAccountButNotForAGroup()
+        Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Luis Martin", "Eliminar")
+                      Ui.RowMenu(a, "Soporte", "Eliminar")
+                  End Sub)
+        Same("Para poder eliminar Luis Martin debe estar deshabilitado", String.Join(" | ", Ui.Messages), "messages")
+        Holds(GenericClass.GetDN("lmartin") <> "" AndAlso GenericClass.GetDN("Soporte") = "", "user kept, group deleted")
+    End Sub
+
+    ' Rules (issue 10.1-2): a computer name with a space is refused; closing NuevoNombre without
+    ' Aceptar renames nothing, not even to the name typed for the previous object.
+    Public Sub RenameRefusesABadComputerNameAndCloseRenamesNothing()
+        Ui.OnShown(Of NuevoNombre)(Sub(f)
+                                        f.NombreTextBox.Text = "Soporte TI"
+                                        f.AcceptButton.PerformClick()
+                                    End Sub)
+        Ui.OnShown(Of NuevoNombre)(Sub(f)
+                                        f.NombreTextBox.Text = "FS 02"
+                                        f.AcceptButton.PerformClick()
+                                        f.Close()
+                                    End Sub)
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Soporte", "Cambiar nombre")
+                      Settle()
+                      Ui.RowMenu(a, "FS01", "Cambiar nombre")
+                  End Sub)
+        Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).Contains("nombre de equipo"), "computer name refused: " & String.Join(" | ", Ui.Messages))
+        Same("CN=FS01," & Empresa, GenericClass.GetDN("FS01$"), "computer DN")
+    End Sub
+
+    ' Issue 10.4: a double-click on a container row opens it once; on a user row it opens one
+    ' properties window.
+    Public Sub DoubleClickOpensAContainerOrPropertiesOnce()
+        Dim opened = 0
+        Dim node As String = ""
+        InEmpresa(Sub(a)
+                      Dim dblClick = Sub(rdn As String)
+                                         Dim row = a.DataGridView1.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("distinguishedName").Value).StartsWith(rdn & ","))
+                                         Dim e As New DataGridViewCellEventArgs(0, row.Index)
+                                         GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {e})
+                                     End Sub
+                      Try
+                          dblClick("CN=Luis Martin")
+                          dblClick("OU=Madrid")
+                          node = a.TreeView1.SelectedNode.Name
+                      Finally
+                          Dim windows = Application.OpenForms.OfType(Of UserProperties)().ToList()
+                          opened = windows.Count
+                          windows.ForEach(Sub(w) w.Close())
+                      End Try
+                  End Sub)
+        Same(1, opened, "properties windows")
+        Same(Madrid, node, "container opened")
+    End Sub
+
+End Class

@@ -66,6 +66,7 @@ Public Class RowActionsTests
                       Ui.RowMenu(a, "Ana Garcia", "Eliminar")
                   End Sub)
         Same("", GenericClass.GetDN("agarcia"), "user left")
+        Same("", String.Join(" | ", Ui.Messages), "errors shown")
     End Sub
 
     ' J7 Enable/Disable: the account is disabled and enabled again; the other flags stay (issue 10.3).
@@ -111,16 +112,17 @@ Public Class RowActionsTests
         Same("lmartin2@corp.example Martin Gil", UserClass.GetUserProperty("lmartin2", "userPrincipalName") & " " & UserClass.GetUserProperty("lmartin2", "sn"), "UPN and surname")
     End Sub
 
+    ' NuevoNombre: the name typed, Aceptar, and the window closed if Aceptar left it open.
+    Private Sub TypeName(f As NuevoNombre, name As String)
+        f.NombreTextBox.Text = name
+        f.AcceptButton.PerformClick()
+        If f.Visible Then f.Close()
+    End Sub
+
     ' J7 Rename group/computer: NuevoNombre renames a group (a space is allowed) and a computer (issue 10.1).
     Public Sub RenameGroupAndComputer()
-        Ui.OnShown(Of NuevoNombre)(Sub(f)
-                                        f.NombreTextBox.Text = "Ventas Sur"
-                                        f.AcceptButton.PerformClick()
-                                    End Sub)
-        Ui.OnShown(Of NuevoNombre)(Sub(f)
-                                        f.NombreTextBox.Text = "FS02"
-                                        f.AcceptButton.PerformClick()
-                                    End Sub)
+        Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "Ventas Sur"))
+        Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "FS02"))
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Ventas", "Cambiar nombre")
                       Settle()
@@ -146,12 +148,14 @@ Public Class RowActionsTests
 
     Private Const Store As String = "CN=Mailbox Store (FS01),CN=First Storage Group,CN=InformationStore,CN=FS01,CN=Servers,CN=First Administrative Group,CN=Administrative Groups,CN=Corp,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=corp,DC=example"
 
-    ' Opens the row's Exchange tasks, picks the task and runs the given panel steps.
+    ' Opens the row's Exchange tasks, picks the task and runs the given panel steps; a wizard left
+    ' open by a failed step is closed.
     Private Sub ExchangeTask(cn As String, task As String, steps As Action(Of TareasExch))
         Ui.OnShown(Of TareasExch)(Sub(f)
                                        f.TareasListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = task).Selected = True
                                        f.NextButton.PerformClick()
                                        steps(f)
+                                       If f.Visible Then f.Close()
                                    End Sub)
         InEmpresa(Sub(a) Ui.RowMenu(a, cn, "Tareas Exchange"))
     End Sub
@@ -177,7 +181,7 @@ Public Class RowActionsTests
         Same("luis.martin", UserClass.GetUserProperty("lmartin", "mailNickname"), "alias")
     End Sub
 
-    ' J8: a mailbox is moved to the server's other store (issue 14.1-2).
+    ' J8: a mailbox is moved to the server's other store (issue 14.1).
     Public Sub ExchangeTaskMovesTheMailbox()
         Dim listed As String = ""
         ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
@@ -248,8 +252,10 @@ Public Class RowActionsTests
     ' Rules: an enabled user cannot be deleted; a group needs no such step.
     Public Sub DeleteNeedsADisabledAccountButNotForAGroup()
         Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
+        Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Luis Martin", "Eliminar")
+                      Settle()
                       Ui.RowMenu(a, "Soporte", "Eliminar")
                   End Sub)
         Same("Para poder eliminar Luis Martin debe estar deshabilitado", String.Join(" | ", Ui.Messages), "messages")
@@ -259,15 +265,8 @@ Public Class RowActionsTests
     ' Rules (issue 10.1-2): a computer name with a space is refused; closing NuevoNombre without
     ' Aceptar renames nothing, not even to the name typed for the previous object.
     Public Sub RenameRefusesABadComputerNameAndCloseRenamesNothing()
-        Ui.OnShown(Of NuevoNombre)(Sub(f)
-                                        f.NombreTextBox.Text = "Soporte TI"
-                                        f.AcceptButton.PerformClick()
-                                    End Sub)
-        Ui.OnShown(Of NuevoNombre)(Sub(f)
-                                        f.NombreTextBox.Text = "FS 02"
-                                        f.AcceptButton.PerformClick()
-                                        f.Close()
-                                    End Sub)
+        Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "Soporte TI"))
+        Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "FS 02"))
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Soporte", "Cambiar nombre")
                       Settle()
@@ -275,6 +274,13 @@ Public Class RowActionsTests
                   End Sub)
         Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).Contains("nombre de equipo"), "computer name refused: " & String.Join(" | ", Ui.Messages))
         Same("CN=FS01," & Empresa, GenericClass.GetDN("FS01$"), "computer DN")
+    End Sub
+
+    ' Rules: Exchange tasks are refused for a disabled user.
+    Public Sub ExchangeTasksRefusedForADisabledUser()
+        Ui.OnShown(Of TareasExch)(Sub(f) f.Close())
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Pedro Lopez", "Tareas Exchange"))
+        Same("No se pueden realizar tareas relacionadas con Exchange cuando el usuario está deshabilitado", String.Join(" | ", Ui.Messages), "messages")
     End Sub
 
     ' Issue 10.4: a double-click on a container row opens it once; on a user row it opens one

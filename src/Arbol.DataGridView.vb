@@ -58,6 +58,8 @@ Public Class DataGridViewRolloverCellColumn
 
     Public Sub New()
         Me.CellTemplate = New DataGridViewRolloverCell()
+        ' Arbol's header click sorts by the column to the right of the one named "Name".
+        Me.Name = "Name"
     End Sub
 
 End Class

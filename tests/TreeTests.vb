@@ -1,6 +1,64 @@
+Imports System.Reflection
+
 Public Class TreeTests
 
     Private Const Empresa As String = "OU=Empresa,DC=corp,DC=example"
+    Private Const Madrid As String = "OU=Madrid,OU=Empresa,DC=corp,DC=example"
+
+    ' J2: the tree lists the containers, the grid a container's objects with the icon of each
+    ' user's state, F5, the menu and the button reload it, and the name header sorts it.
+    Public Sub BrowseShowsContainersObjectsIconsRefreshesAndSorts()
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Dim root = a.TreeView1.Nodes(0)
+                                 Same("corp.example", root.Text, "root node")
+                                 Holds(root.Nodes.ContainsKey(Empresa) And root.Nodes.ContainsKey("CN=Users,DC=corp,DC=example"), "containers under the root")
+                                 Ui.Container(a, Empresa)
+                                 Holds(a.TreeView1.SelectedNode.Nodes.ContainsKey(Madrid), "OU under Empresa")
+                                 Same(Empresa & " 9", a.Label1.Text, "container info")
+                                 Same("Madrid Ana Garcia Luis Martin Pedro Lopez Marta Ruiz Ventas Todos Soporte FS01", Names(a), "objects")
+                                 Same("3 12 12 13 14 17 17 17 15", Icons(a), "icons (disabled Pedro, locked Marta)")
+                                 Dim refreshes As Action() = {
+                                     Sub() GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a, New Object() {New KeyEventArgs(Keys.F5)}),
+                                     Sub() a.ActualizarToolStripMenuItem.PerformClick(),
+                                     Sub() a.RefreshToolStripButton.PerformClick()}
+                                 For i = 0 To 2
+                                     GenericClass.MoveTo("cdiaz", If(i Mod 2 = 0, Empresa, Madrid))
+                                     refreshes(i)()
+                                     Same(i Mod 2 = 0, Names(a).Contains("Carlos Diaz"), "grid reloaded by refresh " & i)
+                                 Next
+                                 Dim header As New DataGridViewCellMouseEventArgs(0, -1, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                                 Dim click = Sub() GetType(DataGridView).GetMethod("OnColumnHeaderMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {header})
+                                 click()
+                                 Same("Ana Garcia Carlos Diaz FS01 Luis Martin Madrid Marta Ruiz Pedro Lopez Soporte Todos Ventas", Names(a), "sorted by name")
+                                 click()
+                                 Same("Ventas Todos Soporte Pedro Lopez Marta Ruiz Madrid Luis Martin FS01 Carlos Diaz Ana Garcia", Names(a), "sorted by name, descending")
+                                 a.Close()
+                             End Sub)
+        Ui.Open(0)
+    End Sub
+
+    ' The grid's object names in row order.
+    Private Function Names(a As Arbol) As String
+        Return String.Join(" ", a.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("HiddenName").Value)))
+    End Function
+
+    ' The image index each row's icon cell paints: the image list gets one colour per index and
+    ' the grid is painted.
+    Private Function Icons(a As Arbol) As String
+        For i = 0 To a.ContainerImageList.Images.Count - 1
+            Dim b As New System.Drawing.Bitmap(16, 16)
+            Using g = System.Drawing.Graphics.FromImage(b)
+                g.Clear(System.Drawing.Color.FromArgb(i * 10, 0, 0))
+            End Using
+            a.ContainerImageList.Images(i) = b
+        Next
+        Dim shot As New System.Drawing.Bitmap(a.DataGridView1.Width, a.DataGridView1.Height)
+        a.DataGridView1.DrawToBitmap(shot, New System.Drawing.Rectangle(0, 0, shot.Width, shot.Height))
+        Return String.Join(" ", a.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r)
+                                                                                             Dim cell = a.DataGridView1.GetCellDisplayRectangle(0, r.Index, False)
+                                                                                             Return CStr(shot.GetPixel(cell.X + 6, cell.Y + 6).R \ 10)
+                                                                                         End Function))
+    End Function
 
     ' J7 Unlock: the row action unlocks a locked user.
     Public Sub UnlockRowActionUnlocksTheUser()

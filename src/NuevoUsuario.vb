@@ -449,6 +449,7 @@ Public Class NuevoUsuario
                             ' reports it.
                             Dim Listaarray() As String = MailboxStoreComboBox.SelectedItem.ToString.Split("/")
                             MailClass.User_MailEnable(LogonNameTextBox.Text, Listaarray(1), ServerComboBox.SelectedItem.ToString)
+                            MailClass.ModifyNickName(LogonNameTextBox.Text, AliasTextBox.Text)
                         Catch ex As Exception When LogonNameTextBox.Text = ""
                             MsgBox("Error al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " & ex.Message)
                             Aviso = Aviso & vbCrLf & "Error: al habilitar el correo y crear el buzón del usuario, el nombre de login debe tener algun valor " & ex.Message

@@ -37,6 +37,63 @@ Public Class TreeTests
         Ui.Open(0)
     End Sub
 
+    ' J3: the search button finds an object under the selected container and opens its properties.
+    Public Sub SearchFindsUnderTheContainerAndOpensProperties()
+        Dim found As String = "", opened As String = ""
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.SearchToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of Buscador)(Sub(b)
+                                    b.NombreTextBox.Text = "Carl"
+                                    b.BuscarButton.PerformClick()
+                                    found = String.Join(" ", b.ResultadosListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "/" & i.SubItems(1).Text))
+                                    b.ResultadosListView.Items(0).Selected = True
+                                    b.AcceptButton.PerformClick()
+                                End Sub)
+        Ui.OnShown(Of UserProperties)(Sub(p)
+                                          opened = p.LogonNameTextBox.Text
+                                          p.Close()
+                                          WindowsApplication1.My.MyProject.Forms.Arbol.Close()
+                                      End Sub)
+        Ui.Open(0)
+        Same("Carlos Diaz/PERSON", found, "found under the container")
+        Same("cdiaz", opened, "properties opened")
+    End Sub
+
+    ' J4: the new user wizard creates the user in the container, with must-change-password and a mailbox.
+    Public Sub NewUserWizardCreatesUserWithMailbox()
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewUserStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoUsuario)(Sub(w)
+                                        w.FirstNameTextBox.Text = "Elena"
+                                        w.LastNameTextBox.Text = "Sanz"
+                                        w.LogonNameTextBox.Text = "esanz"
+                                        w.NextButton.PerformClick()
+                                        w.PasswordTextBox.Text = "Secreto.2024"
+                                        w.ConfirmPasswordTextBox.Text = "Secreto.2024"
+                                        w.PassChangeCheckBox.Checked = True
+                                        w.NextButton.PerformClick()
+                                        w.MailBoxCheckBox.Checked = True
+                                        w.AliasTextBox.Text = "elena.sanz"
+                                        w.ServerComboBox.SelectedIndex = 0
+                                        w.MailboxStoreComboBox.SelectedIndex = 0
+                                        w.NextButton.PerformClick()
+                                        w.NextButton.PerformClick()
+                                        Holds(Not w.Visible, "wizard closed after Finalizar")
+                                        WindowsApplication1.My.MyProject.Forms.Arbol.Close()
+                                    End Sub)
+        Ui.Open(0)
+        Same("CN=Elena Sanz," & Empresa, UserClass.GetUserProperty("esanz", "distinguishedName"), "user created in the container")
+        Holds(Not UserClass.isDisabled("esanz"), "account enabled")
+        Same(0L, UserClass.GetUserPropertyInt("esanz", "pwdLastSet"), "must change password")
+        Holds(UserClass.GetUserProperty("esanz", "homeMDB").StartsWith("CN=Mailbox Store (FS01),"), "mailbox store: " & UserClass.GetUserProperty("esanz", "homeMDB"))
+        Same("elena.sanz", UserClass.GetUserProperty("esanz", "mailNickname"), "alias")
+        Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
     ' The grid's object names in row order.
     Private Function Names(a As Arbol) As String
         Return String.Join(" ", a.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells("HiddenName").Value)))

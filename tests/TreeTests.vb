@@ -45,17 +45,17 @@ Public Class TreeTests
                                  a.SearchToolStripButton.PerformClick()
                              End Sub)
         Ui.OnShown(Of Buscador)(Sub(b)
-                                    b.NombreTextBox.Text = "Carl"
-                                    b.BuscarButton.PerformClick()
-                                    found = String.Join(" ", b.ResultadosListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "/" & i.SubItems(1).Text))
-                                    b.ResultadosListView.Items(0).Selected = True
-                                    b.AcceptButton.PerformClick()
+                                    Try
+                                        b.NombreTextBox.Text = "Carl"
+                                        b.BuscarButton.PerformClick()
+                                        found = String.Join(" ", b.ResultadosListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "/" & i.SubItems(1).Text))
+                                        b.ResultadosListView.Items(0).Selected = True
+                                        b.AcceptButton.PerformClick()
+                                        opened = Application.OpenForms.OfType(Of UserProperties)().Single().LogonNameTextBox.Text
+                                    Finally
+                                        CloseArbol()
+                                    End Try
                                 End Sub)
-        Ui.OnShown(Of UserProperties)(Sub(p)
-                                          opened = p.LogonNameTextBox.Text
-                                          p.Close()
-                                          WindowsApplication1.My.MyProject.Forms.Arbol.Close()
-                                      End Sub)
         Ui.Open(0)
         Same("Carlos Diaz/PERSON", found, "found under the container")
         Same("cdiaz", opened, "properties opened")
@@ -68,22 +68,25 @@ Public Class TreeTests
                                  a.NewUserStripButton.PerformClick()
                              End Sub)
         Ui.OnShown(Of NuevoUsuario)(Sub(w)
-                                        w.FirstNameTextBox.Text = "Elena"
-                                        w.LastNameTextBox.Text = "Sanz"
-                                        w.LogonNameTextBox.Text = "esanz"
-                                        w.NextButton.PerformClick()
-                                        w.PasswordTextBox.Text = "Secreto.2024"
-                                        w.ConfirmPasswordTextBox.Text = "Secreto.2024"
-                                        w.PassChangeCheckBox.Checked = True
-                                        w.NextButton.PerformClick()
-                                        w.MailBoxCheckBox.Checked = True
-                                        w.AliasTextBox.Text = "elena.sanz"
-                                        w.ServerComboBox.SelectedIndex = 0
-                                        w.MailboxStoreComboBox.SelectedIndex = 0
-                                        w.NextButton.PerformClick()
-                                        w.NextButton.PerformClick()
-                                        Holds(Not w.Visible, "wizard closed after Finalizar")
-                                        WindowsApplication1.My.MyProject.Forms.Arbol.Close()
+                                        Try
+                                            w.FirstNameTextBox.Text = "Elena"
+                                            w.LastNameTextBox.Text = "Sanz"
+                                            w.LogonNameTextBox.Text = "esanz"
+                                            w.NextButton.PerformClick()
+                                            w.PasswordTextBox.Text = "Secreto.2024"
+                                            w.ConfirmPasswordTextBox.Text = "Secreto.2024"
+                                            w.PassChangeCheckBox.Checked = True
+                                            w.NextButton.PerformClick()
+                                            w.MailBoxCheckBox.Checked = True
+                                            w.AliasTextBox.Text = "elena.sanz"
+                                            w.ServerComboBox.SelectedIndex = 0
+                                            w.MailboxStoreComboBox.SelectedIndex = 0
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            Holds(Not w.Visible, "wizard closed after Finalizar")
+                                        Finally
+                                            CloseArbol()
+                                        End Try
                                     End Sub)
         Ui.Open(0)
         Same("CN=Elena Sanz," & Empresa, UserClass.GetUserProperty("esanz", "distinguishedName"), "user created in the container")
@@ -92,6 +95,85 @@ Public Class TreeTests
         Holds(UserClass.GetUserProperty("esanz", "homeMDB").StartsWith("CN=Mailbox Store (FS01),"), "mailbox store: " & UserClass.GetUserProperty("esanz", "homeMDB"))
         Same("elena.sanz", UserClass.GetUserProperty("esanz", "mailNickname"), "alias")
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J5: the new group wizard creates a domain local security group, mail-enabled.
+    Public Sub NewGroupWizardCreatesMailEnabledGroup()
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewGroupToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoGrupo)(Sub(w)
+                                      Try
+                                          w.GroupNameTextBox.Text = "Compras"
+                                          w.NextButton.PerformClick()
+                                          w.MailCheckBox.Checked = True
+                                          w.AliasTextBox.Text = "compras"
+                                          w.AdminGroupComboBox.SelectedIndex = 0
+                                          w.NextButton.PerformClick()
+                                          w.NextButton.PerformClick()
+                                          Holds(Not w.Visible, "wizard closed after Finalizar")
+                                      Finally
+                                          CloseArbol()
+                                      End Try
+                                  End Sub)
+        Ui.Open(0)
+        Same("CN=Compras," & Empresa, groupClass.GetGroupProperty("Compras", "distinguishedName"), "group created in the container")
+        Same(-2147483644, groupClass.GetGroupPropertyInteger("Compras", "groupType"), "domain local security group")
+        Same("compras", groupClass.GetGroupProperty("Compras", "mailNickname"), "alias")
+        Same("/o=Corp/ou=First Administrative Group/cn=Recipients/cn=compras", groupClass.GetGroupProperty("Compras", "legacyExchangeDN"), "mail-enabled")
+        Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J6: the new computer wizard creates an enabled computer with its netboot GUID and gives
+    ' the account picked with "change" (issue 4) full control over it.
+    Public Sub NewComputerWizardCreatesComputerForThePickedAdmin()
+        Const Guid As String = "0123456789abcdef0123456789ABCDEF"
+        Dim shown As String = ""
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewCompToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of Añadir)(Sub(p)
+                                  p.SearchTextBox.Text = "lmart"
+                                  p.SearchButton.PerformClick()
+                                  p.ObjectsListView.Items(0).Selected = True
+                                  p.AcceptButton.PerformClick()
+                              End Sub)
+        Ui.OnShown(Of NuevoEquipo)(Sub(w)
+                                       Try
+                                           w.NameTextBox.Text = "PC02"
+                                           w.ChangeButton.PerformClick()
+                                           shown = w.UserMTextBox.Text
+                                           w.NextButton.PerformClick()
+                                           w.ManagedByCheckBox.Checked = True
+                                           w.GuidTextBox.Text = Guid
+                                           w.NextButton.PerformClick()
+                                           w.NextButton.PerformClick()
+                                           Holds(Not w.Visible, "wizard closed after Finalizar")
+                                       Finally
+                                           CloseArbol()
+                                       End Try
+                                   End Sub)
+        Ui.Open(0)
+        Same("corp.example/Empresa/Luis Martin", shown, "picked account shown")
+        Dim dn = "CN=PC02," & Empresa
+        Same(dn, GenericClass.GetDN("PC02$"), "computer created in the container")
+        Holds(Not GenericClass.isDisabled("PC02$"), "account enabled")
+        Holds(MailClass.GetAcePermissionComputerNT("lmartin", dn, "Control total")(0), "picked account has full control")
+        Dim netboot = New DirectoryServices.DirectoryEntry("LDAP://localhost/" & dn).Properties("netbootGUID").Value
+        Same(New System.Guid(Guid).ToString(), New System.Guid(DirectCast(netboot, Byte())).ToString(), "netbootGUID")
+        Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' Closes the windows Arbol owns, then Arbol: the last step ends so, also when a check in it
+    ' fails, so that the run does not wait.
+    Private Shared Sub CloseArbol()
+        Dim a = WindowsApplication1.My.MyProject.Forms.Arbol
+        For Each f In a.OwnedForms
+            f.Close()
+        Next
+        a.Close()
     End Sub
 
     ' The grid's object names in row order.

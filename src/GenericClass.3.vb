@@ -42,9 +42,8 @@ Partial Public Class GenericClass
             Next
 
             Dim directory As DirectoryEntry = New DirectoryEntry() '' Nuevo Objeto Directorio
-            ' The search uses only the first RDN of OU. For "OU=Equipos,DC=x,DC=y" it looks up
-            ' "OU=Equipos" directly under the default domain root, so nested OUs are not reached.
-            Dim newOU As DirectoryEntry = directory.Children.Find(strOU(0))
+            ' The container is bound by its whole path, so nested OUs are reached too.
+            Dim newOU As DirectoryEntry = New DirectoryEntry("LDAP://" & isOUCreated)
 
             newOU.Username = adminLogon
             newOU.Password = adminPassword

@@ -63,10 +63,9 @@ Partial Public Class UserClass
             Next
             Dim newUserDn As String = "LDAP://" + ldapfullname
             Dim rootDE As DirectoryEntry = New DirectoryEntry()
-            ' Find looks only among the direct children of the default domain root, so the unit in
-            ' elements(0) must sit directly under the domain. If it is not found, Find throws and
-            ' the outer Catch ends the sub.
-            Dim entry As DirectoryEntry = rootDE.Children.Find(elements(0))
+            ' The unit is bound by its whole path, so it may sit at any depth. If it does not
+            ' exist, the Add below throws and the outer Catch ends the sub.
+            Dim entry As DirectoryEntry = New DirectoryEntry(newUserDn)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
             entry.AuthenticationType = AuthenticationTypes.Delegation

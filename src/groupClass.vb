@@ -108,10 +108,8 @@ Public Class groupClass
 
     ' CREAR UN GRUPO
     Public Shared Sub CreateGroup(ByVal sGroupName As String, ByVal GroupDomain As String, ByVal GroupType As String, ByVal OU_AC As String)
-        ' Only the first component of OU_AC, as split on commas, is used, and it is looked up
-        ' directly under the default domain root. For "OU=Ventas,DC=x,DC=y" the search is for
-        ' "OU=Ventas". A nested path such as "OU=A,OU=B,DC=x,DC=y" also looks for "OU=A" directly
-        ' under the root. If Find does not find it, the exception goes to the outer Catch.
+        ' The container OU_AC is bound by its whole path, so it may sit at any depth. If it does
+        ' not exist, the exception goes to the outer Catch.
         Try
 
             ' Descomposición.
@@ -121,11 +119,9 @@ Public Class groupClass
             Dim dirRoot As New DirectoryEntry()
 
             ' Defino el nodo raiz.
-            Dim RootNode As DirectoryEntry = dirRoot.Children.Find(tmpStrOu(0))
+            Dim RootNode As DirectoryEntry = New DirectoryEntry("LDAP://" & OU_AC)
 
-            ' The credentials are set after Find, so the OU lookup runs as the current Windows
-            ' user. The new group is then created under RootNode after these credentials are in
-            ' place.
+            ' The new group is created under RootNode with these credentials.
             RootNode.Username = Settings.adminLogon
             RootNode.Password = Settings.adminPassword
             RootNode.AuthenticationType = AuthenticationTypes.Delegation

@@ -61,10 +61,11 @@ Public Class TreeTests
         Same("cdiaz", opened, "properties opened")
     End Sub
 
-    ' J4: the new user wizard creates the user in the container, with must-change-password and a mailbox.
+    ' J4: the new user wizard creates the user in the (nested) container, with must-change-password
+    ' and a mailbox.
     Public Sub NewUserWizardCreatesUserWithMailbox()
         Ui.OnShown(Of Arbol)(Sub(a)
-                                 Ui.Container(a, Empresa)
+                                 Ui.Container(a, Madrid)
                                  a.NewUserStripButton.PerformClick()
                              End Sub)
         Ui.OnShown(Of NuevoUsuario)(Sub(w)
@@ -89,7 +90,7 @@ Public Class TreeTests
                                         End Try
                                     End Sub)
         Ui.Open(0)
-        Same("CN=Elena Sanz," & Empresa, UserClass.GetUserProperty("esanz", "distinguishedName"), "user created in the container")
+        Same("CN=Elena Sanz," & Madrid, UserClass.GetUserProperty("esanz", "distinguishedName"), "user created in the container")
         Holds(Not UserClass.isDisabled("esanz"), "account enabled")
         Same(0L, UserClass.GetUserPropertyInt("esanz", "pwdLastSet"), "must change password")
         Holds(UserClass.GetUserProperty("esanz", "homeMDB").StartsWith("CN=Mailbox Store (FS01),"), "mailbox store: " & UserClass.GetUserProperty("esanz", "homeMDB"))
@@ -97,10 +98,11 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J5: the new group wizard creates a domain local security group, mail-enabled.
+    ' J5: the new group wizard creates a domain local security group, mail-enabled, in the (nested)
+    ' container.
     Public Sub NewGroupWizardCreatesMailEnabledGroup()
         Ui.OnShown(Of Arbol)(Sub(a)
-                                 Ui.Container(a, Empresa)
+                                 Ui.Container(a, Madrid)
                                  a.NewGroupToolStripButton.PerformClick()
                              End Sub)
         Ui.OnShown(Of NuevoGrupo)(Sub(w)
@@ -118,20 +120,20 @@ Public Class TreeTests
                                       End Try
                                   End Sub)
         Ui.Open(0)
-        Same("CN=Compras," & Empresa, groupClass.GetGroupProperty("Compras", "distinguishedName"), "group created in the container")
+        Same("CN=Compras," & Madrid, groupClass.GetGroupProperty("Compras", "distinguishedName"), "group created in the container")
         Same(-2147483644, groupClass.GetGroupPropertyInteger("Compras", "groupType"), "domain local security group")
         Same("compras", groupClass.GetGroupProperty("Compras", "mailNickname"), "alias")
         Same("/o=Corp/ou=First Administrative Group/cn=Recipients/cn=compras", groupClass.GetGroupProperty("Compras", "legacyExchangeDN"), "mail-enabled")
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J6: the new computer wizard creates an enabled computer with its netboot GUID and gives
-    ' the account picked with "change" (issue 4) full control over it.
+    ' J6: the new computer wizard creates an enabled computer in the (nested) container, with its
+    ' netboot GUID, and gives the account picked with "change" (issue 4) full control over it.
     Public Sub NewComputerWizardCreatesComputerForThePickedAdmin()
         Const Guid As String = "0123456789abcdef0123456789ABCDEF"
         Dim shown As String = ""
         Ui.OnShown(Of Arbol)(Sub(a)
-                                 Ui.Container(a, Empresa)
+                                 Ui.Container(a, Madrid)
                                  a.NewCompToolStripButton.PerformClick()
                              End Sub)
         Ui.OnShown(Of Añadir)(Sub(p)
@@ -157,7 +159,7 @@ Public Class TreeTests
                                    End Sub)
         Ui.Open(0)
         Same("corp.example/Empresa/Luis Martin", shown, "picked account shown")
-        Dim dn = "CN=PC02," & Empresa
+        Dim dn = "CN=PC02," & Madrid
         Same(dn, GenericClass.GetDN("PC02$"), "computer created in the container")
         Holds(Not GenericClass.isDisabled("PC02$"), "account enabled")
         Holds(MailClass.GetAcePermissionComputerNT("lmartin", dn, "Control total")(0), "picked account has full control")

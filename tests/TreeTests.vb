@@ -168,6 +168,41 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' J4 flags: never expires, cannot change and disabled, with no mailbox; must-change is
+    ' unticked when never-expires is ticked, and the password is set as changed now.
+    Public Sub NewUserWizardSetsPasswordAndAccountFlags()
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.UsuarioToolStripMenuItem.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoUsuario)(Sub(w)
+                                        Try
+                                            w.FirstNameTextBox.Text = "Jorge"
+                                            w.LastNameTextBox.Text = "Vidal"
+                                            w.LogonNameTextBox.Text = "jvidal"
+                                            w.NextButton.PerformClick()
+                                            w.PasswordTextBox.Text = "Secreto.2024"
+                                            w.ConfirmPasswordTextBox.Text = "Secreto.2024"
+                                            w.PassChangeCheckBox.Checked = True
+                                            w.NeverExpiresPassCheckBox.Checked = True
+                                            Holds(Not w.PassChangeCheckBox.Checked, "must-change unticked by never-expires")
+                                            w.CannotPassCheckBox.Checked = True
+                                            w.DisabledAccountCheckBox.Checked = True
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                        Finally
+                                            CloseArbol()
+                                        End Try
+                                    End Sub)
+        Ui.Open(0)
+        Same("CN=Jorge Vidal," & Empresa, UserClass.GetUserProperty("jvidal", "distinguishedName"), "user created")
+        Same(&H10002, UserClass.GetUserPropertyInteger("jvidal", "userAccountControl") And &H10002, "never expires and disabled")
+        Holds(UserClass.ChangePasswordDenied(UserClass.getUserDirectoryEntry("jvidal")), "cannot change password")
+        Holds(UserClass.GetUserPropertyInt("jvidal", "pwdLastSet") > 0, "password set as changed")
+        Same("", UserClass.GetUserProperty("jvidal", "homeMDB"), "no mailbox")
+    End Sub
+
     ' Closes the windows Arbol owns, then Arbol: the last step ends so, also when a check in it
     ' fails, so that the run does not wait.
     Private Shared Sub CloseArbol()

@@ -203,6 +203,66 @@ Public Class TreeTests
         Same("", UserClass.GetUserProperty("jvidal", "homeMDB"), "no mailbox")
     End Sub
 
+    ' Nothing is created at the domain root: the three toolbar buttons refuse and open no wizard.
+    Public Sub CreatingAtTheDomainRootIsRefused()
+        Dim opened As Integer = -1
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 a.NewUserStripButton.PerformClick()
+                                 a.NewGroupToolStripButton.PerformClick()
+                                 a.NewCompToolStripButton.PerformClick()
+                                 opened = a.OwnedForms.Count(Function(x) x.Visible)
+                                 CloseArbol()
+                             End Sub)
+        Ui.Open(0)
+        Same(0, opened, "wizards opened")
+        Same("No se puede crear en la raíz|No se puede crear en la raíz|No se puede crear en la raíz", String.Join("|", Ui.Messages), "messages")
+    End Sub
+
+    ' The new user wizard refuses a taken logon name, a name with a forbidden character,
+    ' mismatched passwords and, on Finalizar, a password the domain's policy rejects (no user is
+    ' left behind and the wizard goes back to the name page).
+    Public Sub NewUserWizardRefusesTakenAndBadNamesAndPasswords()
+        Dim pages As New List(Of String)
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewUserStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoUsuario)(Sub(w)
+                                        Try
+                                            Dim page = Sub() pages.Add(If(w.NamePanel.Visible, "name", If(w.PasswordPanel.Visible, "password", If(w.MailPanel.Visible, "mail", "resume"))))
+                                            w.FirstNameTextBox.Text = "Elena"
+                                            w.LogonNameTextBox.Text = "agarcia"
+                                            w.NextButton.PerformClick()
+                                            w.LogonNameTextBox.Text = "e,sanz"
+                                            w.NextButton.PerformClick()
+                                            page()
+                                            w.LogonNameTextBox.Text = "esanz"
+                                            w.NextButton.PerformClick()
+                                            w.PasswordTextBox.Text = "Secreto.2024"
+                                            w.ConfirmPasswordTextBox.Text = "Secreto.2025"
+                                            w.NextButton.PerformClick()
+                                            page()
+                                            Same("", w.PasswordTextBox.Text & w.ConfirmPasswordTextBox.Text, "password boxes cleared")
+                                            w.PasswordTextBox.Text = "abc"
+                                            w.ConfirmPasswordTextBox.Text = "abc"
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            page()
+                                        Finally
+                                            CloseArbol()
+                                        End Try
+                                    End Sub)
+        Ui.Open(0)
+        Same("name password name", String.Join(" ", pages), "pages after each refusal")
+        Same(4, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+        Holds(Ui.Messages(0).StartsWith("El nombre de usuario ya existe"), "taken name refused")
+        Holds(Ui.Messages(1).StartsWith("El formato de los nombres no es el adecuado"), "bad name refused")
+        Holds(Ui.Messages(2).StartsWith("Las contraseñas no coinciden"), "mismatch refused")
+        Same("El usuario no cumple con los requisitos de seguridad para las contraseñas", Ui.Messages(3), "weak password refused")
+        Holds(Not UserClass.UserExists("esanz"), "no user left behind")
+    End Sub
+
     ' Closes the windows Arbol owns, then Arbol: the last step ends so, also when a check in it
     ' fails, so that the run does not wait.
     Private Shared Sub CloseArbol()

@@ -263,6 +263,76 @@ Public Class TreeTests
         Holds(Not UserClass.UserExists("esanz"), "no user left behind")
     End Sub
 
+    ' The group wizard refuses a name any user, group or computer has and a forbidden character;
+    ' the computer wizard refuses a taken name, a name with other than letters, digits and "-",
+    ' and goes on from the managed page only with a 32-digit hex GUID.
+    Public Sub GroupAndComputerWizardsRefuseTakenAndBadNames()
+        Dim pages As New List(Of String), guidAccepted As New List(Of Boolean)
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewGroupToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoGrupo)(Sub(w)
+                                      Try
+                                          For Each name In {"Marta Ruiz", "Todos", "FS01", "Compras/Ventas"}
+                                              w.GroupNameTextBox.Text = name
+                                              w.NextButton.PerformClick()
+                                          Next
+                                          pages.Add(If(w.NamePanel.Visible, "name", "other"))
+                                      Finally
+                                          w.Close()
+                                          WindowsApplication1.My.MyProject.Forms.Arbol.NewCompToolStripButton.PerformClick()
+                                      End Try
+                                  End Sub)
+        Ui.OnShown(Of NuevoEquipo)(Sub(w)
+                                       Try
+                                           For Each name In {"Ventas", "PC_03"}
+                                               w.NameTextBox.Text = name
+                                               w.NextButton.PerformClick()
+                                           Next
+                                           pages.Add(If(w.NamePanel.Visible, "name", "other"))
+                                           w.NameTextBox.Text = "PC03"
+                                           w.NextButton.PerformClick()
+                                           w.ManagedByCheckBox.Checked = True
+                                           For Each guid In {"0123456789abcdef", "0123456789abcdef0123456789abcdeg", "0123456789abcdef0123456789abcdef"}
+                                               w.GuidTextBox.Text = guid
+                                               guidAccepted.Add(w.NextButton.Enabled)
+                                           Next
+                                       Finally
+                                           CloseArbol()
+                                       End Try
+                                   End Sub)
+        Ui.Open(0)
+        Same("name name", String.Join(" ", pages), "wizards stay on the name page")
+        Same("False False True", String.Join(" ", guidAccepted), "GUIDs accepted")
+        Same(6, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+        Holds(Ui.Messages.Take(3).All(Function(m) m.StartsWith("El nombre de grupo ya existe")), "taken group names refused")
+        Holds(Ui.Messages(3).StartsWith("El formato del nombre no es el adecuado"), "bad group name refused")
+        Holds(Ui.Messages(4).StartsWith("El nombre de equipo ya existe"), "taken computer name refused")
+        Holds(Ui.Messages(5).StartsWith("El nombre de equipo no tiene el formato adecuado"), "bad computer name refused")
+    End Sub
+
+    ' The search looks only under the selected container, and Aceptar with nothing picked opens
+    ' nothing.
+    Public Sub SearchStaysInTheContainerAndNeedsAPick()
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Madrid)
+                                 a.SearchToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of Buscador)(Sub(b)
+                                    Try
+                                        b.NombreTextBox.Text = "Ana"
+                                        b.BuscarButton.PerformClick()
+                                        b.AcceptButton.PerformClick()
+                                        Holds(b.Visible, "search window still open")
+                                    Finally
+                                        CloseArbol()
+                                    End Try
+                                End Sub)
+        Ui.Open(0)
+        Same("No se ha encontrado ningún elemento|Seleccione un elemento de la lista", String.Join("|", Ui.Messages), "messages")
+    End Sub
+
     ' Closes the windows Arbol owns, then Arbol: the last step ends so, also when a check in it
     ' fails, so that the run does not wait.
     Private Shared Sub CloseArbol()

@@ -317,10 +317,11 @@ Public Class NuevoUsuario
     End Sub
 
     ''' <summary>
-    ''' Resolves the chosen store to the name kept in MailBoxStore.
+    ''' Resolves the chosen store to the name kept in MailBoxStore. Items read "group/store", and
+    ''' the store is looked up by its own name, as CrearUsuario passes it on.
     ''' </summary>
     Private Sub MailboxStoreComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MailboxStoreComboBox.SelectedIndexChanged
-        MailBoxStore = GenericClass.GetMailBoxStoreName(ServerComboBox.SelectedItem.ToString, MailboxStoreComboBox.SelectedItem.ToString)
+        MailBoxStore = GenericClass.GetMailBoxStoreName(ServerComboBox.SelectedItem.ToString, MailboxStoreComboBox.SelectedItem.ToString.Split("/")(1))
     End Sub
 
     ''' <summary>

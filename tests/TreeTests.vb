@@ -89,12 +89,15 @@ Public Class TreeTests
                                             CloseArbol()
                                         End Try
                                     End Sub)
+        Dim log = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Log")
+        Dim logged = If(File.Exists(log), File.ReadAllText(log).Length, 0)
         Ui.Open(0)
         Same("CN=Elena Sanz," & Madrid, UserClass.GetUserProperty("esanz", "distinguishedName"), "user created in the container")
         Holds(Not UserClass.isDisabled("esanz"), "account enabled")
         Same(0L, UserClass.GetUserPropertyInt("esanz", "pwdLastSet"), "must change password")
         Holds(UserClass.GetUserProperty("esanz", "homeMDB").StartsWith("CN=Mailbox Store (FS01),"), "mailbox store: " & UserClass.GetUserProperty("esanz", "homeMDB"))
         Same("elena.sanz", UserClass.GetUserProperty("esanz", "mailNickname"), "alias")
+        Holds(File.ReadAllText(log).Substring(logged).Contains("Home del buzón:CN=Mailbox Store (FS01),"), "store logged")
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 

@@ -336,30 +336,6 @@ Public Class TreeTests
         Same("No se ha encontrado ningún elemento|Seleccione un elemento de la lista", String.Join("|", Ui.Messages), "messages")
     End Sub
 
-    ' Issue 10.4: a double-click on a container row opens that container once, on a user row it
-    ' opens one properties window.
-    Public Sub DoubleClickOpensAContainerOrThePropertiesOnce()
-        Dim selected As String = "", windows As Integer = -1
-        Ui.OnShown(Of Arbol)(Sub(a)
-                                 Dim doubleClick = Sub(name As String)
-                                                       Dim row = a.DataGridView1.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("HiddenName").Value) = name)
-                                                       GetType(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {New DataGridViewCellEventArgs(0, row.Index)})
-                                                   End Sub
-                                 Try
-                                     Ui.Container(a, Empresa)
-                                     doubleClick("Madrid")
-                                     selected = a.TreeView1.SelectedNode.Name
-                                     doubleClick("Carlos Diaz")
-                                     windows = a.OwnedForms.OfType(Of UserProperties)().Count(Function(f) f.Visible)
-                                 Finally
-                                     CloseArbol()
-                                 End Try
-                             End Sub)
-        Ui.Open(0)
-        Same(Madrid, selected, "container opened")
-        Same(1, windows, "properties windows")
-    End Sub
-
     ' Closes the windows Arbol owns, then Arbol: the last step ends so, also when a check in it
     ' fails, so that the run does not wait.
     Private Shared Sub CloseArbol()

@@ -1,0 +1,57 @@
+Public Class GroupPropertiesTests
+
+    Private Const Empresa As String = "OU=Empresa,DC=corp,DC=example"
+
+    ' Opens a group's properties from Arbol's row menu once per step (the CN of each opening in
+    ' cns, the last one repeated); each window is closed after its step, Arbol after the last.
+    Private Sub Props(cns As String, ParamArray steps() As Action(Of PropiedadesGrupo))
+        Dim a As Arbol = Nothing
+        Dim names = cns.Split(","c)
+        Dim cn = Function(i As Integer) names(Math.Min(i, names.Length - 1))
+        For i = 0 To steps.Length - 1
+            Dim s = steps(i), n = i + 1
+            Ui.OnShown(Of PropiedadesGrupo)(Sub(f)
+                                                 Dim reopened = False
+                                                 Try
+                                                     s(f)
+                                                     If Not f.IsDisposed Then f.Close()
+                                                     If n < steps.Length Then Ui.RowMenu(a, cn(n), "Propiedades") : reopened = True
+                                                 Finally
+                                                     If Not f.IsDisposed Then f.Close()
+                                                     If Not reopened Then a.Close()
+                                                 End Try
+                                             End Sub)
+        Next
+        Ui.OnShown(Of Arbol)(Sub(x)
+                                 a = x
+                                 Ui.Container(x, Empresa)
+                                 Ui.RowMenu(x, cn(0), "Propiedades")
+                             End Sub)
+        Ui.Open(0)
+    End Sub
+
+    Private Function Items(l As ListView) As String
+        Return String.Join(",", l.Items.Cast(Of ListViewItem)().Select(Function(x) x.Text).OrderBy(Function(x) x))
+    End Function
+
+    ' J23 General: rename, description and mail saved with Aplicar (twice), in the directory and on reopening.
+    Public Sub GeneralChangesAreSaved()
+        Dim shown = ""
+        Props("Ventas,Comercial",
+              Sub(f)
+                  f.NameTextBox.Text = "Comercial"
+                  f.emailTextBox.Text = "comercial@corp.example"
+                  f.ApplyButton.PerformClick()
+                  ' A second Apply saves only what changed since the first.
+                  f.DescriptionTextBox.Text = "Equipo comercial"
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.NameTextBox.Text & " " & f.DescriptionTextBox.Text & " " & f.emailTextBox.Text)
+        Same("CN=Comercial," & Empresa, GenericClass.GetDN("Comercial"), "renamed")
+        Same("Equipo comercial", groupClass.GetGroupProperty("Comercial", "description"), "description")
+        Same("comercial@corp.example", groupClass.GetGroupProperty("Comercial", "mail"), "mail")
+        Same("Comercial Equipo comercial comercial@corp.example", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+End Class

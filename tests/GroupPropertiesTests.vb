@@ -30,6 +30,16 @@ Public Class GroupPropertiesTests
         Ui.Open(0)
     End Sub
 
+    ' The next Añadir picker: searches for the name and accepts it.
+    Private Sub Pick(name As String)
+        Ui.OnShown(Of Añadir)(Sub(p)
+                                  p.SearchTextBox.Text = name
+                                  p.SearchButton.PerformClick()
+                                  p.ObjectsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = name).Selected = True
+                                  p.AcceptButton.PerformClick()
+                              End Sub)
+    End Sub
+
     Private Function Items(l As ListView) As String
         Return String.Join(",", l.Items.Cast(Of ListViewItem)().Select(Function(x) x.Text).OrderBy(Function(x) x))
     End Function
@@ -51,6 +61,40 @@ Public Class GroupPropertiesTests
         Same("Equipo comercial", groupClass.GetGroupProperty("Comercial", "description"), "description")
         Same("comercial@corp.example", groupClass.GetGroupProperty("Comercial", "mail"), "mail")
         Same("Comercial Equipo comercial comercial@corp.example", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J24 Members: a user picked with Añadir added, a member removed, saved with Aceptar.
+    Public Sub MembersChangesAreSaved()
+        Dim shown = ""
+        Pick("agarcia")
+        Props("Soporte",
+              Sub(f)
+                  f.MembersToolStripButton.PerformClick()
+                  f.AddButton.PerformClick()
+                  f.MembersListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "lmartin").Selected = True
+                  f.RemoveButton.PerformClick()
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f) shown = Items(f.MembersListView))
+        Same("agarcia,cdiaz", String.Join(",", groupClass.GetGroupMembers("Soporte").OrderBy(Function(x) x)), "members in the directory")
+        Same("agarcia,cdiaz", shown, "members on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J25 Member Of: a group picked with Añadir joined, saved with Aplicar.
+    Public Sub MemberOfChangesAreSaved()
+        Dim shown = ""
+        Pick("Soporte")
+        Props("Todos",
+              Sub(f)
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = Items(f.GroupsListView))
+        Same("Soporte", String.Join(",", groupClass.GetGroupGroups("Todos")), "member of in the directory")
+        Same("Soporte", shown, "member of on reopening")
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 

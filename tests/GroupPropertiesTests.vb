@@ -98,4 +98,50 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' J26 Managed by: a user picked with Añadir becomes the manager who may change the members, saved with Aceptar.
+    Public Sub ManagerChangesAreSaved()
+        Dim shown = ""
+        Pick("lmartin")
+        Props("Ventas",
+              Sub(f)
+                  f.ManagedByToolStripButton.PerformClick()
+                  f.changeButton.PerformClick()
+                  f.ChangelistCheckBox.Checked = True
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f) shown = f.ManagerTextBox.Text & " " & f.ChangelistCheckBox.Checked)
+        Same("CN=Luis Martin," & Empresa, groupClass.GetGroupProperty("Ventas", "managedBy"), "managedBy")
+        Holds(MailClass.managerCanChangeMembershipList("lmartin", "Ventas"), "the manager may change the members")
+        Same("CN=Luis Martin," & Empresa & " True", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J27 Exchange general: alias, display name, size limit and "only from" a sender picked with
+    ' Añadir saved with Aplicar; then "authenticated senders only" alone with a second Aplicar.
+    Public Sub ExchangeGeneralChangesAreSaved()
+        Dim shown = ""
+        Pick("agarcia")
+        Props("Todos",
+              Sub(f)
+                  f.OpcionesGeneralesToolStripMenuItem.PerformClick()
+                  f.AliasTextBox.Text = "plantilla"
+                  f.DisplayNameTextBox.Text = "Toda la plantilla"
+                  f.ReciveKBRadioButton.Checked = True
+                  f.ReciveKBTextBox.Text = "2048"
+                  f.OnlyFromRadioButton.Checked = True
+                  f.AddExGenButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+                  f.AuthentifiedOnlyCheckBox.Checked = True
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = String.Join(" ", f.AliasTextBox.Text, f.DisplayNameTextBox.Text, f.ReciveKBTextBox.Text, f.AuthentifiedOnlyCheckBox.Checked, f.OnlyFromRadioButton.Checked, Items(f.UsersListView)))
+        Same("plantilla", groupClass.GetGroupProperty("Todos", "mailNickname"), "alias")
+        Same("Toda la plantilla", groupClass.GetGroupProperty("Todos", "displayName"), "display name")
+        Same(2048, groupClass.GetGroupPropertyInteger("Todos", "delivContLength"), "size limit")
+        Holds(groupClass.GetGroupPropertyBool("Todos", "msExchRequireAuthToSendTo"), "authenticated senders only")
+        Same("CN=Ana Garcia," & Empresa, groupClass.GetGroupProperty("Todos", "authOrig"), "accepted sender")
+        Same("plantilla Toda la plantilla 2048 True True agarcia", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
 End Class

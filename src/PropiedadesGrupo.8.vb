@@ -936,8 +936,9 @@ Partial Public Class PropiedadesGrupo
             'cambios en la lista de direcciones mail
             If emaillistchange Then
 
-                ' The address list is rebuilt from scratch: the attribute is cleared and then
-                ' refilled from the list view in display order.
+                ' The address list is rebuilt: the stored values are read, the attribute is
+                ' cleared, and it is refilled with the stored non-SMTP addresses and then the list
+                ' view in display order.
                 LogString = LogString & vbNewLine & "Cambios en la lista de direcciones de mail exchange"
                 ' mailcount is the insert position shared by both address loops. It advances after
                 ' every attempted insert, including failed ones, so positions follow the list
@@ -945,7 +946,7 @@ Partial Public Class PropiedadesGrupo
                 ' "SMTP:" plus the first item's text at position 0 and "smtp:" plus the second
                 ' item's text at position 1.
                 Dim mailcount As Integer = 0
-                Dim array As List(Of Object) = New List(Of Object)()
+                Dim array As List(Of Object) = New List(Of Object)(CType(groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses"), Object()))
 
 
                 Try

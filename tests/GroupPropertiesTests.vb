@@ -144,4 +144,27 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' J28 E-mail addresses: an address added with the email dialog and made primary, saved with
+    ' Aceptar; the other kinds of address stay.
+    Public Sub EmailAddressesAreSaved()
+        Dim shown = ""
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "plantilla@corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Props("Todos",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  f.NewmailButton.PerformClick()
+                  f.emailListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "plantilla@corp.example").Selected = True
+                  f.OPrimarymailButton.PerformClick()
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f) shown = Items(f.emailListView) & " primary " & f.emailListView.Items.Cast(Of ListViewItem)().Single(Function(x) x.ForeColor = Drawing.Color.MediumTurquoise).Text)
+        Dim proxies = CType(groupClass.GetGroupPropertyObject("Todos", "proxyAddresses"), Object()).Cast(Of String)().OrderBy(Function(x) x)
+        Same("SMTP:plantilla@corp.example smtp:todos@corp.example X400:c=US;a= ;p=Corp;o=Exchange;s=todos;", String.Join(" ", proxies), "proxyAddresses")
+        Same("plantilla@corp.example,todos@corp.example primary plantilla@corp.example", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
 End Class

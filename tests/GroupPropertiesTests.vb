@@ -167,4 +167,26 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' J29 Exchange advanced: simple display name, expansion server, hidden from address lists,
+    ' out-of-office replies and delivery reports to the sender, saved with Aplicar.
+    Public Sub ExchangeAdvancedChangesAreSaved()
+        Dim shown = ""
+        Props("Todos",
+              Sub(f)
+                  f.OpcionesAvanzadasToolStripMenuItem.PerformClick()
+                  f.SimpleDisplayNameTextBox.Text = "TODOS"
+                  f.ServerComboBox.SelectedItem = "FS01"
+                  f.HideEchCheckBox.Checked = True
+                  f.OutOfOfficeCheckBox.Checked = True
+                  f.ReportOriginatorRadioButton.Checked = True
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f) shown = String.Join(" ", f.SimpleDisplayNameTextBox.Text, f.ServerComboBox.Text, f.HideEchCheckBox.Checked, f.OutOfOfficeCheckBox.Checked, f.ReportOriginatorRadioButton.Checked))
+        Same("TODOS", groupClass.GetGroupProperty("Todos", "displayNamePrintable"), "simple display name")
+        Same("/o=Corp/ou=First Administrative Group/cn=Configuration/cn=Servers/cn=FS01", groupClass.GetGroupProperty("Todos", "msExchExpansionServerName"), "expansion server")
+        Same("True True True False", String.Join(" ", {"msExchHideFromAddressLists", "oOFReplyToOriginator", "reportToOriginator", "reportToOwner"}.Select(Function(a) groupClass.GetGroupPropertyBool("Todos", a))), "flags")
+        Same("TODOS FS01 True True True", shown, "shown on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
 End Class

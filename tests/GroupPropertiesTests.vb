@@ -189,4 +189,20 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' J30 Object: the read-only panel shows the directory's canonical name, class, creation and
+    ' update sequence numbers; a saved change raises the latter.
+    Public Sub ObjectPanelShowsTheDirectoryValues()
+        Dim shown = "", changed = ""
+        Props("Ventas",
+              Sub(f)
+                  f.ObjectToolStripButton.PerformClick()
+                  shown = String.Join(" ", f.canonicoTextBox.Text, f.ObjClassLabel.Text, CDate(f.WhenCreatedLabel.Text).Date.ToString("yyyy-MM-dd"), f.uSNCreatedLabel.Text, f.uSNChangedLabel.Text)
+                  f.DescriptionTextBox.Text = "Ventas y marketing"
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f) changed = f.uSNChangedLabel.Text)
+        Same("corp.example/Empresa/Ventas group 2023-09-15 4022 4022", shown, "object panel")
+        Holds(CLng(changed) > 4022, "update sequence number raised: " & changed)
+    End Sub
+
 End Class

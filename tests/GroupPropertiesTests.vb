@@ -40,6 +40,27 @@ Public Class GroupPropertiesTests
                               End Sub)
     End Sub
 
+    ' Security panel: a click on a right's Allow (or Deny) cell, as the grid's MouseUp reads it
+    ' (the row from the focused item, the column from X).
+    Private Sub ClickRight(f As PropiedadesGrupo, row As Integer, Optional allow As Boolean = True)
+        f.PermisListView.FocusedItem = f.PermisListView.Items(row)
+        Handler("PermisListView_MouseUp").Invoke(f, {f.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, If(allow, 320, 360), 5, 0)})
+    End Sub
+
+    ' Security panel: a click on a trustee of the list.
+    Private Sub ClickTrustee(f As PropiedadesGrupo, name As String)
+        f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = name).Selected = True
+        Handler("UsersGroupsListView_Click").Invoke(f, {f.UsersGroupsListView, EventArgs.Empty})
+    End Sub
+
+    Private Function Handler(name As String) As Reflection.MethodInfo
+        Return GetType(PropiedadesGrupo).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+    End Function
+
+    Private Function Allowed(trustee As String, right As String) As Boolean
+        Return MailClass.GetAcePermissionNT(trustee, GenericClass.GetDN("Ventas"), right)(0)
+    End Function
+
     Private Function Items(l As ListView) As String
         Return String.Join(",", l.Items.Cast(Of ListViewItem)().Select(Function(x) x.Text).OrderBy(Function(x) x))
     End Function
@@ -203,6 +224,28 @@ Public Class GroupPropertiesTests
               Sub(f) changed = f.uSNChangedLabel.Text)
         Same("corp.example/Empresa/Ventas group 2023-09-15 4022 4022", shown, "object panel")
         Holds(CLng(changed) > 4022, "update sequence number raised: " & changed)
+    End Sub
+
+    ' J31 Security: a trustee picked with Añadir gets the default read rights and Escritura
+    ' ticked, saved with Aceptar.
+    Public Sub SecurityChangesAreSaved()
+        Dim shown = ""
+        Pick("lmartin")
+        Props("Ventas",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  f.AddPButton.PerformClick()
+                  ClickRight(f, 2)
+                  f.AcceptButton.PerformClick()
+              End Sub,
+              Sub(f)
+                  ClickTrustee(f, "lmartin")
+                  shown = String.Join(",", f.PermisListView.Items.Cast(Of ListViewItem)().Where(Function(x) x.SubItems(1).Text = ChrW(254)).Select(Function(x) x.Index))
+              End Sub)
+        Holds(Allowed("lmartin", "Lectura") And Allowed("lmartin", "Escritura"), "read and write granted")
+        Holds(Not Allowed("lmartin", "Control total"), "no full control")
+        Same("1,2,5,8,9", shown, "rights allowed on reopening")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
 End Class

@@ -248,4 +248,44 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' General: an empty, a taken and a malformed name are refused and nothing is renamed.
+    Public Sub GeneralRefusesEmptyTakenAndMalformedNames()
+        Props("Ventas",
+              Sub(f)
+                  For Each name In {"", "Soporte", "Ventas;2"}
+                      f.NameTextBox.Text = name
+                      f.ApplyButton.PerformClick()
+                  Next
+              End Sub)
+        Same("El grupo debe tener algún nombre|El nombre que se le quiere asignar al grupo ya existe en el dominio|El nombre no tiene el formato adecuado", String.Join("|", Ui.Messages), "messages")
+        Same("CN=Ventas," & Empresa, GenericClass.GetDN("Ventas"), "not renamed")
+    End Sub
+
+    ' Members: the group itself, a member already listed and a group in a global security group
+    ' are refused; Member Of: a group already joined, and a domain local group in a universal one,
+    ' are refused. Nothing changes on Aplicar.
+    Public Sub MembershipRulesRefuseWrongPicks()
+        For Each name In {"Ventas", "agarcia", "Soporte", "Todos", "Todos"}
+            Pick(name)
+        Next
+        Props("Ventas,Soporte",
+              Sub(f)
+                  f.MembersToolStripButton.PerformClick()
+                  For i = 1 To 3 : f.AddButton.PerformClick() : Next
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f)
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("El grupo no se puede añadir a sí mismo como miembro|El elemento seleccionado ya pertenece a la lista|Soporte no puede ser miembro de Ventas|" &
+             "El usuario ya pertenece a ese grupo|Todos no puede ser miembro de Soporte", String.Join("|", Ui.Messages), "messages")
+        Same("agarcia,lmartin", String.Join(",", groupClass.GetGroupMembers("Ventas").OrderBy(Function(x) x)), "members of Ventas")
+        Same("Todos", String.Join(",", groupClass.GetGroupGroups("Ventas")), "Ventas member of")
+        Same(0, groupClass.GetGroupGroups("Soporte").Count, "Soporte member of")
+    End Sub
+
 End Class

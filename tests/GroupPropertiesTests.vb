@@ -288,4 +288,34 @@ Public Class GroupPropertiesTests
         Same(0, groupClass.GetGroupGroups("Soporte").Count, "Soporte member of")
     End Sub
 
+    ' Exchange general: a sender already in the list is refused; going back to "from everyone"
+    ' empties the list of accepted senders. A group without mail keeps its Exchange panels shut.
+    Public Sub AcceptFromRulesAndGroupWithoutMail()
+        Dim exchangeShown = True
+        Pick("agarcia")
+        Pick("agarcia")
+        Props("Todos,Ventas",
+              Sub(f)
+                  f.OpcionesGeneralesToolStripMenuItem.PerformClick()
+                  f.OnlyFromRadioButton.Checked = True
+                  f.AddExGenButton.PerformClick()
+                  ' The picker's window is shown again: let Ui see it hidden first.
+                  Threading.Thread.Sleep(100) : Ui.Pump()
+                  f.AddExGenButton.PerformClick()
+                  Same("agarcia", Items(f.UsersListView), "senders listed")
+                  f.ApplyButton.PerformClick()
+                  Same("CN=Ana Garcia," & Empresa, groupClass.GetGroupProperty("Todos", "authOrig"), "accepted sender saved")
+                  f.FromEveryoneRadioButton.Checked = True
+                  f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f)
+                  f.OpcionesGeneralesToolStripMenuItem.PerformClick()
+                  exchangeShown = f.ExchGeneralPanel.Visible
+                  f.ExchangeToolStripSplitButton.PerformClick()
+              End Sub)
+        Holds(groupClass.GetGroupPropertyObject("Todos", "authOrig") Is Nothing, "accepted senders cleared")
+        Holds(Not exchangeShown, "Exchange panel shut for a group without mail")
+        Same("Ese usuario ya pertenece a la lista|EL grupo no tiene correo", String.Join("|", Ui.Messages), "messages")
+    End Sub
+
 End Class

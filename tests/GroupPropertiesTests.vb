@@ -53,6 +53,11 @@ Public Class GroupPropertiesTests
         Handler("UsersGroupsListView_Click").Invoke(f, {f.UsersGroupsListView, EventArgs.Empty})
     End Sub
 
+    ' Security panel: the rows whose Allow cell is ticked.
+    Private Function AllowedRows(f As PropiedadesGrupo) As String
+        Return String.Join(",", f.PermisListView.Items.Cast(Of ListViewItem)().Where(Function(x) x.SubItems(1).Text = ChrW(254)).Select(Function(x) x.Index))
+    End Function
+
     Private Function Handler(name As String) As Reflection.MethodInfo
         Return GetType(PropiedadesGrupo).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
     End Function
@@ -240,7 +245,7 @@ Public Class GroupPropertiesTests
               End Sub,
               Sub(f)
                   ClickTrustee(f, "lmartin")
-                  shown = String.Join(",", f.PermisListView.Items.Cast(Of ListViewItem)().Where(Function(x) x.SubItems(1).Text = ChrW(254)).Select(Function(x) x.Index))
+                  shown = AllowedRows(f)
               End Sub)
         Holds(Allowed("lmartin", "Lectura") And Allowed("lmartin", "Escritura"), "read and write granted")
         Holds(Not Allowed("lmartin", "Control total"), "no full control")
@@ -316,6 +321,28 @@ Public Class GroupPropertiesTests
         Holds(groupClass.GetGroupPropertyObject("Todos", "authOrig") Is Nothing, "accepted senders cleared")
         Holds(Not exchangeShown, "Exchange panel shut for a group without mail")
         Same("Ese usuario ya pertenece a la lista|EL grupo no tiene correo", String.Join("|", Ui.Messages), "messages")
+    End Sub
+
+    ' Security: unticking a right of the trustee being edited (not the first listed) also drops
+    ' that trustee's full control, and no other trustee's rights, on screen and on Aceptar.
+    Public Sub UntickingARightEditsTheSelectedTrustee()
+        Dim shown = ""
+        Props("Ventas",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  ClickTrustee(f, "Domain Admins")
+                  ClickRight(f, 1)
+                  ClickRight(f, 1)
+                  ClickTrustee(f, "Account Operators")
+                  shown = AllowedRows(f)
+                  ClickTrustee(f, "Domain Admins")
+                  shown &= " " & AllowedRows(f)
+                  f.AcceptButton.PerformClick()
+              End Sub)
+        Same("0,1,2,3,4,5,6,7,8,9 2,3,4,5,6,7,8,9", shown, "rights shown for Account Operators, then Domain Admins")
+        Holds(Not Allowed("Domain Admins", "Control total"), "Domain Admins lost full control")
+        Holds(Allowed("Account Operators", "Control total"), "Account Operators kept full control")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
 End Class

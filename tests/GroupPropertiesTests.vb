@@ -345,4 +345,24 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' E-mail addresses: a malformed address and removing the primary one are refused; the
+    ' addresses stay as they were on Aceptar.
+    Public Sub EmailAddressRulesRefuseBadChanges()
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "plantilla.corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Props("Todos",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  f.NewmailButton.PerformClick()
+                  f.emailListView.Items(0).Selected = True
+                  f.RemovemailButton.PerformClick()
+                  f.AcceptButton.PerformClick()
+              End Sub)
+        Same("El formato del mail no es el adecuado|No se puede eliminar la dirección de correo primaria", String.Join("|", Ui.Messages), "messages")
+        Dim proxies = CType(groupClass.GetGroupPropertyObject("Todos", "proxyAddresses"), Object()).Cast(Of String)().OrderBy(Function(x) x)
+        Same("SMTP:todos@corp.example X400:c=US;a= ;p=Corp;o=Exchange;s=todos;", String.Join(" ", proxies), "proxyAddresses")
+    End Sub
+
 End Class

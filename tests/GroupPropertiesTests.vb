@@ -346,7 +346,7 @@ Public Class GroupPropertiesTests
     End Sub
 
     ' E-mail addresses: a malformed address and removing the primary one are refused; the
-    ' addresses stay as they were on Aceptar.
+    ' addresses stay as they were on Aplicar.
     Public Sub EmailAddressRulesRefuseBadChanges()
         Ui.OnShown(Of email)(Sub(d)
                                  d.mailTextBox.Text = "plantilla.corp.example"
@@ -358,7 +358,7 @@ Public Class GroupPropertiesTests
                   f.NewmailButton.PerformClick()
                   f.emailListView.Items(0).Selected = True
                   f.RemovemailButton.PerformClick()
-                  f.AcceptButton.PerformClick()
+                  f.ApplyButton.PerformClick()
               End Sub)
         Same("El formato del mail no es el adecuado|No se puede eliminar la dirección de correo primaria", String.Join("|", Ui.Messages), "messages")
         Dim proxies = CType(groupClass.GetGroupPropertyObject("Todos", "proxyAddresses"), Object()).Cast(Of String)().OrderBy(Function(x) x)

@@ -40,11 +40,11 @@ Public Class GroupPropertiesTests
                               End Sub)
     End Sub
 
-    ' Security panel: a click on a right's Allow (or Deny) cell, as the grid's MouseUp reads it
-    ' (the row from the focused item, the column from X).
-    Private Sub ClickRight(f As PropiedadesGrupo, row As Integer, Optional allow As Boolean = True)
+    ' Security panel: a click on a right's Allow cell, as the grid's MouseUp reads it (the row
+    ' from the focused item, the column from X).
+    Private Sub ClickRight(f As PropiedadesGrupo, row As Integer)
         f.PermisListView.FocusedItem = f.PermisListView.Items(row)
-        Handler("PermisListView_MouseUp").Invoke(f, {f.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, If(allow, 320, 360), 5, 0)})
+        Handler("PermisListView_MouseUp").Invoke(f, {f.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, 320, 5, 0)})
     End Sub
 
     ' Security panel: a click on a trustee of the list.

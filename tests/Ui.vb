@@ -15,7 +15,7 @@ Public Module Ui
     Public Sub Reset()
         CloseAll()
         Pending.Clear() : Answers.Clear() : Messages.Clear() : Handled.Clear() : Failure = Nothing
-        Dim copy = Path.Combine(Path.GetTempPath(), "Directory-test.ldif")
+        Dim copy = Path.Combine(Path.GetTempPath(), "Directory-test-" & Process.GetCurrentProcess().Id & ".ldif")
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Directory.ldif"), copy, True)
         Stubs.DirectoryStore.FilePath = copy
         Ticker.Start()
@@ -63,6 +63,8 @@ Public Module Ui
         Handled.RemoveWhere(Function(f) Not f.Visible)
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible OrElse Not Handled.Add(f) Then Continue For
+            ' A window hidden and shown again between two ticks is a new showing.
+            AddHandler f.VisibleChanged, AddressOf Hidden
             If f.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)))
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
@@ -104,6 +106,14 @@ Public Module Ui
         Dim e = DirectCast(Activator.CreateInstance(GetType(DataGridViewCellContextMenuStripNeededEventArgs), BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, New Object() {0, rowIndex}, Nothing), DataGridViewCellContextMenuStripNeededEventArgs)
         GetType(Arbol).GetMethod("DataGridView1_CellContextMenuStripNeeded", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a, New Object() {a.DataGridView1, e})
         e.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(x) x.Text = item).PerformClick()
+    End Sub
+
+    Private Sub Hidden(sender As Object, e As EventArgs)
+        Dim f = DirectCast(sender, Form)
+        If Not f.Visible Then
+            Handled.Remove(f)
+            RemoveHandler f.VisibleChanged, AddressOf Hidden
+        End If
     End Sub
 
     Private Sub RunStep(stepToRun As Action(Of Form), f As Form)

@@ -29,10 +29,15 @@ Module Program
             Next
         Next
         Console.WriteLine(passed & " passed, " & failed & " failed")
-        ' Ends here: the windows left for the finalizer fail to dispose once their owners are gone.
+        ' Ends here, without finalizers: under Mono the windows left to them fail to dispose once
+        ' their owners are gone, and that would crash the run after its summary.
         Console.Out.Flush()
-        Environment.Exit(If(failed = 0, 0, 1))
+        _exit(If(failed = 0, 0, 1))
         Return 0
     End Function
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Sub _exit(code As Integer)
+    End Sub
 
 End Module

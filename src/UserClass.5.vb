@@ -353,7 +353,7 @@ Partial Public Class UserClass
             ' the local one.
             dat2 = tz.ToUniversalTime(dat2)
             'Once we have dat2 in universal time
-            myDou = New Date(dat2.Year, dat2.Month, dat2.Day)
+            myDou = dat2.Date
             'We are adding 1 day as an adiustment
             myDou = myDou.AddDays(1)
             'asignning that value to the object

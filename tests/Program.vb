@@ -29,7 +29,15 @@ Module Program
             Next
         Next
         Console.WriteLine(passed & " passed, " & failed & " failed")
-        Return If(failed = 0, 0, 1)
+        ' Ends here, without finalizers: under Mono the windows left to them fail to dispose once
+        ' their owners are gone, and that would crash the run after its summary.
+        Console.Out.Flush()
+        _exit(If(failed = 0, 0, 1))
+        Return 0
     End Function
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Sub _exit(code As Integer)
+    End Sub
 
 End Module

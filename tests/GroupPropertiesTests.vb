@@ -304,8 +304,6 @@ Public Class GroupPropertiesTests
                   f.OpcionesGeneralesToolStripMenuItem.PerformClick()
                   f.OnlyFromRadioButton.Checked = True
                   f.AddExGenButton.PerformClick()
-                  ' The picker's window is shown again: let Ui see it hidden first.
-                  Threading.Thread.Sleep(100) : Ui.Pump()
                   f.AddExGenButton.PerformClick()
                   Same("agarcia", Items(f.UsersListView), "senders listed")
                   f.ApplyButton.PerformClick()

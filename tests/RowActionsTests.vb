@@ -19,17 +19,12 @@ Public Class RowActionsTests
         f.Close()
     End Sub
 
-    ' Lets the windows shown by a step run their own steps (up to ten seconds), and lets Ui see a
-    ' closed dialog hidden before the same dialog is shown again.
+    ' Lets the windows shown by a step run their own steps (up to ten seconds).
     Private Sub WaitUntil(condition As Func(Of Boolean), Optional seconds As Double = 10)
         Dim t = Now.AddSeconds(seconds)
         While Not condition() AndAlso Now < t
             Application.DoEvents() : Threading.Thread.Sleep(10)
         End While
-    End Sub
-
-    Private Sub Settle()
-        WaitUntil(Function() False, 0.2)
     End Sub
 
     ' J7 Properties: the row's own properties window opens for a user, a group and a computer.
@@ -125,7 +120,6 @@ Public Class RowActionsTests
         Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "FS02"))
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Ventas", "Cambiar nombre")
-                      Settle()
                       Ui.RowMenu(a, "FS01", "Cambiar nombre")
                   End Sub)
         Same("CN=Ventas Sur," & Empresa, GenericClass.GetDN("Ventas"), "group DN")
@@ -255,7 +249,6 @@ Public Class RowActionsTests
         Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Luis Martin", "Eliminar")
-                      Settle()
                       Ui.RowMenu(a, "Soporte", "Eliminar")
                   End Sub)
         Same("Para poder eliminar Luis Martin debe estar deshabilitado", String.Join(" | ", Ui.Messages), "messages")
@@ -269,7 +262,6 @@ Public Class RowActionsTests
         Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "FS 02"))
         InEmpresa(Sub(a)
                       Ui.RowMenu(a, "Soporte", "Cambiar nombre")
-                      Settle()
                       Ui.RowMenu(a, "FS01", "Cambiar nombre")
                   End Sub)
         Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).Contains("nombre de equipo"), "computer name refused: " & String.Join(" | ", Ui.Messages))

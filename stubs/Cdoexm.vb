@@ -29,14 +29,13 @@ Namespace ActiveDs
             End Get
         End Property
 
-        ''' <summary>Gives the user a mailbox in the store: homeMDB, home server, legacyExchangeDN, alias, SMTP address, mailbox GUID and rights.</summary>
+        ''' <summary>Gives the user a mailbox in the store: homeMDB, home server, legacyExchangeDN, alias, mailbox GUID and rights; the directory stamps the addresses.</summary>
         Public Sub CreateMailbox(ByVal HomeMDBURL As String) Implements CDOEXM.IMailboxStore.CreateMailbox
             If Not Entry.Bind().IsA("user") Then Throw Stubs.DirectoryStore.ComError(Stubs.DirectoryStore.Failed, "Only a user can have a mailbox.")
             If Not String.IsNullOrEmpty(HomeMDB) Then Throw Stubs.DirectoryStore.ComError(Stubs.DirectoryStore.Failed, "The user already has a mailbox.")
             Dim store As Stubs.DirObject = MailStore(HomeMDBURL)
             Dim nick As String = CStr(Entry.Properties("mailNickname").Value)
             If String.IsNullOrEmpty(nick) Then nick = CStr(Entry.Properties("sAMAccountName").Value).Replace(" ", "")
-            Dim address As String = nick & "@" & Stubs.DirectoryStore.DnsName(Entry.Bind().Dn)
             Dim sd As New SecurityDescriptor With {.Owner = "NT AUTHORITY\SELF", .Group = "NT AUTHORITY\SELF"}
             CType(sd.DiscretionaryAcl, AccessControlList).AddAce(New AccessControlEntry With {.Trustee = "NT AUTHORITY\SELF", .AccessMask = &H20001, .AceFlags = 2})
             Entry.Properties("homeMDB").Value = store.Dn
@@ -46,8 +45,6 @@ Namespace ActiveDs
             Entry.Properties("msExchMailboxGuid").Value = System.Guid.NewGuid().ToByteArray()
             Entry.Properties("msExchMailboxSecurityDescriptor").Value = sd
             Entry.Properties("mDBUseDefaults").Value = True
-            If Entry.Properties("mail").Count = 0 Then Entry.Properties("mail").Value = address
-            If Not Entry.Properties("proxyAddresses").Cast(Of Object)().Any(Function(p) CStr(p).StartsWith("SMTP:", StringComparison.Ordinal)) Then Entry.Properties("proxyAddresses").Add("SMTP:" & address)
         End Sub
 
         Public Sub DeleteMailbox() Implements CDOEXM.IMailboxStore.DeleteMailbox

@@ -512,6 +512,7 @@ Namespace Stubs
         ''' <summary>Checks and converts the new values of the changed attributes, then replaces them on o.</summary>
         Private Shared Sub Apply(ByVal o As DirObject, ByVal changes As IEnumerable(Of KeyValuePair(Of String, List(Of Object))), ByVal creating As Boolean)
             Dim ready As New List(Of KeyValuePair(Of String, List(Of Object)))
+            Dim wasRecipient As Boolean = o.Text("legacyExchangeDN") <> ""
             For Each c In changes
                 Dim name As String = If(Objects().Prepend(o).SelectMany(Function(x) x.Attrs.Keys).FirstOrDefault(Function(k) k.Equals(c.Key, StringComparison.OrdinalIgnoreCase)), c.Key)
                 If SystemAttrs.Contains("|" & name.ToLowerInvariant() & "|") AndAlso Not (creating AndAlso Values(o, name).SequenceEqual(c.Value)) Then Throw ComError(Unwilling)
@@ -542,6 +543,17 @@ Namespace Stubs
                     o.Attrs("sAMAccountType") = New List(Of Object) From {CStr(If((gt And 4) <> 0, &H20000000, &H10000000) + If(gt < 0, 0, 1))}
                 End If
             Next
+            If Not wasRecipient Then StampAddresses(o)
+        End Sub
+
+        ''' <summary>What Exchange's Recipient Update Service does to a recipient just mail-enabled (given an alias and legacyExchangeDN)
+        ''' that has no addresses yet: mail from the alias and the domain, as the primary SMTP address beside an X400 one.</summary>
+        Private Shared Sub StampAddresses(ByVal o As DirObject)
+            Dim nick As String = o.Text("mailNickname")
+            If nick = "" OrElse o.Text("legacyExchangeDN") = "" OrElse o.Values("proxyAddresses").Count > 0 Then Return
+            Dim org As DirObject = Objects().First(Function(x) x.IsA("msExchOrganizationContainer"))
+            If o.Text("mail") = "" Then o.Attrs("mail") = New List(Of Object) From {nick & "@" & DnsName(o.Dn)}
+            o.Attrs("proxyAddresses") = New List(Of Object) From {"SMTP:" & o.Text("mail"), "X400:c=US;a= ;p=" & RdnValue(org.Rdn) & ";o=Exchange;s=" & nick & ";"}
         End Sub
 
         Private Shared Function SameValue(ByVal a As Object, ByVal b As Object) As Boolean

@@ -215,6 +215,53 @@ Public Class RowActionsTests
         Same("soporte", groupClass.GetGroupProperty("Soporte", "mailNickname"), "alias")
     End Sub
 
+    ' J8 (issue 17): a user given a mailbox and a group given mail open their properties without an
+    ' error, list the address stamped from the alias and save one more with Aceptar.
+    Public Sub MailEnabledRecipientsTakeAddresses()
+        ExchangeTask("Luis Martin", "Crear Buzón", Sub(f)
+                                                         f.ServerComboBox.SelectedItem = "FS01"
+                                                         f.MailboxStoreComboBox.SelectedIndex = 0
+                                                         f.NextButton.PerformClick()
+                                                         f.NextButton.PerformClick()
+                                                     End Sub)
+        ExchangeTask("Ventas", "Establecer correo", Sub(f)
+                                                          f.AdminGroupComboBox.SelectedIndex = 0
+                                                          f.AliasSinBuzonTextBox.Text = "ventas"
+                                                          f.NextButton.PerformClick()
+                                                          f.NextButton.PerformClick()
+                                                      End Sub)
+        Dim shown As New List(Of String)
+        For Each address In {"luis@corp.example", "comercial@corp.example"}
+            Dim a = address
+            Ui.OnShown(Of email)(Sub(d)
+                                     d.mailTextBox.Text = a
+                                     d.AcceptButton.PerformClick()
+                                 End Sub)
+        Next
+        Ui.OnShown(Of UserProperties)(Sub(f)
+                                          f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                                          shown.Add(String.Join(",", f.emailListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)))
+                                          f.NewmailButton.PerformClick()
+                                          f.AcceptButton.PerformClick()
+                                      End Sub)
+        Ui.OnShown(Of PropiedadesGrupo)(Sub(f)
+                                            f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                                            shown.Add(String.Join(",", f.emailListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text)))
+                                            f.NewmailButton.PerformClick()
+                                            f.AcceptButton.PerformClick()
+                                        End Sub)
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Luis Martin", "Propiedades")
+                      WaitUntil(Function() shown.Count = 1)
+                      Ui.RowMenu(a, "Ventas", "Propiedades")
+                      WaitUntil(Function() shown.Count = 2)
+                  End Sub)
+        Same("lmartin@corp.example|ventas@corp.example", String.Join("|", shown), "addresses listed")
+        Holds(CType(UserClass.GetUserPropertyObject("lmartin", "proxyAddresses"), Object()).Contains("smtp:luis@corp.example"), "user's new address saved")
+        Holds(CType(groupClass.GetGroupPropertyObject("Ventas", "proxyAddresses"), Object()).Contains("smtp:comercial@corp.example"), "group's new address saved")
+        Same("", String.Join(" | ", Ui.Messages), "message boxes")
+    End Sub
+
     ' J8: a mail-enabled group loses its mail.
     Public Sub ExchangeTaskMailDisablesAGroup()
         ExchangeTask("Todos", "Eliminar correo", Sub(f)

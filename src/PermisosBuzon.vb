@@ -913,50 +913,16 @@ Public Class PermisosBuzon
             End If
             If usersremove Then
                 Log = Log + vbNewLine + "Quitar todos los permisos a:"
-                ' Unlike Apply, Accept removes each queued principal's rights one ACE at a time,
-                ' checking the live state of each right first.
-                Dim aEliminar As IList(Of String) = MailClass.GetDaclNames(Usuario)
+                ' As in Apply, one call per queued principal; a failure keeps the dialog open.
                 For n As Integer = 0 To UsersToRemove.Count - 1
-                    Dim encontrado As Boolean = False
-                    For j As Integer = 0 To aEliminar.Count - 1
-                        ' Contains is a substring test, so a queued name that appears inside a
-                        ' longer ACL name also counts as found.
-                        If aEliminar.Item(j).Contains(UsersToRemove(n)) Then
-                            encontrado = True
-                        End If
-                    Next
-                    'Si se encontro
-                    If encontrado Then
-                        Dim tPer As Integer
-                        For k As Integer = 0 To TodosPermisos.Count - 1
-                            If TodosPermisos(k).usuario = UsersToRemove(n) Then
-                                Log = Log + vbNewLine + UsersToRemove(n)
-                                tPer = k
-                                For b As Integer = 0 To 4
-                                    Dim aclActual As Boolean() = MailClass.GetAcePermission(aEliminar(k).ToString(), Usuario, UsersView.Items(b).SubItems(0).Text)
-                                    If aclActual(0) = True Then
-                                        Try
-                                            MailClass.RemoveAceFromDacl(UsersToRemove(n), Usuario, UsersView.Items(b).SubItems(0).Text, "Allow")
-                                        Catch ex As Exception
-                                            MsgBox("Error al quitar un permiso al buzón para " + UsersToRemove(n) + ex.Message)
-                                            Log = Log + vbNewLine + "Error: al quitar un permiso al buzón para " + UsersToRemove(n) + ex.Message
-                                            err = True
-                                        End Try
-                                    End If
-                                    If aclActual(1) = True Then
-                                        Try
-                                            MailClass.RemoveAceFromDacl(UsersToRemove(n), Usuario, UsersView.Items(b).SubItems(0).Text, "deny")
-                                        Catch ex As Exception
-                                            MsgBox("Error al quitar un permiso al buzón para " + UsersToRemove(n) + ex.Message)
-                                            Log = Log + vbNewLine + "Error: al quitar un permiso al buzón para " + UsersToRemove(n) + ex.Message
-                                            err = True
-                                        End Try
-                                    End If
-                                Next
-                            End If
-                        Next
-                        TodosPermisos.RemoveAt(tPer)
-                    End If
+                    Log = Log + vbNewLine + UsersToRemove(n)
+                    Try
+                        MailClass.RemoveAcesMailbox(UsersToRemove(n), Usuario)
+                    Catch ex As Exception
+                        MsgBox("Error al quitar todos los permisos sobre el buzón para " + UsersToRemove(n) + ex.Message)
+                        Log = Log + vbNewLine + "Error: al quitar un permiso al buzón para " + UsersToRemove(n) + ex.Message
+                        err = True
+                    End Try
                 Next
             End If
             ' Rows are cleared in every case. The columns and cached permissions are dropped only

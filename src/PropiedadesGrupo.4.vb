@@ -432,6 +432,7 @@ Partial Public Class PropiedadesGrupo
     ''' </summary>
     Private Sub NewmailButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewmailButton.Click
         Dim b() As String
+        Nmail = ""
         email.ShowDialog()
         If NType = "" Or Nmail = "" Then
             MsgBox("faltan datos")
@@ -469,6 +470,7 @@ Partial Public Class PropiedadesGrupo
     Private Sub EditmailButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditmailButton.Click
         Dim g As String
         Dim y As ListView.SelectedListViewItemCollection
+        Nmail = ""
         email.ShowDialog()
         If NType = "" Or Nmail = "" Then
             MsgBox("faltan datos")

@@ -347,6 +347,7 @@ Partial Public Class UserProperties
         ' Set before the dialog, so the list counts as changed even when the address then turns
         ' out empty, duplicated or rejected.
         emaillistchange = True
+        Nmail = ""
         email.ShowDialog()
         ' Nmail and NType are read once this modal dialog closes. An empty Nmail stops here
         ' without touching the list.
@@ -406,6 +407,7 @@ Partial Public Class UserProperties
     Private Sub EditmailButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EditmailButton.Click
         ' Set before the dialog, so the list counts as changed even when the edit is then refused.
         emaillistchange = True
+        Nmail = ""
         email.ShowDialog()
         If Nmail = "" Then
             MsgBox("No se ha escrito ninguna dirección de correo")

@@ -194,8 +194,7 @@ Public Class recursosCompartidosArbol
                         MsgBox("Se debe seleccionar una carpeta para poder crear otra dentro de ella")
                         sLog = sLog + ControlChars.NewLine + "Error: al crear la carpeta, se ha intentado crear la carpeta en un archivo"
                     Else
-                        ' The dialog result is not checked. The name used is whatever loadName
-                        ' last stored, and that can be the previous action's name.
+                        nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre de nueva carpeta:" & nombre
                         sLog = sLog + ControlChars.NewLine + "dirección de nueva carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
@@ -241,6 +240,7 @@ Public Class recursosCompartidosArbol
 
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para renombrarla"
                     Else
+                        nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre nuevo para la carpeta:" & nombre
                         sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
@@ -334,6 +334,7 @@ Public Class recursosCompartidosArbol
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para renombrarla"
                     Else
+                        nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre nuevo para la carpeta:" & nombre
                         sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString

@@ -164,4 +164,51 @@ Public Class SharesTests
         End Try
     End Sub
 
+    ' A name or address dialog closed without Aceptar acts on nothing, whatever was accepted in it
+    ' before: no folder is made, no removed address comes back (issue 18).
+    Public Sub ClosedDialogsActOnNothing()
+        Dim name = Unique(), listed = ""
+        Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)
+                                              d.NombreTextBox.Text = name
+                                              d.AcceptButton.PerformClick()
+                                          End Sub)
+        Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d) d.Close())
+        Try
+            OpenShares(Sub(f)
+                           Folder(f, "Datos\Obra")
+                           f.AddButton.PerformClick()
+                           Folder(f, "Datos\Proyectos")
+                           f.AddButton.PerformClick()
+                       End Sub)
+            Holds(IO.Directory.Exists(Datos & "Obra\" & name) And Not IO.Directory.Exists(Datos & "Proyectos\" & name), "only the accepted folder made")
+        Finally
+            For Each n In {"Obra\" & name, "Proyectos\" & name}
+                If IO.Directory.Exists(Datos & n) Then IO.Directory.Delete(Datos & n)
+            Next
+        End Try
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "ana@ventas.corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of email)(Sub(d) d.CancelButton.PerformClick())
+        Dim arbol As Arbol = Nothing
+        Ui.OnShown(Of UserProperties)(Sub(f)
+                                          f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                                          f.NewmailButton.PerformClick()
+                                          f.emailListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "ana@ventas.corp.example").Selected = True
+                                          f.RemovemailButton.PerformClick()
+                                          f.NewmailButton.PerformClick()
+                                          listed = String.Join(",", f.emailListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                          f.Close()
+                                          arbol.Close()
+                                      End Sub)
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 arbol = a
+                                 Ui.Container(a, "OU=Empresa,DC=corp,DC=example")
+                                 Ui.RowMenu(a, "Ana Garcia", "Propiedades")
+                             End Sub)
+        Ui.Open(0)
+        Same("agarcia@corp.example,ana.garcia@corp.example", listed, "addresses listed")
+    End Sub
+
 End Class

@@ -334,6 +334,31 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Mailbox rights: a trustee removed with Eliminar and then Aceptar loses its rights and is not
+    ' listed on reopening (issue 18.3).
+    Public Sub MailboxRightsRemovedWithAceptar()
+        Dim before = "", shown = ""
+        Props("Ana Garcia",
+              Sub(f)
+                  Dialog(f.OpcionesAvanzadasToolStripMenuItem, f.MailboxRightsButton)
+                  Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  before = String.Join(" ", d.UsersListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                  For Each n In {"SELF", "lmartin"}
+                      d.UsersListView.SelectedItems.Clear()
+                      d.UsersListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = n).Selected = True
+                  Next
+                  d.RemoveButton.PerformClick()
+                  d.AcceptButton.PerformClick()
+                  f.MailboxRightsButton.PerformClick()
+                  d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  shown = String.Join(" ", d.UsersListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                  d.Close()
+              End Sub)
+        Holds(before.Contains("lmartin") AndAlso Not shown.Contains("lmartin"), "listed before: " & before & ", on reopening: " & shown)
+        Holds(Not MailClass.GetDaclNames("agarcia").Contains("lmartin"), "lmartin's rights removed")
+        Quiet()
+    End Sub
+
     ' After the Security panel is opened twice, an edit still enables Aplicar; Cancelar drops it.
     Public Sub EditsEnableApplyAfterSecurityTwiceAndCancelDrops()
         Dim applyEnabled = False

@@ -203,12 +203,6 @@ Namespace ActiveDs
 
         Public Property AclRevision As Integer = 4
 
-        Public ReadOnly Property AceCount As Integer
-            Get
-                Return _aces.Count
-            End Get
-        End Property
-
         Public Sub AddAce(ByVal ace As Object)
             _aces.Add(CType(ace, AccessControlEntry))
         End Sub
@@ -292,12 +286,11 @@ Namespace ActiveDs
         Property AccountExpirationDate As Date
         Property IsAccountLocked As Boolean
         Sub SetPassword(ByVal NewPassword As String)
-        Sub ChangePassword(ByVal OldPassword As String, ByVal NewPassword As String)
     End Interface
 
     ''' <summary>
     ''' The ADSI object of a directory entry (IADs, IADsContainer, IADsUser, IADsGroup). It works on the entry's own
-    ''' property cache, so what it sets lands with the entry's CommitChanges (or SetInfo), as in ADSI.
+    ''' property cache, so what it sets lands with the entry's CommitChanges, as in ADSI.
     ''' </summary>
     Partial Public Class DirectoryObject
         Implements IADsUser
@@ -307,36 +300,6 @@ Namespace ActiveDs
             Me.Entry = entry
         End Sub
 
-        Public ReadOnly Property Name As String
-            Get
-                Return Entry.Name
-            End Get
-        End Property
-
-        Public ReadOnly Property [Class] As String
-            Get
-                Return Entry.SchemaClassName
-            End Get
-        End Property
-
-        Public ReadOnly Property ADsPath As String
-            Get
-                Return Entry.Path
-            End Get
-        End Property
-
-        Public ReadOnly Property Parent As String
-            Get
-                Return Entry.Parent.Path
-            End Get
-        End Property
-
-        Public ReadOnly Property GUID As String
-            Get
-                Return Entry.NativeGuid
-            End Get
-        End Property
-
         ''' <summary>One value alone, several as Object(); an attribute without values is not in the cache.</summary>
         Public Function [Get](ByVal name As String) As Object
             Dim pv = Entry.Properties(name)
@@ -344,39 +307,8 @@ Namespace ActiveDs
             Return pv.Value
         End Function
 
-        Public Function GetEx(ByVal name As String) As Object
-            Dim pv = Entry.Properties(name)
-            If pv.Count = 0 Then Throw Stubs.DirectoryStore.ComError(Stubs.DirectoryStore.NotInCache)
-            Return pv.Cast(Of Object)().ToArray()
-        End Function
-
         Public Sub Put(ByVal name As String, ByVal value As Object)
             Entry.Properties(name).Value = value
-        End Sub
-
-        ''' <summary>ADS_PROPERTY_CLEAR 1, UPDATE 2, APPEND 3, DELETE 4.</summary>
-        Public Sub PutEx(ByVal controlCode As Integer, ByVal name As String, ByVal value As Object)
-            Dim pv = Entry.Properties(name)
-            Dim items As IEnumerable = If(TryCast(value, IEnumerable), New Object() {})
-            If TypeOf value Is String OrElse TypeOf value Is Byte() Then items = New Object() {value}
-            Select Case controlCode
-                Case 1 : pv.Clear()
-                Case 2 : pv.Value = items.Cast(Of Object)().ToArray()
-                Case 3 : For Each v As Object In items : pv.Add(v) : Next
-                Case 4 : For Each v As Object In items : pv.Remove(v) : Next
-            End Select
-        End Sub
-
-        Public Sub SetInfo()
-            Entry.CommitChanges()
-        End Sub
-
-        Public Sub GetInfo()
-            Entry.RefreshCache()
-        End Sub
-
-        Public Sub GetInfoEx(ByVal names As Object, ByVal reserved As Integer)
-            Entry.RefreshCache(CType(names, IEnumerable).Cast(Of Object)().Select(Function(n) CStr(n)).ToArray())
         End Sub
 
         ''' <summary>IADsContainer.MoveHere: moves (and renames, when newName is given) the object at sourceName into this container.</summary>
@@ -433,37 +365,19 @@ Namespace ActiveDs
             Stubs.DirectoryStore.SetPassword(Entry.Bind(), NewPassword)
         End Sub
 
-        Public Sub ChangePassword(ByVal OldPassword As String, ByVal NewPassword As String) Implements IADsUser.ChangePassword
-            SetPassword(NewPassword)
-        End Sub
-
         ''' <summary>IADsGroup.Members: the member objects.</summary>
         Public Function Members() As Object
             Return Stubs.DirectoryStore.Values(Entry.Bind(), "member").Select(Function(dn) New System.DirectoryServices.DirectoryEntry(
                 Entry.PathOf(CStr(dn)), Entry.Username, Entry.Password, Entry.AuthenticationType).NativeObject).ToList()
         End Function
 
-        Public Function IsMember(ByVal bstrMember As String) As Boolean
-            Dim key As String = Stubs.DirectoryStore.DnKey(System.DirectoryServices.DirectoryEntry.DnOf(bstrMember))
-            Return Stubs.DirectoryStore.Values(Entry.Bind(), "member").Any(Function(m) Stubs.DirectoryStore.DnKey(CStr(m)) = key)
-        End Function
-
-        ''' <summary>IADsGroup.Add and Remove write at once, as in ADSI.</summary>
+        ''' <summary>IADsGroup.Add writes at once, as in ADSI.</summary>
         Public Sub Add(ByVal bstrNewItem As String)
-            ChangeMembers(bstrNewItem, True)
-        End Sub
-
-        Public Sub Remove(ByVal bstrItemToBeRemoved As String)
-            ChangeMembers(bstrItemToBeRemoved, False)
-        End Sub
-
-        Private Sub ChangeMembers(ByVal path As String, ByVal adding As Boolean)
             Dim group As Stubs.DirObject = Entry.Bind()
-            Dim target As Stubs.DirObject = New System.DirectoryServices.DirectoryEntry(path).Bind()
+            Dim target As Stubs.DirObject = New System.DirectoryServices.DirectoryEntry(bstrNewItem).Bind()
             Dim members As New List(Of Object)(group.Values("member"))
-            Dim i As Integer = members.FindIndex(Function(m) Stubs.DirectoryStore.DnKey(CStr(m)) = Stubs.DirectoryStore.DnKey(target.Dn))
-            If adding = (i >= 0) Then Throw Stubs.DirectoryStore.ComError(If(adding, Stubs.DirectoryStore.ValueExists, Stubs.DirectoryStore.NoValue))
-            If adding Then members.Add(target.Dn) Else members.RemoveAt(i)
+            If members.Any(Function(m) Stubs.DirectoryStore.DnKey(CStr(m)) = Stubs.DirectoryStore.DnKey(target.Dn)) Then Throw Stubs.DirectoryStore.ComError(Stubs.DirectoryStore.ValueExists)
+            members.Add(target.Dn)
             Stubs.DirectoryStore.Modify(group, New List(Of KeyValuePair(Of String, List(Of Object))) From {New KeyValuePair(Of String, List(Of Object))("member", members)})
         End Sub
     End Class

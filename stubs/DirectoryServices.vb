@@ -104,7 +104,6 @@ Namespace System.DirectoryServices
         Public Property Username As String
         Public Property Password As String
         Public Property AuthenticationType As AuthenticationTypes = AuthenticationTypes.Secure
-        Public Property UsePropertyCache As Boolean = True
 
 #Region "Binding"
         Private Shared Sub SplitPath(ByVal path As String, ByRef server As String, ByRef dn As String)
@@ -164,14 +163,9 @@ Namespace System.DirectoryServices
         Friend Sub EnsureLoaded()
             If _loaded OrElse NewClass IsNot Nothing Then Return
             If IsRootDse() Then
-                Dim dom As String = Stubs.DirectoryStore.DomainDn(), conf As String = Stubs.DirectoryStore.ConfigDn()
-                Dim usn As Long = Stubs.DirectoryStore.Objects().Select(Function(x) CLng(Val(x.Text("uSNChanged")))).Max()
-                Dim root As New Dictionary(Of String, Object()) From {{"defaultNamingContext", {dom}}, {"rootDomainNamingContext", {dom}},
-                    {"configurationNamingContext", {conf}}, {"schemaNamingContext", {"CN=Schema," & conf}}, {"namingContexts", {dom, conf, "CN=Schema," & conf}},
-                    {"dnsHostName", {Stubs.DirectoryStore.ServerName}}, {"highestCommittedUSN", {usn.ToString()}}, {"supportedLDAPVersion", {"3", "2"}}}
-                For Each kv In root
-                    If Not Cache.ContainsKey(kv.Key) Then Cache(kv.Key) = New PropertyValueCollection(kv.Key, kv.Value.ToList())
-                Next
+                If Not Cache.ContainsKey("configurationNamingContext") Then
+                    Cache("configurationNamingContext") = New PropertyValueCollection("configurationNamingContext", New List(Of Object) From {Stubs.DirectoryStore.ConfigDn()})
+                End If
             Else
                 Dim o As Stubs.DirObject = Bind()
                 For Each n As String In Stubs.DirectoryStore.Names(o)
@@ -194,24 +188,6 @@ Namespace System.DirectoryServices
             Get
                 If NewClass IsNot Nothing Then Return NewClass
                 Return CStr(Bind().Classes().Last())
-            End Get
-        End Property
-
-        Public ReadOnly Property Guid As Guid
-            Get
-                Return New Guid(CType(Bind().First("objectGUID"), Byte()))
-            End Get
-        End Property
-
-        Public ReadOnly Property NativeGuid As String
-            Get
-                Return String.Concat(CType(Bind().First("objectGUID"), Byte()).Select(Function(b) b.ToString("x2")))
-            End Get
-        End Property
-
-        Public ReadOnly Property Parent As DirectoryEntry
-            Get
-                Return New DirectoryEntry(PathOf(Stubs.DirectoryStore.ParentDn(Dn())), Username, Password, AuthenticationType)
             End Get
         End Property
 
@@ -268,11 +244,6 @@ Namespace System.DirectoryServices
             If _security IsNot Nothing Then _security.Modified = False
         End Sub
 
-        Public Sub RefreshCache()
-            Close()
-            EnsureLoaded()
-        End Sub
-
         ''' <summary>Reloads the named attributes, the constructed ones (canonicalName, primaryGroupToken) included.</summary>
         Public Sub RefreshCache(ByVal propertyNames As String())
             Dim o As Stubs.DirObject = Bind()
@@ -313,7 +284,7 @@ Namespace System.DirectoryServices
             Close()
         End Sub
 
-        ''' <summary>Calls an ADSI method (SetPassword, Members, Add, Remove, IsMember...); errors come wrapped, as through COM.</summary>
+        ''' <summary>Calls an ADSI method (SetPassword, Members, Add); errors come wrapped, as through COM.</summary>
         Public Function Invoke(ByVal methodName As String, ParamArray ByVal args As Object()) As Object
             Return Dispatch(methodName, Reflection.BindingFlags.InvokeMethod, args)
         End Function
@@ -357,16 +328,6 @@ Namespace System.DirectoryServices
             Dim child As New DirectoryEntry(_parent.PathOf(name & "," & _parent.Bind().Dn), _parent.Username, _parent.Password, _parent.AuthenticationType)
             child.NewClass = schemaClassName
             Return child
-        End Function
-
-        Public Function Find(ByVal name As String) As DirectoryEntry
-            Return Find(name, Nothing)
-        End Function
-
-        Public Function Find(ByVal name As String, ByVal schemaClassName As String) As DirectoryEntry
-            Dim o As Stubs.DirObject = Stubs.DirectoryStore.Find(name & "," & _parent.Bind().Dn)
-            If o Is Nothing OrElse (schemaClassName IsNot Nothing AndAlso Not o.IsA(schemaClassName)) Then Throw Stubs.DirectoryStore.ComError(Stubs.DirectoryStore.NoSuchObject)
-            Return New DirectoryEntry(_parent.PathOf(o.Dn), _parent.Username, _parent.Password, _parent.AuthenticationType)
         End Function
 
         ''' <summary>Deletes a child, which must be a leaf.</summary>
@@ -535,32 +496,11 @@ Namespace System.DirectoryServices
             Me.SearchRoot = searchRoot
         End Sub
 
-        Public Sub New(ByVal filter As String)
-            Me.Filter = filter
-        End Sub
-
-        Public Sub New(ByVal searchRoot As DirectoryEntry, ByVal filter As String)
-            Me.SearchRoot = searchRoot
-            Me.Filter = filter
-        End Sub
-
-        Public Sub New(ByVal searchRoot As DirectoryEntry, ByVal filter As String, ByVal propertiesToLoad As String())
-            Me.New(searchRoot, filter)
-            If propertiesToLoad IsNot Nothing Then Me.PropertiesToLoad.AddRange(propertiesToLoad)
-        End Sub
-
-        Public Sub New(ByVal searchRoot As DirectoryEntry, ByVal filter As String, ByVal propertiesToLoad As String(), ByVal scope As SearchScope)
-            Me.New(searchRoot, filter, propertiesToLoad)
-            SearchScope = scope
-        End Sub
-
         Public Property SearchRoot As DirectoryEntry
         Public Property Filter As String = "(objectClass=*)"
         Public Property SearchScope As SearchScope = SearchScope.Subtree
         Public ReadOnly Property PropertiesToLoad As New Specialized.StringCollection
         Public Property PropertyNamesOnly As Boolean
-        Public Property PageSize As Integer
-        Public Property SizeLimit As Integer
 
         Public Function FindOne() As SearchResult
             Dim all As SearchResultCollection = FindAll()
@@ -571,9 +511,8 @@ Namespace System.DirectoryServices
             Dim root As DirectoryEntry = If(SearchRoot, New DirectoryEntry())
             Dim f As Stubs.LdapFilter = Stubs.LdapFilter.Parse(Filter)
             Dim found As List(Of Stubs.DirObject) = Stubs.DirectoryStore.Search(root.Bind(), SearchScope, f)
-            If SizeLimit > 0 Then found = found.Take(SizeLimit).ToList()
             Dim names As List(Of String) = PropertiesToLoad.Cast(Of String)().ToList()
-            Return New SearchResultCollection(found.Select(Function(o) New SearchResult(root, o, names, PropertyNamesOnly)).ToList(), names.ToArray())
+            Return New SearchResultCollection(found.Select(Function(o) New SearchResult(root, o, names, PropertyNamesOnly)).ToList())
         End Function
     End Class
 
@@ -604,11 +543,8 @@ Namespace System.DirectoryServices
         Implements IEnumerable, IDisposable
         Private ReadOnly _results As List(Of SearchResult)
 
-        Public ReadOnly Property PropertiesLoaded As String()
-
-        Friend Sub New(ByVal results As List(Of SearchResult), ByVal propertiesLoaded As String())
+        Friend Sub New(ByVal results As List(Of SearchResult))
             _results = results
-            Me.PropertiesLoaded = propertiesLoaded
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -622,14 +558,6 @@ Namespace System.DirectoryServices
                 Return _results(index)
             End Get
         End Property
-
-        Public Function Contains(ByVal result As SearchResult) As Boolean
-            Return _results.Contains(result)
-        End Function
-
-        Public Function IndexOf(ByVal result As SearchResult) As Integer
-            Return _results.IndexOf(result)
-        End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return _results.GetEnumerator()

@@ -46,7 +46,6 @@ Namespace Stubs
         Friend Const Unwilling As Integer = &H80072035
         Friend Const NotLeaf As Integer = &H80072015
         Friend Const ValueExists As Integer = &H8007200D
-        Friend Const NoValue As Integer = &H8007200A
         Friend Const BadDn As Integer = &H80072032
         Friend Const Failed As Integer = &H80004005
 
@@ -60,7 +59,6 @@ Namespace Stubs
                     Case Unwilling : message = "The server is unwilling to process the request."
                     Case NotLeaf : message = "The directory service can perform the requested operation only on a leaf object."
                     Case ValueExists : message = "The specified directory service attribute or value already exists."
-                    Case NoValue : message = "The specified directory service attribute or value does not exist."
                     Case BadDn : message = "An invalid dn syntax has been specified."
                     Case Else : message = "Unspecified error"
                 End Select

@@ -6,7 +6,7 @@ Namespace WbemScripting
         ''' <summary>Connects to a namespace of a computer; credentials are taken as given (no sign-in here).</summary>
         Public Function ConnectServer(Optional strServer As String = "", Optional strNamespace As String = "",
                                       Optional strUser As String = "", Optional strPassword As String = "") As SWbemServices
-            If Not (String.Equals(strNamespace, "root\default", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(strNamespace, "root\cimv2", StringComparison.OrdinalIgnoreCase)) Then
+            If Not String.Equals(strNamespace, "root\default", StringComparison.OrdinalIgnoreCase) Then
                 Throw New Runtime.InteropServices.COMException("Invalid namespace ", &H8004100E)
             End If
             If Hosts.IsLocal(strServer) Then
@@ -33,14 +33,9 @@ Namespace WbemScripting
         Private Const ERROR_FILE_NOT_FOUND As Integer = 2
         Private Const ERROR_INVALID_PARAMETER As Integer = 87
 
+        ''' <summary>HKEY_CURRENT_USER, the one hive the program reads and writes.</summary>
         Private Shared Function Hive(hDefKey As Object) As Microsoft.Win32.RegistryKey
-            Select Case CLng(hDefKey) And &HFFFFFFFFL
-                Case &H80000000L : Return Microsoft.Win32.Registry.ClassesRoot
-                Case &H80000001L : Return Microsoft.Win32.Registry.CurrentUser
-                Case &H80000002L : Return Microsoft.Win32.Registry.LocalMachine
-                Case &H80000003L : Return Microsoft.Win32.Registry.Users
-                Case &H80000005L : Return Microsoft.Win32.Registry.CurrentConfig
-            End Select
+            If (CLng(hDefKey) And &HFFFFFFFFL) = &H80000001L Then Return Microsoft.Win32.Registry.CurrentUser
             Return Nothing
         End Function
 

@@ -28,7 +28,6 @@ Partial Class ResetPassword
         Me.PasswordTextBox = New System.Windows.Forms.TextBox()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.ConfirmPasswordTextBox = New System.Windows.Forms.TextBox()
-        Me.PassChangeCheckBox = New System.Windows.Forms.CheckBox()
         Me.AcceptButton = New System.Windows.Forms.Button()
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.SuspendLayout()
@@ -85,31 +84,21 @@ Partial Class ResetPassword
         Me.ConfirmPasswordTextBox.TabIndex = 5
         Me.ConfirmPasswordTextBox.UseSystemPasswordChar = True
         '
-        'PassChangeCheckBox
-        '
-        Me.PassChangeCheckBox.AutoSize = True
-        Me.PassChangeCheckBox.Location = New System.Drawing.Point(23, 120)
-        Me.PassChangeCheckBox.Name = "PassChangeCheckBox"
-        Me.PassChangeCheckBox.Size = New System.Drawing.Size(347, 17)
-        Me.PassChangeCheckBox.TabIndex = 6
-        Me.PassChangeCheckBox.Text = "El usuario debe cambiar la contraseña en el siguiente inicio de sesión"
-        Me.PassChangeCheckBox.UseVisualStyleBackColor = True
-        '
         'AcceptButton
         '
-        Me.AcceptButton.Location = New System.Drawing.Point(114, 155)
+        Me.AcceptButton.Location = New System.Drawing.Point(114, 120)
         Me.AcceptButton.Name = "AcceptButton"
         Me.AcceptButton.Size = New System.Drawing.Size(75, 23)
-        Me.AcceptButton.TabIndex = 7
+        Me.AcceptButton.TabIndex = 6
         Me.AcceptButton.Text = "Aceptar"
         Me.AcceptButton.UseVisualStyleBackColor = True
         '
         'CancelButton
         '
-        Me.CancelButton.Location = New System.Drawing.Point(205, 155)
+        Me.CancelButton.Location = New System.Drawing.Point(205, 120)
         Me.CancelButton.Name = "CancelButton"
         Me.CancelButton.Size = New System.Drawing.Size(75, 23)
-        Me.CancelButton.TabIndex = 8
+        Me.CancelButton.TabIndex = 7
         Me.CancelButton.Text = "Cancelar"
         Me.CancelButton.UseVisualStyleBackColor = True
         '
@@ -117,14 +106,13 @@ Partial Class ResetPassword
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(394, 195)
+        Me.ClientSize = New System.Drawing.Size(394, 160)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.UsuarioLabel)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.PasswordTextBox)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.ConfirmPasswordTextBox)
-        Me.Controls.Add(Me.PassChangeCheckBox)
         Me.Controls.Add(Me.AcceptButton)
         Me.Controls.Add(Me.CancelButton)
         Me.MaximizeBox = False
@@ -142,7 +130,6 @@ Partial Class ResetPassword
     Friend WithEvents PasswordTextBox As System.Windows.Forms.TextBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents ConfirmPasswordTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents PassChangeCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents AcceptButton As System.Windows.Forms.Button
     Friend WithEvents CancelButton As System.Windows.Forms.Button
 End Class

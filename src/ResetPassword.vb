@@ -10,7 +10,6 @@ Public Class ResetPassword
         UsuarioLabel.Text = logon
         PasswordTextBox.Text = ""
         ConfirmPasswordTextBox.Text = ""
-        PassChangeCheckBox.Checked = False
     End Sub
 
     Private Sub CancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
@@ -31,11 +30,6 @@ Public Class ResetPassword
             ' ChangePassword shows its own message when the directory refuses the password.
             UserClass.ChangePassword(Usuario, PasswordTextBox.Text)
             salida &= vbNewLine & "Contraseña restablecida"
-            If PassChangeCheckBox.Checked Then
-                ' pwdLastSet 0, set as NuevoUsuario sets it.
-                UserClass.MustChangePasswordNextLogon(UserClass.getUserDirectoryEntry(Usuario))
-                salida &= vbNewLine & "El usuario debe cambiar el password"
-            End If
         Catch ex As Exception
             MsgBox("Error al restablecer la contraseña " & ex.Message)
             salida &= vbNewLine & "Error: al restablecer la contraseña " & ex.Message

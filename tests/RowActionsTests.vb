@@ -83,14 +83,21 @@ Public Class RowActionsTests
         Return Date.UtcNow - Date.FromFileTimeUtc(UserClass.GetUserPropertyInt(logon, "pwdLastSet"))
     End Function
 
-    ' J7 Reset password: the directory sets the new password (pwdLastSet is now).
-    Public Sub ResetPasswordSetsThePassword()
+    ' J7 Reset password: a mismatched confirmation is refused (nothing set), then the directory sets
+    ' the new password (pwdLastSet is now).
+    Public Sub ResetPasswordRefusesMismatchThenSetsThePassword()
+        Dim afterMismatch As TimeSpan
         Ui.OnShown(Of ResetPassword)(Sub(f)
+                                          f.PasswordTextBox.Text = "Nueva.Clave1"
+                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave2"
+                                          f.AcceptButton.PerformClick()
+                                          afterMismatch = PasswordSetAgo("lmartin")
                                           f.PasswordTextBox.Text = "Nueva.Clave1"
                                           f.ConfirmPasswordTextBox.Text = "Nueva.Clave1"
                                           f.AcceptButton.PerformClick()
                                       End Sub)
         InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Reseteo Contraseña"))
+        Holds(Ui.Messages(0).Contains("no coinciden") AndAlso afterMismatch.TotalDays > 1, "mismatch refused")
         Holds(PasswordSetAgo("lmartin").TotalMinutes < 1, "password set now: " & String.Join(" | ", Ui.Messages))
     End Sub
 
@@ -222,25 +229,6 @@ Public Class RowActionsTests
                                                        f.NextButton.PerformClick()
                                                    End Sub)
         Same("", groupClass.GetGroupProperty("Todos", "legacyExchangeDN") & groupClass.GetGroupProperty("Todos", "mailNickname"), "mail attributes")
-    End Sub
-
-    ' Rules: ResetPassword refuses a mismatched confirmation (nothing set), then sets the password
-    ' with "must change at next logon" (pwdLastSet 0).
-    Public Sub ResetPasswordRefusesMismatchAndCanForceAChange()
-        Dim afterMismatch As TimeSpan
-        Ui.OnShown(Of ResetPassword)(Sub(f)
-                                          f.PasswordTextBox.Text = "Nueva.Clave1"
-                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave2"
-                                          f.AcceptButton.PerformClick()
-                                          afterMismatch = PasswordSetAgo("lmartin")
-                                          f.PasswordTextBox.Text = "Nueva.Clave1"
-                                          f.ConfirmPasswordTextBox.Text = "Nueva.Clave1"
-                                          f.PassChangeCheckBox.Checked = True
-                                          f.AcceptButton.PerformClick()
-                                      End Sub)
-        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Reseteo Contraseña"))
-        Holds(Ui.Messages(0).Contains("no coinciden") AndAlso afterMismatch.TotalDays > 1, "mismatch refused")
-        Same(0L, UserClass.GetUserPropertyInt("lmartin", "pwdLastSet"), "pwdLastSet")
     End Sub
 
     ' Rules: an enabled user cannot be deleted; a group needs no such step.

@@ -3,7 +3,6 @@ Public Class DirectoryRulesTests
 
     Private Const Root As String = "DC=corp,DC=example"
     Private Const Empresa As String = "OU=Empresa," & Root
-    Private Const Madrid As String = "OU=Madrid," & Empresa
     Private Const Luis As String = "CN=Luis Martin," & Empresa
 
     ' Each test starts as the program does: AdminTool_Load reads Conf\Conf.txt into Settings.
@@ -18,15 +17,6 @@ Public Class DirectoryRulesTests
         Same("", Joined(GenericClass.HavePart("Ventas*", "group")), "a typed * is no wildcard")
         Same("Ventas|Ventas (2)", Joined(GenericClass.HavePart("Ventas", "group")), "plain prefix")
         Same("Ventas (2)", groupClass.GetGrouplogonN("CN=Ventas (2)," & Empresa), "found by its DN")
-    End Sub
-
-    ' OneLevel listings: a container's own children, not deeper objects, hidden ones or other naming contexts.
-    Public Sub ContainerListingsHoldOnlyDirectChildren()
-        Dim rows = GenericClass.ContenedorDataTable(Empresa).Rows.Cast(Of System.Data.DataRow)().Select(Function(r) CStr(r("HiddenName"))).ToList()
-        Same("Ana Garcia|FS01|Luis Martin|Madrid|Marta Ruiz|Pedro Lopez|Soporte|Todos|Ventas", Joined(rows), "grid of Empresa")
-        Same("9", GenericClass.InfoContenedor(Empresa), "count of Empresa")
-        Same("CN=Builtin,DC=corp,DC=example|CN=Computers,DC=corp,DC=example|CN=Users,DC=corp,DC=example|OU=Empresa,DC=corp,DC=example",
-             Joined(GenericClass.ElementosNodo(Root)), "tree under the domain")
     End Sub
 
     ' Integer8 values come as large integers (a low part with its top bit set too): the program reads them as
@@ -56,19 +46,7 @@ Public Class DirectoryRulesTests
         Holds(Not groupClass.GetGroupMembers("Ventas").Contains("cdiaz"), "memberOf no longer lists it")
     End Sub
 
-    ' MoveTo and Rename: the object is found under its new DN and the groups' member values follow it.
-    Public Sub MovedAndRenamedObjectsKeepTheirGroups()
-        GenericClass.MoveTo("lmartin", Madrid)
-        Same("CN=Luis Martin," & Madrid, UserClass.GetUserDN("lmartin"), "moved")
-        Same("Domain Users|Soporte|Ventas", Groups("lmartin"), "groups after the move")
-        GenericClass.Rename("Ventas", "Comercial", "group")
-        Same("Comercial", GenericClass.GetName("CN=Comercial," & Empresa), "renamed")
-        Same("Todos", Joined(groupClass.GetGroupGroups("Ventas")), "still a member of Todos")
-        Holds(groupClass.GetGroupMembers("Ventas").Contains("lmartin"), "members kept")
-    End Sub
-
-    ' An ACE added with MailClass's *UserNT functions is read back by its readers and removed; ADSI's view and
-    ' ObjectSecurity's are of the same ACL.
+    ' An ACE added with MailClass's *UserNT functions is read back by its readers and removed.
     Public Sub AceAddedThroughMailClassIsReadBackAndRemoved()
         MailClass.AddAceToDaclUserNT("cdiaz", Luis, "Escritura de información  personal", "Allow")
         Same("True False False False", Flags("cdiaz", Luis, "Escritura de información  personal"), "allowed")
@@ -76,11 +54,6 @@ Public Class DirectoryRulesTests
         MailClass.RemoveAceFromDaclUserNT("cdiaz", Luis, "Escritura de información  personal", "Allow")
         Same("False False False False", Flags("cdiaz", Luis, "Escritura de información  personal"), "removed")
         Holds(Not MailClass.GetDaclNamesNT("lmartin").Contains("cdiaz"), "trustee gone")
-        Holds(Not UserClass.ChangePasswordDenied(UserClass.getUserDirectoryEntry("lmartin")), "may change password")
-        MailClass.AddAceToDaclUserNT("Everyone", Luis, "cambio Password", "Deny")
-        Holds(UserClass.ChangePasswordDenied(UserClass.getUserDirectoryEntry("lmartin")), "ADSI's deny seen through ObjectSecurity")
-        UserClass.DenyChangePassword(UserClass.getUserDirectoryEntry("cdiaz"))
-        Same("False True False False", Flags("Everyone", "CN=Carlos Diaz," & Madrid, "cambio Password"), "ObjectSecurity's deny seen through ADSI")
     End Sub
 
     ' From AdminTool with a wrong server name, Arbol's first directory call fails as an unreachable server

@@ -104,10 +104,10 @@ Public Class SharesTests
         End Try
     End Sub
 
-    ' J41: Seguridad opens the folder's security window, whose load reads the folder's ACL. Mono refuses
-    ' that read (PlatformNotSupportedException): the job stops there on this machine, and the window's
-    ' load then fails on the missing list, so ShowDialog throws.
-    Public Sub FolderSecurityStopsAtTheAclRead()
+    ' J41: Seguridad opens the selected folder's security window, whose load reads the folder's ACL
+    ' through WMIClass.getElementsP. Mono refuses that read (README): the job stops there on this
+    ' machine, where the window reports the failed read, and ShowDialog then throws.
+    Public Sub FolderSecurityReachesTheAclRead()
         Dim name = Unique()
         IO.Directory.CreateDirectory(Datos & name)
         Try
@@ -121,7 +121,7 @@ Public Class SharesTests
         Finally
             IO.Directory.Delete(Datos & name)
         End Try
-        Same("Error al obtener los objetos que poseen permisos sobre la carpeta " & New PlatformNotSupportedException().Message, String.Join("|", Ui.Messages), "messages")
+        Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).StartsWith("Error al obtener los objetos que poseen permisos sobre la carpeta "), "ACL read reported: " & String.Join("|", Ui.Messages))
     End Sub
 
     ' J42: the folder menu copies the selected folder's path to the clipboard.

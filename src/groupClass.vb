@@ -792,10 +792,10 @@ Public Class groupClass
 #Region "Interfaces"
 
     ''' <summary>
-    ''' COM view of the large-integer objects that ADSI returns for 64-bit attributes. The Guid must
-    ''' be the interface id ADSI uses for IADsLargeInteger, or the cast in
-    ''' GetGroupPropertyLargeInterval fails. The properties must stay in this order, HighPart before
-    ''' LowPart, because calls go through the COM vtable by position.
+    ''' COM view of the large-integer objects that ADSI returns for 64-bit attributes. The Guid is
+    ''' the interface id ADSI uses for IADsLargeInteger; GetGroupPropertyLargeInterval casts to
+    ''' ActiveDs.IADsLargeInteger, not to this interface. The properties must stay in this order,
+    ''' HighPart before LowPart, because calls go through the COM vtable by position.
     ''' </summary>
     <System.Runtime.InteropServices.ComImportAttribute()> _
     <System.Runtime.InteropServices.GuidAttribute("9068270b-0939-11D1-8be1-00c04fd8d503")> _

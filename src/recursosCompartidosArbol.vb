@@ -49,6 +49,7 @@ Public Class recursosCompartidosArbol
         ' The menu stays disabled until a node is selected, because AfterSelect sets which items
         ' apply.
         ContextMenuStrip1.Enabled = False
+        TreeView1.SelectedNode = Nothing
         TreeView1.Nodes.Clear()
         ' The root node's text is the server name, so every FullPath starts with it and "\\" &
         ' FullPath is the node's UNC path. For example, "FS01\Datos\Obra" becomes
@@ -68,6 +69,7 @@ Public Class recursosCompartidosArbol
         ContextMenuStrip1.Enabled = False
         Label2.Text = "Seleccione una carpeta para ver su dirección"
         Cursor = Cursors.WaitCursor
+        TreeView1.SelectedNode = Nothing
         TreeView1.Nodes.Clear()
         TreeView1.Nodes.Add("server", ServerComboBox.SelectedItem.ToString)
         crearArbolR("server", TreeView1.Nodes("server"))

@@ -68,6 +68,31 @@ Public Class SharesTests
         End Try
     End Sub
 
+    ' Issue 24: the tree rebuilt after Añadir Carpeta keeps no removed folder selected, so Añadir
+    ' and Eliminar ask for a folder and the program goes on; a folder selected again is deleted.
+    Public Sub RebuiltTreeKeepsNoFolderSelected()
+        Dim name = Unique()
+        Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)
+                                              d.NombreTextBox.Text = name
+                                              d.AcceptButton.PerformClick()
+                                          End Sub)
+        Try
+            OpenShares(Sub(f)
+                       Folder(f, "Datos")
+                       f.AddButton.PerformClick()
+                       f.AddButton.PerformClick()
+                       Same(1, Ui.Messages.Count, "Añadir's answer")
+                       f.deleteButton.PerformClick()
+                       Folder(f, "Datos\" & name)
+                       f.deleteButton.PerformClick()
+                   End Sub)
+            Same("Se debe de seleccionar una carpeta dentro de los recursos compartidos del servidor|Se ha de seleccionar una carpeta dentro de los recursos compartidos del servidor", String.Join("|", Ui.Messages), "answers")
+            Holds(Not IO.Directory.Exists(Datos & name), "folder deleted")
+        Finally
+            If IO.Directory.Exists(Datos & name) Then IO.Directory.Delete(Datos & name)
+        End Try
+    End Sub
+
     ' J39: Eliminar Carpeta deletes the selected folder with its content.
     Public Sub FolderIsDeleted()
         Dim name = Unique()

@@ -42,6 +42,23 @@ Public Class RowActionsTests
         Same("Luis|Ventas|FS01", String.Join("|", shown), "windows shown")
     End Sub
 
+    ' Issue 22: a right click on a row opens that row's own menu, its items drawn on it each time it
+    ' opens, and an item chosen there does its job.
+    Public Sub RightClickOnARowOpensItsMenu()
+        Dim menus As New List(Of String)
+        InEmpresa(Sub(a)
+                      For Each cn In {"Pedro Lopez", "Ventas", "FS01", "Pedro Lopez"}
+                          Dim m = Ui.RightClick(a, cn)
+                          Holds(m.Visible AndAlso m.Items.Cast(Of ToolStripItem)().All(Function(i) i.GetCurrentParent() Is m), cn & "'s menu shown with its items")
+                          menus.Add(cn & ":" & m.Items.Count)
+                          m.Close()
+                      Next
+                      Ui.RowMenu(a, "Pedro Lopez", "Habilitar")
+                  End Sub)
+        Same("Pedro Lopez:10|Ventas:6|FS01:7|Pedro Lopez:10", String.Join("|", menus), "menus shown")
+        Holds(Not UserClass.isDisabled("plopez"), "Pedro Lopez enabled")
+    End Sub
+
     ' J7 Move: Mover moves the user into the container picked in its tree.
     Public Sub MoveRowActionMovesTheObject()
         Ui.OnShown(Of Mover)(Sub(f)

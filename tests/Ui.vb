@@ -98,14 +98,18 @@ Public Module Ui
         r.Selected = True
     End Sub
 
-    ' Arbol: the row's context menu, built by the grid's handler as a right click would, and the
-    ' item with this text clicked.
-    Public Sub RowMenu(a As Arbol, cn As String, item As String)
+    ' Arbol: a right click on the row of the object whose CN is given, raised as Mono raises it
+    ' (the grid's cell mouse click); returns Arbol's row menu.
+    Public Function RightClick(a As Arbol, cn As String) As ContextMenuStrip
         Row(a, cn)
-        Dim rowIndex = a.DataGridView1.SelectedRows(0).Index
-        Dim e = DirectCast(Activator.CreateInstance(GetType(DataGridViewCellContextMenuStripNeededEventArgs), BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance, Nothing, New Object() {0, rowIndex}, Nothing), DataGridViewCellContextMenuStripNeededEventArgs)
-        GetType(Arbol).GetMethod("DataGridView1_CellContextMenuStripNeeded", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a, New Object() {a.DataGridView1, e})
-        e.ContextMenuStrip.Items.Cast(Of ToolStripItem)().First(Function(x) x.Text = item).PerformClick()
+        Dim e As New DataGridViewCellMouseEventArgs(0, a.DataGridView1.SelectedRows(0).Index, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        GetType(DataGridView).GetMethod("OnCellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {e})
+        Return DirectCast(GetType(Arbol).GetField("strip", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(a), ContextMenuStrip)
+    End Function
+
+    ' Arbol: the item with this text clicked in the row's menu that a right click opens.
+    Public Sub RowMenu(a As Arbol, cn As String, item As String)
+        RightClick(a, cn).Items.Cast(Of ToolStripItem)().First(Function(x) x.Text = item).PerformClick()
     End Sub
 
     Private Sub Hidden(sender As Object, e As EventArgs)

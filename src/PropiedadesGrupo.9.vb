@@ -32,6 +32,8 @@ Partial Public Class PropiedadesGrupo
     Private Sub ExchangeToolStripSplitButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExchangeToolStripSplitButton.Click
         If tieneMAilbox = False Then
             MsgBox("EL grupo no tiene correo")
+        Else
+            ExchangeToolStripSplitButton.ShowDropDown()
         End If
     End Sub
 

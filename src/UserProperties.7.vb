@@ -296,6 +296,8 @@ Partial Public Class UserProperties
     Private Sub ExchangeToolStripSplitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExchangeToolStripSplitButton.Click
         If tieneMAilbox = False Then
             MsgBox("EL usuario no tiene buzón de correo")
+        Else
+            ExchangeToolStripSplitButton.ShowDropDown()
         End If
     End Sub
     ''' <summary>

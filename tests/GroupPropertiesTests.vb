@@ -180,6 +180,8 @@ Public Class GroupPropertiesTests
                              End Sub)
         Props("Todos",
               Sub(f)
+                  f.ExchangeToolStripSplitButton.PerformClick()
+                  Holds(f.ExchangeToolStripSplitButton.DropDown.Visible, "Exchange menu opened (issue 25)")
                   f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
                   f.NewmailButton.PerformClick()
                   f.emailListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "plantilla@corp.example").Selected = True

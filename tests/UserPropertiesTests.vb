@@ -142,6 +142,27 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Issue 25: a click on Exchange, raised as Mono raises it (the button's Click), opens its menu for
+    ' a user with a mailbox, whose items open their panels; a user without one is told so.
+    Public Sub ExchangeButtonOpensItsMenu()
+        Dim opened = "", addresses = False
+        Props("Ana Garcia",
+              Sub(f)
+                  f.ExchangeToolStripSplitButton.PerformClick()
+                  opened = f.ExchangeToolStripSplitButton.DropDown.Visible.ToString()
+                  f.ExchangeToolStripSplitButton.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Direcciones de correo").PerformClick()
+                  addresses = f.emailListView.Items.Count > 0 AndAlso f.emailListView.Visible
+              End Sub)
+        Props("Pedro Lopez",
+              Sub(f)
+                  f.ExchangeToolStripSplitButton.PerformClick()
+                  opened &= " " & f.ExchangeToolStripSplitButton.DropDown.Visible.ToString()
+              End Sub)
+        Same("True False", opened, "menu opened for Ana Garcia, Pedro Lopez")
+        Holds(addresses, "addresses listed")
+        Same("EL usuario no tiene buzón de correo", String.Join("|", Ui.Messages), "messages")
+    End Sub
+
     ' J14 Exchange features: OWA, POP3 and Outlook Mobile Access disabled.
     Public Sub ExchangeFeaturesSaveAndShow()
         Dim shown = ""

@@ -549,34 +549,37 @@ Public Class PermisosBuzon
 
             'Cambiar seleccion a primer elemento para que no salga una excepción
             seleccionado = 0
-            ' The grid is reset to the first cached entry, and UGNameLabel to its name.
-            Me.UGNameLabel.Text = TodosPermisos(0).usuario
-            For i As Integer = 0 To 4
+            ' The grid is reset to the first cached entry, and UGNameLabel to its name. If none is
+            ' left, both keep what they showed.
+            If TodosPermisos.Count > 0 Then
+                Me.UGNameLabel.Text = TodosPermisos(0).usuario
+                For i As Integer = 0 To 4
 
-                If TodosPermisos(0).perms(i).allow Then
-                    UsersView.Items(i).SubItems(1).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoA Then
-                        UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                    If TodosPermisos(0).perms(i).allow Then
+                        UsersView.Items(i).SubItems(1).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoA Then
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        End If
                     Else
                         UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        UsersView.Items(i).SubItems(1).Text = Chr(168)
                     End If
-                Else
-                    UsersView.Items(i).SubItems(1).ForeColor = Color.Black
-                    UsersView.Items(i).SubItems(1).Text = Chr(168)
-                End If
 
-                If TodosPermisos(0).perms(i).deny Then
-                    UsersView.Items(i).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoD Then
-                        UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                    If TodosPermisos(0).perms(i).deny Then
+                        UsersView.Items(i).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoD Then
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.Black
+                        End If
                     Else
                         UsersView.Items(i).SubItems(2).ForeColor = Color.Black
+                        UsersView.Items(i).SubItems(2).Text = Chr(168)
                     End If
-                Else
-                    UsersView.Items(i).SubItems(2).ForeColor = Color.Black
-                    UsersView.Items(i).SubItems(2).Text = Chr(168)
-                End If
-            Next
+                Next
+            End If
 
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True

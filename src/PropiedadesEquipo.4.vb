@@ -22,35 +22,37 @@ Partial Public Class PropiedadesEquipo
                 Next
             Next
             seleccionado = 0
-            UGNameLabel.Text = TodosPermisos(0).usuario
-            ' 0 to 19 covers the 20 rows built on the first security visit. Chr(254) marks a set
-            ' permission and Chr(168) an unset one, drawn in the Wingdings font of those cells.
-            For i = 0 To 19
-                If TodosPermisos(0).perms(i).allow Then
-                    PermisListView.Items(i).SubItems(1).Text = Chr(254)
-                    ' DarkGray is used when fijoA or fijoD is set for that permission; other marks
-                    ' stay Black.
-                    If TodosPermisos(0).perms(i).fijoA Then
-                        PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
+            If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = TodosPermisos(0).usuario
+                ' 0 to 19 covers the 20 rows built on the first security visit. Chr(254) marks a set
+                ' permission and Chr(168) an unset one, drawn in the Wingdings font of those cells.
+                For i = 0 To 19
+                    If TodosPermisos(0).perms(i).allow Then
+                        PermisListView.Items(i).SubItems(1).Text = Chr(254)
+                        ' DarkGray is used when fijoA or fijoD is set for that permission; other marks
+                        ' stay Black.
+                        If TodosPermisos(0).perms(i).fijoA Then
+                            PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
+                        Else
+                            PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
+                        End If
                     Else
+                        PermisListView.Items(i).SubItems(1).Text = Chr(168)
                         PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
                     End If
-                Else
-                    PermisListView.Items(i).SubItems(1).Text = Chr(168)
-                    PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
-                End If
-                If TodosPermisos(0).perms(i).deny Then
-                    PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(i).fijoD Then
-                        PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                    If TodosPermisos(0).perms(i).deny Then
+                        PermisListView.Items(i).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(i).fijoD Then
+                            PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                        Else
+                            PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
+                        End If
                     Else
+                        PermisListView.Items(i).SubItems(2).Text = Chr(168)
                         PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
                     End If
-                Else
-                    PermisListView.Items(i).SubItems(2).Text = Chr(168)
-                    PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
-                End If
-            Next
+                Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True

@@ -680,7 +680,7 @@ Partial Public Class PropiedadesEquipo
                         End Try
 
 
-                        TodosPermisos.RemoveAt(usuarioborrado)
+                        If usuarioborrado < TodosPermisos.Count AndAlso TodosPermisos(usuarioborrado).usuario = UsersToRemove(j) Then TodosPermisos.RemoveAt(usuarioborrado)
 
                     End If
                 Next

@@ -589,7 +589,7 @@ Partial Public Class PropiedadesEquipo
                             MemberOfPanel.Visible = False
                             ObjectPanel.Visible = False
                         End Try
-                        TodosPermisos.RemoveAt(agi)
+                        If agi < TodosPermisos.Count AndAlso TodosPermisos(agi).usuario = UsersToRemove(i) Then TodosPermisos.RemoveAt(agi)
                     End If
                 Next
             End If

@@ -1262,7 +1262,7 @@ Partial Public Class PropiedadesGrupo
                                 Call SelectSecurity()
                             End Try
 
-                            TodosPermisos.RemoveAt(indexuserName)
+                            If indexuserName < TodosPermisos.Count AndAlso TodosPermisos(indexuserName).usuario = UsersToRemove.Item(indexusers) Then TodosPermisos.RemoveAt(indexuserName)
 
                         End If
 

@@ -1763,19 +1763,19 @@ Partial Public Class PropiedadesGrupo
                         End If
                     Next
                 End If
-                Dim userstoremove As IList(Of String)
+                Dim daclnames As IList(Of String)
 
                 If usersremove Then
                     ' Matching here uses Contains rather than the exact comparison used elsewhere,
                     ' so a bare name also matches a DACL entry that carries a prefix. Example: a
                     ' DACL name ending in "\ana" contains "ana".
-                    userstoremove = MailClass.GetDaclNamesNT(Grupo)
+                    daclnames = MailClass.GetDaclNamesNT(Grupo)
 
                     LogString = LogString & vbNewLine & "Quitar todos los permisos respecto al grupo a:"
                     For i As Integer = 0 To UsersToRemove.Count - 1
                         Dim encontrado As Boolean = False
-                        For J As Integer = 0 To userstoremove.Count - 1
-                            If userstoremove(J).Contains(UsersToRemove(i)) Then
+                        For J As Integer = 0 To daclnames.Count - 1
+                            If daclnames(J).Contains(UsersToRemove(i)) Then
                                 encontrado = True
                             End If
                         Next
@@ -1808,10 +1808,10 @@ Partial Public Class PropiedadesGrupo
                                 ObjectPanel.Visible = False
                                 SecurityPanel.Visible = True
                             End Try
-                            ' The local entry is dropped even when RemoveAces threw, so the
-                            ' in-memory list can stop showing permissions that are still on the
-                            ' object.
-                            TodosPermisos.RemoveAt(borrar)
+                            ' The trustee's own entry, if Quitar left one, is dropped even when
+                            ' RemoveAces threw, so the in-memory list can stop showing permissions
+                            ' that are still on the object.
+                            If borrar < TodosPermisos.Count AndAlso TodosPermisos(borrar).usuario = UsersToRemove(i) Then TodosPermisos.RemoveAt(borrar)
                         End If
                     Next
                 End If

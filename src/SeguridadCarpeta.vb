@@ -655,32 +655,34 @@ Public Class SeguridadCarpeta
             Next
             seleccionado = 0
             ' The grid then shows the entry now at index 0, which after edits need not be the
-            ' first row of UsersListView.
-            UGNameLabel.Text = TodosPermisos.Item(0).usuario
-            For i As Integer = 0 To 5
-                If TodosPermisos.Item(0).perms(i).allow Then
-                    UsersView.Items.Item(i).SubItems.Item(1).Text = Chr(254)
-                    If TodosPermisos.Item(0).perms(i).fijoA Then
-                        UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+            ' first row of UsersListView. If none is left, it keeps what it showed.
+            If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = TodosPermisos.Item(0).usuario
+                For i As Integer = 0 To 5
+                    If TodosPermisos.Item(0).perms(i).allow Then
+                        UsersView.Items.Item(i).SubItems.Item(1).Text = Chr(254)
+                        If TodosPermisos.Item(0).perms(i).fijoA Then
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        End If
                     Else
-                        UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                        UsersView.Items.Item(i).SubItems(1).ForeColor = Color.Black
+                        UsersView.Items.Item(i).SubItems.Item(1).Text = Chr(168)
                     End If
-                Else
-                    UsersView.Items.Item(i).SubItems(1).ForeColor = Color.Black
-                    UsersView.Items.Item(i).SubItems.Item(1).Text = Chr(168)
-                End If
-                If TodosPermisos.Item(0).perms(i).deny Then
-                    UsersView.Items.Item(i).SubItems.Item(2).Text = Chr(254)
-                    If TodosPermisos.Item(0).perms(i).fijoD Then
-                        UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                    If TodosPermisos.Item(0).perms(i).deny Then
+                        UsersView.Items.Item(i).SubItems.Item(2).Text = Chr(254)
+                        If TodosPermisos.Item(0).perms(i).fijoD Then
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            UsersView.Items(i).SubItems(2).ForeColor = Color.Black
+                        End If
                     Else
-                        UsersView.Items(i).SubItems(2).ForeColor = Color.Black
+                        UsersView.Items.Item(i).SubItems(2).ForeColor = Color.Black
+                        UsersView.Items.Item(i).SubItems.Item(2).Text = Chr(168)
                     End If
-                Else
-                    UsersView.Items.Item(i).SubItems(2).ForeColor = Color.Black
-                    UsersView.Items.Item(i).SubItems.Item(2).Text = Chr(168)
-                End If
-            Next
+                Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True

@@ -2275,9 +2275,9 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = True
                         End Try
-                        ' The local entry is dropped after the attempt, whether or not RemoveAces
-                        ' threw.
-                        TodosPermisos.RemoveAt(pos)
+                        ' The trustee's own entry, if Quitar left one, is dropped after the attempt,
+                        ' whether or not RemoveAces threw.
+                        If pos < TodosPermisos.Count AndAlso TodosPermisos(pos).usuario = UsersToRemove(i) Then TodosPermisos.RemoveAt(pos)
                     End If
                 Next
                 ' The flag is reset after every name in UsersToRemove was handled.

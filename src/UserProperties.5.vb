@@ -2465,7 +2465,7 @@ Partial Public Class UserProperties
                             MemberOfPanel.Visible = False
                             SecurityPanel.Visible = True
                         End Try
-                        TodosPermisos.RemoveAt(posicion)
+                        If posicion < TodosPermisos.Count AndAlso TodosPermisos(posicion).usuario = UsersToRemove(l) Then TodosPermisos.RemoveAt(posicion)
                     End If
                 Next
                 ' usersremove is cleared after every listed name has been tried.

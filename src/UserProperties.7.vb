@@ -372,31 +372,33 @@ Partial Public Class UserProperties
                 Next
             Next
             seleccionado = 0
-            UGNameLabel.Text = UsersGroupsListView.Items(0).Text
-            For n As Integer = 0 To 27
-                If TodosPermisos(0).perms(n).allow = True Then
-                    PermisListView.Items(n).SubItems(1).Text = Chr(254)
-                    If TodosPermisos(0).perms(n).fijoA = True Then
-                        PermisListView.Items(n).SubItems(1).ForeColor = Color.DarkGray
+            If TodosPermisos.Count > 0 Then
+                UGNameLabel.Text = UsersGroupsListView.Items(0).Text
+                For n As Integer = 0 To 27
+                    If TodosPermisos(0).perms(n).allow = True Then
+                        PermisListView.Items(n).SubItems(1).Text = Chr(254)
+                        If TodosPermisos(0).perms(n).fijoA = True Then
+                            PermisListView.Items(n).SubItems(1).ForeColor = Color.DarkGray
+                        Else
+                            PermisListView.Items(n).SubItems(1).ForeColor = Color.Black
+                        End If
                     Else
+                        PermisListView.Items(n).SubItems(1).Text = Chr(168)
                         PermisListView.Items(n).SubItems(1).ForeColor = Color.Black
                     End If
-                Else
-                    PermisListView.Items(n).SubItems(1).Text = Chr(168)
-                    PermisListView.Items(n).SubItems(1).ForeColor = Color.Black
-                End If
-                If TodosPermisos(0).perms(n).deny = True Then
-                    PermisListView.Items(n).SubItems(2).Text = Chr(254)
-                    If TodosPermisos(0).perms(n).fijoD = True Then
-                        PermisListView.Items(n).SubItems(2).ForeColor = Color.DarkGray
+                    If TodosPermisos(0).perms(n).deny = True Then
+                        PermisListView.Items(n).SubItems(2).Text = Chr(254)
+                        If TodosPermisos(0).perms(n).fijoD = True Then
+                            PermisListView.Items(n).SubItems(2).ForeColor = Color.DarkGray
+                        Else
+                            PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
+                        End If
                     Else
+                        PermisListView.Items(n).SubItems(2).Text = Chr(168)
                         PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
                     End If
-                Else
-                    PermisListView.Items(n).SubItems(2).Text = Chr(168)
-                    PermisListView.Items(n).SubItems(2).ForeColor = Color.Black
-                End If
-            Next
+                Next
+            End If
             AcceptButton.Enabled = True
             ApplyButton.Enabled = True
             CancelButton.Enabled = True

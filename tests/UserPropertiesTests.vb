@@ -359,6 +359,63 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Security of a user, group and computer (Aplicar on one object, Aceptar on another) and a
+    ' mailbox's rights: the first shown trustee and one more removed, each clicked then Quitar or
+    ' Eliminar. No error box; both are gone from the ACLs, the others stay (issue 23).
+    Public Sub SecurityRemovesTheFirstShownTrusteeAndOneMore()
+        Dim quit = Sub(lv As ListView, b As Button, other As String)
+                       For Each n In {lv.Items(0).Text, other}
+                           lv.SelectedItems.Clear()
+                           lv.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = n).Selected = True
+                           Click(lv)
+                           b.PerformClick()
+                       Next
+                   End Sub
+        Props("Pedro Lopez",
+              Sub(f)
+                  Dim a = CType(f.Owner, Arbol)
+                  Try
+                      f.SecurityToolStripButton.PerformClick()
+                      quit(f.UsersGroupsListView, f.RemovePButton, "Domain Admins")
+                      f.ApplyButton.PerformClick()
+                      Ui.RowMenu(a, "Ana Garcia", "Propiedades")
+                      Dim u = a.OwnedForms.OfType(Of UserProperties)().Last()
+                      Dialog(u.OpcionesAvanzadasToolStripMenuItem, u.MailboxRightsButton)
+                      Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                      quit(d.UsersListView, d.RemoveButton, "SELF")
+                      d.ApplyButton.PerformClick()
+                      d.Close()
+                      u.SecurityToolStripButton.PerformClick()
+                      quit(u.UsersGroupsListView, u.RemovePButton, "Domain Admins")
+                      u.AcceptButton.PerformClick()
+                      For Each cn In {"Ventas", "Todos"}
+                          Ui.RowMenu(a, cn, "Propiedades")
+                          Dim g = a.OwnedForms.OfType(Of PropiedadesGrupo)().Last()
+                          g.SecurityToolStripButton.PerformClick()
+                          quit(g.UsersGroupsListView, g.RemovePButton, "Domain Admins")
+                          If cn = "Ventas" Then g.ApplyButton.PerformClick() : g.Close() Else g.AcceptButton.PerformClick()
+                      Next
+                      For Each cn In {"FS01", "PC01"}
+                          If cn = "PC01" Then Ui.Container(a, "CN=Computers,DC=corp,DC=example")
+                          Ui.RowMenu(a, cn, "Propiedades")
+                          Dim c = a.OwnedForms.OfType(Of PropiedadesEquipo)().Last()
+                          c.SecurityStripButton.PerformClick()
+                          quit(c.UsersGroupsListView, c.RemovePButton, "Domain Admins")
+                          If cn = "FS01" Then c.ApplyButton.PerformClick() : c.Close() Else c.AcceptButton.PerformClick()
+                      Next
+                  Finally
+                      ' Arbol does not close while it owns an open window; a failed step leaves some.
+                      a.OwnedForms.ToList().ForEach(Sub(w) w.Close())
+                  End Try
+              End Sub)
+        Quiet()
+        For Each o In {"plopez", "agarcia", "Ventas", "Todos", "FS01$", "PC01$"}
+            Dim names = MailClass.GetDaclNamesNT(o)
+            Holds(Not names.Contains("Account Operators") AndAlso Not names.Contains("Domain Admins") AndAlso names.Contains("SYSTEM"), o & " lists: " & String.Join(",", names))
+        Next
+        Same("", String.Join(",", MailClass.GetDaclNames("agarcia")), "mailbox trustees left")
+    End Sub
+
     ' After the Security panel is opened twice, an edit still enables Aplicar; Cancelar drops it.
     Public Sub EditsEnableApplyAfterSecurityTwiceAndCancelDrops()
         Dim applyEnabled = False

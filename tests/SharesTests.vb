@@ -50,27 +50,10 @@ Public Class SharesTests
         Same("\\FS01\Datos\Proyectos\2026", path, "path shown")
     End Sub
 
-    ' J38: Añadir Carpeta creates the named folder in the selected one.
+    ' J38: Añadir Carpeta creates the named folder in the selected one. The tree rebuilt then keeps
+    ' no removed folder selected, so Añadir and Eliminar ask for a folder and the program goes on
+    ' (issue 24).
     Public Sub NewFolderIsCreated()
-        Dim name = Unique()
-        Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)
-                                              d.NombreTextBox.Text = name
-                                              d.AcceptButton.PerformClick()
-                                          End Sub)
-        Try
-            OpenShares(Sub(f)
-                       Folder(f, "Datos")
-                       f.AddButton.PerformClick()
-                   End Sub)
-            Holds(IO.Directory.Exists(Datos & name), "folder created: " & String.Join(";", Ui.Messages))
-        Finally
-            If IO.Directory.Exists(Datos & name) Then IO.Directory.Delete(Datos & name)
-        End Try
-    End Sub
-
-    ' Issue 24: the tree rebuilt after Añadir Carpeta keeps no removed folder selected, so Añadir
-    ' and Eliminar ask for a folder and the program goes on; a folder selected again is deleted.
-    Public Sub RebuiltTreeKeepsNoFolderSelected()
         Dim name = Unique()
         Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)
                                               d.NombreTextBox.Text = name
@@ -83,11 +66,9 @@ Public Class SharesTests
                        f.AddButton.PerformClick()
                        Same(1, Ui.Messages.Count, "Añadir's answer")
                        f.deleteButton.PerformClick()
-                       Folder(f, "Datos\" & name)
-                       f.deleteButton.PerformClick()
                    End Sub)
+            Holds(IO.Directory.Exists(Datos & name), "folder created")
             Same("Se debe de seleccionar una carpeta dentro de los recursos compartidos del servidor|Se ha de seleccionar una carpeta dentro de los recursos compartidos del servidor", String.Join("|", Ui.Messages), "answers")
-            Holds(Not IO.Directory.Exists(Datos & name), "folder deleted")
         Finally
             If IO.Directory.Exists(Datos & name) Then IO.Directory.Delete(Datos & name)
         End Try

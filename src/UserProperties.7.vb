@@ -375,7 +375,7 @@ Partial Public Class UserProperties
             Next
             seleccionado = 0
             If TodosPermisos.Count > 0 Then
-                UGNameLabel.Text = UsersGroupsListView.Items(0).Text
+                UGNameLabel.Text = TodosPermisos(0).usuario
                 For n As Integer = 0 To 27
                     If TodosPermisos(0).perms(n).allow = True Then
                         PermisListView.Items(n).SubItems(1).Text = Chr(254)

@@ -892,10 +892,8 @@ Partial Public Class UserProperties
                 End If
                 If TextBox3.Text <> "" Then
                     ' The drive and the path are checked together as a "shared" address, but only
-                    ' TextBox3 goes into homeDirectory and the drive goes into homeDrive. An item
-                    ' must be selected: with SelectedItem set to Nothing the ToString call throws,
-                    ' and the outer handler ends the application.
-                    If AddressCheck(HConnComboBox1.SelectedItem.ToString() + TextBox3.Text, "shared") = True Then
+                    ' TextBox3 goes into homeDirectory and the drive goes into homeDrive.
+                    If AddressCheck(HConnComboBox1.Text + TextBox3.Text, "shared") = True Then
                         Cambios = Cambios + vbCrLf + "Cambio en la dirección del directorio home" + HlocPathTextBox.Text
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", TextBox3.Text)
@@ -937,7 +935,7 @@ Partial Public Class UserProperties
                                 MsgBox("Elija la unidad que conectar")
                                 haycambio = True
                             Else
-                                UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.SelectedItem.ToString())
+                                UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.Text)
                                 ' The folder is checked with WMIClass.isDirectory only after the
                                 ' attributes are written. A missing folder produces a warning only
                                 ' and is not created here.
@@ -946,7 +944,7 @@ Partial Public Class UserProperties
 
                                 End If
                             End If
-                        Catch excep As Exception When HConnComboBox1.SelectedItem.ToString() = ""
+                        Catch excep As Exception When HConnComboBox1.Text = ""
                             haycambio = True
                             MsgBox("La unidad de la home no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La unidad de la home no puede ser un campo vacío " + excep.Message

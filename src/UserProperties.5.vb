@@ -971,7 +971,7 @@ Partial Public Class UserProperties
                 If Not TextBox3.Text = "" Then
                     ' The combo's item text is joined to the path with no separator added, and
                     ' AddressCheck validates the joined string as "shared".
-                    If AddressCheck(HConnComboBox1.SelectedItem.ToString & TextBox3.Text, "shared") Then
+                    If AddressCheck(HConnComboBox1.Text & TextBox3.Text, "shared") Then
                         cambioslog = cambioslog & vbCrLf & "Cambio en la dirección del directorio home" & TextBox3.Text
                         Try
                             ' homeDirectory gets only the path from TextBox3. The drive goes into
@@ -1020,7 +1020,7 @@ Partial Public Class UserProperties
                                 MsgBox("Elija la unidad que conectar")
                                 cambiosrealizados = True
                             Else
-                                UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.SelectedItem.ToString)
+                                UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.Text)
                                 ' A missing folder only produces a warning. The account keeps the
                                 ' new values, and cambiosrealizados is not set, so the form can
                                 ' still close.
@@ -1029,7 +1029,7 @@ Partial Public Class UserProperties
                                 End If
                             End If
 
-                        Catch ex As Exception When HConnComboBox1.SelectedItem.ToString = "" 'El nombre de la unidad no puede ser ""
+                        Catch ex As Exception When HConnComboBox1.Text = "" 'El nombre de la unidad no puede ser ""
                             cambiosrealizados = True
                             MsgBox("La unidad de la home no puede ser un campo vacío " & ex.Message)
                             cambioslog = cambioslog & vbCrLf & "Error: La unidad de la home no puede ser un campo vacío " & ex.Message

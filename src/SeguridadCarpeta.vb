@@ -108,6 +108,8 @@ Public Class SeguridadCarpeta
         Catch ex As Exception
             MsgBox("Error al obtener los objetos que poseen permisos sobre la carpeta " & ex.Message)
             error1 = True
+            Me.Close()
+            Exit Sub
         End Try
         For i = 0 To lista.Count - 1
             Dim lvi As ListViewItem

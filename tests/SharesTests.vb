@@ -112,22 +112,22 @@ Public Class SharesTests
 
     ' J41: Seguridad opens the selected folder's security window, whose load reads the folder's ACL
     ' through WMIClass.getElementsP. Mono refuses that read (README): the job stops there on this
-    ' machine, where the window reports the failed read, and ShowDialog then throws.
+    ' machine, where the window reports the failed read and closes, and Recursos compartidos goes on.
     Public Sub FolderSecurityReachesTheAclRead()
-        Dim name = Unique()
+        Dim name = Unique(), copied = ""
         IO.Directory.CreateDirectory(Datos & name)
         Try
             OpenShares(Sub(f)
                            Folder(f, "Datos\" & name)
-                           Try
-                               f.SeguridadToolStripMenuItem.PerformClick()
-                           Catch ex As ObjectDisposedException
-                           End Try
+                           f.SeguridadToolStripMenuItem.PerformClick()
+                           f.CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.PerformClick()
+                           copied = Clipboard.GetText()
                        End Sub)
         Finally
             IO.Directory.Delete(Datos & name)
         End Try
         Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).StartsWith("Error al obtener los objetos que poseen permisos sobre la carpeta "), "ACL read reported: " & String.Join("|", Ui.Messages))
+        Same(Datos & name, copied, "path copied after the report")
     End Sub
 
     ' J42: the folder menu copies the selected folder's path to the clipboard.

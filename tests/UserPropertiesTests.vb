@@ -104,6 +104,20 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' A home drive typed into its box, with no item selected, is saved with Aplicar (issue 31).
+    Public Sub ProfileSavesATypedHomeDrive()
+        Props("Ana Garcia",
+              Sub(f)
+                  f.ProfileToolStripButton.PerformClick()
+                  ' Typed into the box's own text area (Mono's field), as the keyboard does.
+                  f.HConnComboBox1.SelectedIndex = -1
+                  CType(GetType(ComboBox).GetField("textbox_ctrl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f.HConnComboBox1), TextBox).Text = "K:"
+                  f.TextBox3.Text = "\\FS01\Datos\ana"
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("K:", UserClass.GetUserProperty("agarcia", "homeDrive"), "home drive")
+    End Sub
+
     ' J12 Exchange general: the alias.
     Public Sub ExchangeGeneralSavesAlias()
         Dim shown = ""
@@ -384,6 +398,7 @@ Public Class UserPropertiesTests
     ' mailbox's rights: the first shown trustee and one more removed, each clicked then Quitar or
     ' Eliminar. No error box; both are gone from the ACLs, the others stay (issue 23).
     Public Sub SecurityRemovesTheFirstShownTrusteeAndOneMore()
+        Dim shown = "", right = "", before = True
         Dim quit = Sub(lv As ListView, b As Button, other As String)
                        For Each n In {lv.Items(0).Text, other}
                            lv.SelectedItems.Clear()
@@ -407,7 +422,14 @@ Public Class UserPropertiesTests
                       d.ApplyButton.PerformClick()
                       d.Close()
                       u.SecurityToolStripButton.PerformClick()
+                      Pick("cdiaz")
+                      u.AddPButton.PerformClick()
                       quit(u.UsersGroupsListView, u.RemovePButton, "Domain Admins")
+                      ' The label names the trustee whose rights the grid shows, and a tick goes to it.
+                      shown = u.UGNameLabel.Text
+                      right = u.PermisListView.Items(3).Text
+                      before = MailClass.GetAcePermissionUserNT(shown, GenericClass.GetDN("agarcia"), right)(0)
+                      Cell(u.PermisListView, 3, 320)
                       u.AcceptButton.PerformClick()
                       For Each cn In {"Ventas", "Todos"}
                           Ui.RowMenu(a, cn, "Propiedades")
@@ -435,6 +457,7 @@ Public Class UserPropertiesTests
             Holds(Not names.Contains("Account Operators") AndAlso Not names.Contains("Domain Admins") AndAlso names.Contains("SYSTEM"), o & " lists: " & String.Join(",", names))
         Next
         Same("", String.Join(",", MailClass.GetDaclNames("agarcia")), "mailbox trustees left")
+        Holds(Not before AndAlso MailClass.GetAcePermissionUserNT(shown, GenericClass.GetDN("agarcia"), right)(0), right & " unticked, then allowed to " & shown)
     End Sub
 
     ' After the Security panel is opened twice, an edit still enables Aplicar; Cancelar drops it.

@@ -8,6 +8,11 @@ Public Class IExplorer
     ''' </summary>
     Dim local As Boolean
     Dim EquipoAceptado As Boolean = False
+    Public Sub New()
+        InitializeComponent()
+        ' Mono lays an auto-sized form out smaller than its controls: there it keeps its designed size.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AutoSize = False
+    End Sub
 
     'Cargar los datos de la configuración del Internet Explorer de un equipo(mediante SearchButton)
     Private Sub SearchButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchButton.Click

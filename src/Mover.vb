@@ -5,6 +5,11 @@
 Public Class Mover
     Private Actual_OU As String
     Private objeto
+    Public Sub New()
+        InitializeComponent()
+        ' Mono lays an auto-sized form out smaller than its controls: there it keeps its designed size.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AutoSize = False
+    End Sub
     Friend Sub LoadObject(ByVal obj As String)
         objeto = obj
     End Sub

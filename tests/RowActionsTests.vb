@@ -70,6 +70,27 @@ Public Class RowActionsTests
         Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
     End Sub
 
+    ' Issue 29: Mover opens with its Aceptar in its client area and moves every time it is chosen.
+    Public Sub MoverShowsAceptarAndMovesEachTime()
+        Dim inView As New List(Of Boolean)
+        For Each dns In {({Empresa, Madrid}), ({"CN=Users,DC=corp,DC=example"})}
+            Ui.OnShown(Of Mover)(Sub(f)
+                                     inView.Add(f.RectangleToScreen(f.ClientRectangle).Contains(f.AcceptButton.RectangleToScreen(f.AcceptButton.ClientRectangle)))
+                                     f.TreeView1.SelectedNode = f.TreeView1.Nodes(0)
+                                     For Each dn In dns
+                                         f.TreeView1.SelectedNode = f.TreeView1.SelectedNode.Nodes(dn)
+                                     Next
+                                     f.AcceptButton.PerformClick()
+                                 End Sub)
+        Next
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Ana Garcia", "Mover")
+                      Ui.RowMenu(a, "Ventas", "Mover")
+                  End Sub)
+        Same("True True", String.Join(" ", inView), "Aceptar in view each time")
+        Same("CN=Ana Garcia," & Madrid & "|CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("agarcia") & "|" & GenericClass.GetDN("Ventas"), "new DNs")
+    End Sub
+
     ' J7 Delete: a user, once disabled, is deleted with its mailbox.
     Public Sub DeleteRowActionDeletesTheUserAndMailbox()
         Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())

@@ -59,19 +59,9 @@ Public Class RowActionsTests
         Holds(Not UserClass.isDisabled("plopez"), "Pedro Lopez enabled")
     End Sub
 
-    ' J7 Move: Mover moves the user into the container picked in its tree.
+    ' J7 Move: Mover moves the object into the container picked in its tree, each time it is chosen
+    ' in one run, with its Aceptar in its client area (issue 29).
     Public Sub MoveRowActionMovesTheObject()
-        Ui.OnShown(Of Mover)(Sub(f)
-                                 f.TreeView1.SelectedNode = f.TreeView1.Nodes(0).Nodes(Empresa)
-                                 f.TreeView1.SelectedNode = f.TreeView1.SelectedNode.Nodes(Madrid)
-                                 f.AcceptButton.PerformClick()
-                             End Sub)
-        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Mover"))
-        Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
-    End Sub
-
-    ' Issue 29: Mover opens with its Aceptar in its client area and moves every time it is chosen.
-    Public Sub MoverShowsAceptarAndMovesEachTime()
         Dim inView As New List(Of Boolean)
         For Each dns In {({Empresa, Madrid}), ({"CN=Users,DC=corp,DC=example"})}
             Ui.OnShown(Of Mover)(Sub(f)
@@ -84,11 +74,12 @@ Public Class RowActionsTests
                                  End Sub)
         Next
         InEmpresa(Sub(a)
-                      Ui.RowMenu(a, "Ana Garcia", "Mover")
+                      Ui.RowMenu(a, "Luis Martin", "Mover")
                       Ui.RowMenu(a, "Ventas", "Mover")
                   End Sub)
         Same("True True", String.Join(" ", inView), "Aceptar in view each time")
-        Same("CN=Ana Garcia," & Madrid & "|CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("agarcia") & "|" & GenericClass.GetDN("Ventas"), "new DNs")
+        Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
+        Same("CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("Ventas"), "second move")
     End Sub
 
     ' J7 Delete: a user, once disabled, is deleted with its mailbox.

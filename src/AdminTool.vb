@@ -81,11 +81,13 @@ Public Class AdminTool
         ' Open file for reading
         varMasterFile = objfso.OpenTextFile(file, 1)
 
+        Try
         Do Until varMasterFile.AtEndOfStream = True 'Do until End of file
             'get next line in Config file
             strNextConf = varMasterFile.ReadLine()
+            Try
             ' Every line must contain a colon: the key is the text before the first one and the
-            ' value the text up to the next one. A blank or colon-less line makes index 1 fail,
+            ' value the text up to the next one. A blank or colon-less line is logged and skipped,
             ' and anything after a second colon is dropped.
             linearrayConf = Split(strNextConf, ":")
             noneuserData = linearrayConf(0)
@@ -161,9 +163,14 @@ Public Class AdminTool
 
             End Select ' end select
 
-        Loop
+            Catch eException As Exception
+                GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", eException.Message), False, MessageBoxIcon.Information)
+            End Try
 
+        Loop
+        Finally
         varMasterFile.Close()
+        End Try
 
     End Sub
 

@@ -1,6 +1,8 @@
 Public Class DataGridViewRolloverCell
     Inherits DataGridViewTextBoxCell
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Protected Overrides Sub Paint(ByVal graphics As Graphics, ByVal clipBounds As Rectangle, ByVal cellBounds As Rectangle, ByVal rowIndex As Integer, ByVal elementState As DataGridViewElementStates, ByVal value As Object, ByVal formattedValue As Object, ByVal errorText As String, ByVal cellStyle As DataGridViewCellStyle, ByVal advancedBorderStyle As DataGridViewAdvancedBorderStyle, ByVal paintParts As DataGridViewPaintParts)
         MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
         Dim newbrush As Brush
@@ -36,7 +38,8 @@ Public Class DataGridViewRolloverCell
             indx = 3
         End If
         Dim bmp As New Bitmap(Arbol.ContainerImageList.Images(indx))
-        Dim ico As Icon = Icon.FromHandle(bmp.GetHicon())
+        Dim hIcon As IntPtr = bmp.GetHicon()
+        Dim ico As Icon = Icon.FromHandle(hIcon)
         ' White text only when the row state is exactly Displayed, Selected and Visible; any other
         ' flag on the row, such as Frozen or ReadOnly, gives black.
         If Arbol.DataGridView1.Rows(rowIndex).GetState(rowIndex) = (DataGridViewElementStates.Displayed Or DataGridViewElementStates.Selected Or DataGridViewElementStates.Visible) Then
@@ -46,8 +49,13 @@ Public Class DataGridViewRolloverCell
         End If
 
         graphics.DrawIconUnstretched(ico, New Rectangle(cellBounds.X + 1, cellBounds.Y + 1, cellBounds.Width - 4, cellBounds.Height - 4))
+        ico.Dispose()
+        DestroyIcon(hIcon)
+        bmp.Dispose()
         ' Text starts 32 pixels in, to the right of the icon drawn at its natural size from X+1.
-        graphics.DrawString(Me.DataGridView.Item("HiddenName", rowIndex).Value, New Font("Microsoft Sans Serif", 8), newbrush, New PointF(cellBounds.X + 32, cellBounds.Y + 10))
+        Using textFont As New Font("Microsoft Sans Serif", 8)
+            graphics.DrawString(Me.DataGridView.Item("HiddenName", rowIndex).Value, textFont, newbrush, New PointF(cellBounds.X + 32, cellBounds.Y + 10))
+        End Using
 
     End Sub
 

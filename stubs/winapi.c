@@ -1,4 +1,4 @@
-/* Stand-in for the Windows sign-in calls (advapi32 LogonUserA, DuplicateToken; kernel32 CloseHandle): signs nobody in. */
+/* Stand-in for the Windows sign-in calls (advapi32 LogonUserA, DuplicateToken; kernel32 CloseHandle; user32 DestroyIcon): signs nobody in. */
 #include <unistd.h>
 #include <stdint.h>
 
@@ -16,6 +16,12 @@ int DuplicateToken(intptr_t existing, int level, intptr_t *duplicate)
 }
 
 int CloseHandle(intptr_t handle)
+{
+    return 1;
+}
+
+/* Mono's icons hold no Windows icon handle, so there is nothing to free. */
+int DestroyIcon(intptr_t icon)
 {
     return 1;
 }

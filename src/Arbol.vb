@@ -223,13 +223,24 @@ Public Class Arbol
 
 
     ''' <summary>
-    ''' The row comes from the first selected cell, not from e.RowIndex. MultiSelect is False and
-    ''' FullRowSelect is on, so this is the selected row. Categories other than PERSON, GROUP and
+    ''' The row comes from e.RowIndex and is selected first, so the menu actions, which read the
+    ''' first selected cell, act on the clicked row. Categories other than PERSON, GROUP and
     ''' COMPUTER leave e.ContextMenuStrip unset, and those rows get no menu.
     ''' </summary>
     Private Sub DataGridView1_CellContextMenuStripNeeded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellContextMenuStripNeededEventArgs) Handles DataGridView1.CellContextMenuStripNeeded
 
-        Dim rowIndex As Integer = DataGridView1.SelectedCells(0).RowIndex
+        If e.RowIndex < 0 Then
+            Exit Sub
+        End If
+        DataGridView1.ClearSelection()
+        DataGridView1.Rows(e.RowIndex).Selected = True
+        Dim rowIndex As Integer = e.RowIndex
+        ' The shared items are taken out before the previous menu is released, so they survive it.
+        If strip IsNot Nothing Then
+            strip.Items.Clear()
+            strip.Dispose()
+            strip = Nothing
+        End If
         Dim objectClass As String = DataGridView1.Item("objectCategory", rowIndex).Value.ToString()
         Dim name As String = DataGridView1.Item("HiddenName", rowIndex).Value.ToString()
         If objectClass = "PERSON" Then

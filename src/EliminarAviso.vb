@@ -39,6 +39,7 @@ Public Class EliminarAviso
             Try
 
                 GenericClass.RemoveFromOU(Nlogin, OU)
+                salida &= vbNewLine & "Se ha eliminado"
             Catch ex1 As Exception When Nlogin = ""
                 MsgBox("Error al eliminar un objeto del directorio activo, el objeto no puede ser vacío " & ex1.Message)
                 salida &= vbNewLine & "Error: al eliminar un objeto del directorio activo, el objeto no puede ser vacío " & ex1.Message
@@ -49,17 +50,16 @@ Public Class EliminarAviso
                 MsgBox("Error al eliminar un objeto del directorio activo " & ex.Message)
                 salida &= vbNewLine & "Error: al eliminar un objeto del directorio activo " & ex.Message
             End Try
-            salida &= vbNewLine & "Se ha eliminado"
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", salida, False, MessageBoxIcon.Information)
             Me.Close()
         Catch ex2 As Exception
-            ' Errors from the mailbox step or the log write end the whole application, not just
-            ' this form.
+            ' Errors from the mailbox step or the log write are logged and shown; the form stays
+            ' open.
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", _
             String.Format("Error  – ‘{0}’", _
             ex2.Message), _
             False, MessageBoxIcon.Information)
-            End
+            MsgBox("Error al eliminar " & ex2.Message)
         End Try
 
     End Sub

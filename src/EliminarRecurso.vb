@@ -16,6 +16,8 @@ Public Class EliminarRecurso
 
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
         Dim rCompartidos As New List(Of String)
+        ElementsComboBox.Items.Clear()
+        SharedElementsComboBox.Items.Clear()
         rCompartidos = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString)
         For i = 0 To rCompartidos.Count - 1
             SharedElementsComboBox.Items.Add(rCompartidos(i))
@@ -30,6 +32,7 @@ Public Class EliminarRecurso
 
     Private Sub SharedElementsComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SharedElementsComboBox.SelectedIndexChanged
         Dim elementos As New List(Of String)
+        ElementsComboBox.Items.Clear()
         ' Builds a UNC path. For example, server "SRV1" and share "Datos" give "\\SRV1\Datos".
         elementos = WMIClass.SFolderelements3("\\" & ServerComboBox.SelectedItem.ToString & "\" & SharedElementsComboBox.SelectedItem.ToString)
         For i = 0 To elementos.Count - 1

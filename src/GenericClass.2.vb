@@ -17,7 +17,7 @@ Partial Public Class GenericClass
             Dim deServer As New DirectoryEntry()
             deServer.Username = Settings.adminLogon
             deServer.Password = Settings.adminPassword
-            deServer.AuthenticationType = AuthenticationTypes.Delegation
+            deServer.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
             Dim searcher As New System.DirectoryServices.DirectorySearcher()
             searcher.SearchRoot = deServer
             searcher.Filter = "(&(objectClass=computer) (cn=" & EscaparFiltroLdap(UserName) & "))"
@@ -25,6 +25,8 @@ Partial Public Class GenericClass
             results = searcher.FindAll()
             Dim count As Integer
             count = results.Count
+            results.Dispose()
+            deServer.Dispose()
             If count = 0 Then
                 Return False
             Else
@@ -91,7 +93,7 @@ Partial Public Class GenericClass
             deEntry = New DirectoryEntry(results(0).Path)
             deEntry.Username = Settings.adminLogon
             deEntry.Password = Settings.adminPassword
-            deEntry.AuthenticationType = AuthenticationTypes.Delegation
+            deEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             ' Setting Value replaces all existing values. SetComputerPropertyHex uses Add, which
             ' keeps them.
@@ -114,7 +116,10 @@ Partial Public Class GenericClass
                 MsgBox("No tienes permisos para asignar este dato a " & CProperty & ex.Message)
 
             End Try
+            deEntry.Dispose()
         End If
+        results.Dispose()
+        dirEntry.Dispose()
     End Sub
 
     ''' <summary>
@@ -171,7 +176,7 @@ Partial Public Class GenericClass
             Dim deEntry As New DirectoryEntry(results(0).Path)
             deEntry.Username = Settings.adminLogon
             deEntry.Password = Settings.adminPassword
-            deEntry.AuthenticationType = AuthenticationTypes.Delegation
+            deEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
             ' Loads only this attribute before the Add, so the new value is appended to the values
             ' it already holds instead of replacing them.
             deEntry.RefreshCache(New String() {CProperty})
@@ -195,8 +200,11 @@ Partial Public Class GenericClass
                 MsgBox("No tienes permisos para asignar este dato a " & CProperty & ex.Message)
 
             End Try
+            deEntry.Dispose()
 
         End If
+        results.Dispose()
+        dirEntry.Dispose()
     End Sub
 
     ''' <summary>
@@ -212,7 +220,7 @@ Partial Public Class GenericClass
             Dim dirEntry As New DirectoryEntry()
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
             Dim adSearcher As DirectorySearcher = New DirectorySearcher(dirEntry)
             adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(Name) & "))"
             adSearcher.SearchScope = SearchScope.Subtree
@@ -229,7 +237,7 @@ Partial Public Class GenericClass
             Dim GrupEntry As New DirectoryEntry()
             GrupEntry.Username = Settings.adminLogon
             GrupEntry.Password = Settings.adminPassword
-            GrupEntry.AuthenticationType = AuthenticationTypes.Delegation
+            GrupEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
             Dim GrupSearcher As DirectorySearcher = New DirectorySearcher(GrupEntry)
             ' The DN is escaped as well, because distinguished names can contain parentheses or
             ' backslashes that would otherwise break the filter.
@@ -242,7 +250,13 @@ Partial Public Class GenericClass
             For Each groupResult As SearchResult In GroupCollection
                 Dim groupuserDetails As DirectoryEntry = New DirectoryEntry(groupResult.Path)
                 LosGrupos.Add(groupuserDetails.Properties("sAMAccountName").Value.ToString)
+                groupuserDetails.Dispose()
             Next
+            GroupCollection.Dispose()
+            GrupEntry.Dispose()
+            userDetails.Dispose()
+            results.Dispose()
+            dirEntry.Dispose()
 
             ' An empty list means the computer was found but is a direct member of no group.
             GetComputerGroups = LosGrupos
@@ -300,7 +314,7 @@ Partial Public Class GenericClass
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(dirEntry)
         adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(GName) & "))"
         adSearcher.SearchScope = SearchScope.Subtree
@@ -320,6 +334,7 @@ Partial Public Class GenericClass
                 Else
                     GetComputerPropertyOIdentifier = ""
                 End If
+                DeEntry.Dispose()
             Catch ex As System.FormatException
 
                 'Error de formato del acceso al atributo del equipo 
@@ -362,6 +377,8 @@ Partial Public Class GenericClass
 
             End Try
         End If
+        results.Dispose()
+        dirEntry.Dispose()
     End Function
 
     ''' <summary>
@@ -372,7 +389,7 @@ Partial Public Class GenericClass
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(dirEntry)
         adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(GName) & "))"
         adSearcher.SearchScope = SearchScope.Subtree
@@ -443,7 +460,10 @@ Partial Public Class GenericClass
                 MsgBox("Error al obtener el valor del atributo del equipoError al acceder a al ubicación física del dato, no existe " & ex.Message)
 
             End Try
+            UserEntry.Dispose()
         End If
+        results.Dispose()
+        dirEntry.Dispose()
     End Function
 
     ''' <summary>

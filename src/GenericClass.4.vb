@@ -14,7 +14,7 @@ Partial Public Class GenericClass
         Dim searchRoot As New DirectoryEntry("LDAP://RootDSE")
         searchRoot.Username = Settings.adminLogon
         searchRoot.Password = Settings.adminPassword
-        searchRoot.AuthenticationType = AuthenticationTypes.Delegation
+        searchRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim deDom As DirectoryEntry = Nothing
         Dim ruta As String
@@ -22,7 +22,7 @@ Partial Public Class GenericClass
         ' RootDSE only supplies the naming contexts. Mail server objects live under the
         ' configuration partition, so the search is rooted there rather than in the domain.
         ruta = "LDAP://" + searchRoot.Properties("configurationNamingContext").Value
-        deDom = New DirectoryEntry(ruta)
+        deDom = New DirectoryEntry(ruta, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim searcher As New DirectorySearcher(deDom)
         searcher.Filter = "(&(objectClass=server) (objectClass=msExchExchangeServer))"
@@ -60,6 +60,10 @@ Partial Public Class GenericClass
                 MsgBox("Error del acceso a los servidores directorio activo, Error al acceder a al ubicación física del dato, no existe " + ex.Message)
             End Try
         Next searchresult
+        deObjects.Dispose()
+        searcher.Dispose()
+        deDom.Dispose()
+        searchRoot.Dispose()
         Return ListToReturn
     End Function
     ''' <summary>
@@ -72,7 +76,7 @@ Partial Public Class GenericClass
         Dim deRoot As New DirectoryEntry
         deRoot.Username = Settings.adminLogon
         deRoot.Password = Settings.adminPassword
-        deRoot.AuthenticationType = AuthenticationTypes.Delegation
+        deRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim filtroSeguro As String = ToSearch
         If filtroSeguro IsNot Nothing Then
@@ -120,6 +124,8 @@ Partial Public Class GenericClass
                 End Try
             Next searchresult
         End If
+        deResults.Dispose()
+        deRoot.Dispose()
         Return ListToReturn
     End Function
     ''' <summary>
@@ -139,7 +145,7 @@ Partial Public Class GenericClass
         Dim ruta As String
 
         ruta = "LDAP://" + searchRoot.Properties("configurationNamingContext").Value
-        deDom = New DirectoryEntry(ruta)
+        deDom = New DirectoryEntry(ruta, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim searcher As New DirectorySearcher(deDom)
         searcher.Filter = "(&(objectClass=msExchExchangeServer)(serverRole=0))"
@@ -178,6 +184,9 @@ Partial Public Class GenericClass
                 MsgBox("Error del acceso a los servidores Exchange directorio activo, Error al acceder a al ubicación física del dato, no existe " + ex.Message)
             End Try
         End If
+        deObjects.Dispose()
+        deDom.Dispose()
+        searchRoot.Dispose()
         Return ListToReturn
     End Function
     ''' <summary>
@@ -198,7 +207,7 @@ Partial Public Class GenericClass
         Dim ruta As String
 
         ruta = "LDAP://" + searchRoot.Properties("configurationNamingContext").Value
-        deDom = New DirectoryEntry(ruta)
+        deDom = New DirectoryEntry(ruta, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
         Dim arSearcher As New DirectorySearcher(deDom)
         arSearcher.Filter = "(&(objectClass=msExchOrganizationContainer))"
@@ -207,7 +216,7 @@ Partial Public Class GenericClass
 
         ' When the property has no value, Value is Nothing, and CType to Boolean gives False. That
         ' takes the fallback branch.
-        If CType(MixedMode.GetDirectoryEntry.Properties("msExchMixedMode").Value, Boolean) = True Then
+        If MixedMode IsNot Nothing AndAlso CType(MixedMode.GetDirectoryEntry.Properties("msExchMixedMode").Value, Boolean) = True Then
             Dim arSearcher2 As New DirectorySearcher(deDom)
             arSearcher2.Filter = "(&(objectClass=msExchAdminGroup))"
             arSearcher2.SearchScope = DirectoryServices.SearchScope.Subtree
@@ -221,7 +230,7 @@ Partial Public Class GenericClass
 
                     ' The search is rooted at the matched group's own path, so only servers below
                     ' that group are found.
-                    deDom2 = New DirectoryEntry(searchresult.Path)
+                    deDom2 = New DirectoryEntry(searchresult.Path, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure Or AuthenticationTypes.Delegation)
 
                     Dim searcher As New DirectorySearcher(deDom2)
                     ' This uses the same filter as CargarServidoresExch, so both branches return
@@ -260,9 +269,11 @@ Partial Public Class GenericClass
                     Catch ex As System.MissingFieldException
                         MsgBox("Error del acceso a los servidores Exchange directorio activo, Error al acceder a al ubicación física del dato, no existe " + ex.Message)
                     End Try
+                    deObjects.Dispose()
 
                 End If
             Next searchresult
+            deResults.Dispose()
         Else
             ' Replaces the empty list. Any error messages in this branch come from
             ' CargarServidoresExch.

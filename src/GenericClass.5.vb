@@ -15,7 +15,7 @@ Partial Public Class GenericClass
         Dim rootdse As New DirectoryEntry("LDAP://RootDSE")
         rootdse.Username = Settings.adminLogon
         rootdse.Password = Settings.adminPassword
-        rootdse.AuthenticationType = AuthenticationTypes.Delegation
+        rootdse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Exchange keeps its organisation objects in the configuration partition, so every search
         ' here starts from the configurationNamingContext read from RootDSE.
@@ -64,6 +64,11 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso a los grupos administrativos, Error al acceder a al ubicación física del dato " & ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error del acceso a los grupos administrativos, Error al acceder a al ubicación física del dato, no existe " & ex8.Message)
+        Finally
+            results.Dispose()
+            domainHOLDER.Dispose()
+            rootGrupos.Dispose()
+            rootdse.Dispose()
         End Try
 
     End Function
@@ -124,10 +129,16 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso a los almacenes de buzones, Error al acceder a al ubicación física del dato " & ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error del acceso a los almacenes de buzones, Error al acceder a al ubicación física del dato, no existe " & ex8.Message)
+        Finally
+            results.Dispose()
+            domainHOLDER.Dispose()
+            rootServers.Dispose()
+            rootdse.Dispose()
         End Try
 
         ' Each store has its own Try, so one failing store shows a message and the loop continues
         ' with the next.
+        If listadoMailboxStores IsNot Nothing Then
         For Each mailboxstore As SearchResult In listadoMailboxStores
             Try
                 ' Stores without msExchDatabaseCreated set to true are skipped.
@@ -160,6 +171,8 @@ Partial Public Class GenericClass
             End Try
 
         Next
+        listadoMailboxStores.Dispose()
+        End If
 
 
         Return mailboxes
@@ -222,10 +235,18 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso a los buzones, Error al acceder a al ubicación física del dato " & ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error del acceso a los buzones, Error al acceder a al ubicación física del dato, no existe " & ex8.Message)
+        Finally
+            results.Dispose()
+            domainHOLDER.Dispose()
+            rootServers.Dispose()
+            rootdse.Dispose()
         End Try
 
 
-        Return mailboxes.Count
+        If mailboxes Is Nothing Then Return 0
+        Dim numero As Integer = mailboxes.Count
+        mailboxes.Dispose()
+        Return numero
 
     End Function
 
@@ -261,13 +282,14 @@ Partial Public Class GenericClass
         Try
             ' Only the first match is used. With no match, Item(0) is out of range, the matching
             ' message is shown and Nothing is returned.
-            Dim server As New DirectoryEntry(results.Item(0).Path)
+            Using server As New DirectoryEntry(results.Item(0).Path)
             ' The entry is bound again from its path with the admin credentials before
             ' legacyExchangeDN is read.
             server.Username = Settings.adminLogon
             server.Password = Settings.adminPassword
             server.AuthenticationType = AuthenticationTypes.Delegation
             Return server.Properties("legacyExchangeDN").Value
+            End Using
         Catch ex1 As FormatException
             MsgBox("Error del acceso al servidor, Error de formato del atributo legacyExchangeDN del servidor   " & ex1.Message)
         Catch ex2 As AccessViolationException
@@ -284,6 +306,11 @@ Partial Public Class GenericClass
             MsgBox("Error del acceso al servidor, Error al acceder a al ubicación física del dato " & ex7.Message)
         Catch ex8 As MissingFieldException
             MsgBox("Error del acceso al servidor, Error al acceder a al ubicación física del dato, no existe " & ex8.Message)
+        Finally
+            results.Dispose()
+            domainHOLDER.Dispose()
+            rootServers.Dispose()
+            rootdse.Dispose()
         End Try
 
 

@@ -41,9 +41,10 @@ Partial Public Class GenericClass
                 MsgBox("Error al deshabilitar la cuenta, el habilitar la cuenta viola una regla preexistente " & ex.Message)
             Catch ex As System.ArgumentNullException
                 MsgBox("Error al deshabilitar la cuenta, no se ha encontrado el objeto a deshabilitar " & ex.Message)
+            Finally
+                user.Close()
+                objUser.Close()
             End Try
-
-            user.Close()
 
         Else
             Console.WriteLine("Usuario no existe")
@@ -63,7 +64,7 @@ Partial Public Class GenericClass
         Dim root As New DirectoryServices.DirectoryEntry()
         root.Username = Settings.adminLogon
         root.Password = Settings.adminPassword
-        root.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        root.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim searcher As New DirectoryServices.DirectorySearcher(root)
         searcher.Filter = ("(&(SAMAccountName=" & EscaparFiltroLdap(Name) & "))")
@@ -83,6 +84,8 @@ Partial Public Class GenericClass
                 If (val And &H2) <> 0 Then
 
                     deshabilitado = True
+                    userObject.Close()
+                    root.Close()
                     Return deshabilitado
 
                 End If
@@ -125,8 +128,8 @@ Partial Public Class GenericClass
         Dim Conexion As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & dname, Settings.adminLogon, Settings.adminPassword, DirectoryServices.AuthenticationTypes.Secure)
         Conexion.Username = Settings.adminLogon
         Conexion.Password = Settings.adminPassword
-        ' Overrides the Secure type passed to the constructor, so the bind uses Delegation alone.
-        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        ' Overrides the type passed to the constructor; Secure is kept and Delegation is added.
+        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         'filtro de consulta
         Dim buscador As New DirectoryServices.DirectorySearcher(Conexion)
@@ -150,8 +153,10 @@ Partial Public Class GenericClass
         table.Columns.Add("objectCategory")
         table.Columns.Add("distinguishedName")
 
-        For Each resultado In buscador.FindAll()
+        Dim resultados As DirectoryServices.SearchResultCollection = buscador.FindAll()
+        For Each resultado In resultados
             fila = table.NewRow
+            Dim entrada As DirectoryServices.DirectoryEntry = Nothing
 
             Try
 
@@ -161,7 +166,8 @@ Partial Public Class GenericClass
                 Dim temp As Integer
                 Dim templargo As Integer
 
-                categoria = resultado.GetDirectoryEntry.Properties("objectCategory").Value.ToString()
+                entrada = resultado.GetDirectoryEntry()
+                categoria = entrada.Properties("objectCategory").Value.ToString()
 
                 ' objectCategory is a distinguished name. Example: "CN=Person,CN=Schema,..." gives
                 ' "PERSON". With no comma, IndexOf returns -1, Substring throws
@@ -177,9 +183,9 @@ Partial Public Class GenericClass
 
                 objCategory = categoria
 
-                fila("HiddenName") = resultado.GetDirectoryEntry.Properties("Name").Value.ToString()
+                fila("HiddenName") = entrada.Properties("Name").Value.ToString()
                 fila("objectCategory") = objCategory
-                fila("distinguishedName") = resultado.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
+                fila("distinguishedName") = entrada.Properties("distinguishedName").Value.ToString()
                 ' A row is added only when all three reads succeed, so objects that fail are left
                 ' out of the table.
                 table.Rows.Add(fila)
@@ -200,9 +206,15 @@ Partial Public Class GenericClass
                 MsgBox("Error datatable, Error al acceder a al ubicación física del dato " & dname & ex.Message)
             Catch ex As System.MissingFieldException
                 MsgBox("Error datatable, Error al acceder a al ubicación física del dato, no existe " & dname & ex.Message)
+            Finally
+                If entrada IsNot Nothing Then entrada.Dispose()
             End Try
 
         Next
+
+        resultados.Dispose()
+        buscador.Dispose()
+        Conexion.Dispose()
 
         Return table
 
@@ -217,7 +229,7 @@ Partial Public Class GenericClass
         Dim Conexion As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectoryEntry("LDAP://" & LDAPServerName & "/" & dname, Settings.adminLogon, Settings.adminPassword, DirectoryServices.AuthenticationTypes.Secure)
         Conexion.Username = Settings.adminLogon
         Conexion.Password = Settings.adminPassword
-        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Try
 
@@ -229,6 +241,8 @@ Partial Public Class GenericClass
             Dim resultados As DirectoryServices.SearchResultCollection
             resultados = buscador.FindAll()
             NumeroObjetos = resultados.Count.ToString()
+            resultados.Dispose()
+            buscador.Dispose()
 
         Catch ex As System.FormatException
             MsgBox("Error info contenedor, Error de formato al obtener el número de objetos en el contenedor  " & dname & ex.Message)
@@ -246,6 +260,8 @@ Partial Public Class GenericClass
             MsgBox("Error info contenedor, Error al acceder a al ubicación física del dato " & dname & ex.Message)
         Catch ex As System.MissingFieldException
             MsgBox("Error info contenedor, Error al acceder a al ubicación física del dato, no existe " & dname & ex.Message)
+        Finally
+            Conexion.Dispose()
         End Try
 
 
@@ -261,7 +277,7 @@ Partial Public Class GenericClass
         Dim Conexion As DirectoryServices.DirectoryEntry = New DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & dn, Settings.adminLogon, Settings.adminPassword, DirectoryServices.AuthenticationTypes.Secure)
         Conexion.Username = Settings.adminLogon
         Conexion.Password = Settings.adminPassword
-        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         Dim buscador As New DirectoryServices.DirectorySearcher(Conexion)
         buscador.PropertiesToLoad.Add("distinguishedName")
@@ -285,7 +301,9 @@ Partial Public Class GenericClass
 
                 Dim nodo As String
 
-                nodo = resultado.GetDirectoryEntry.Properties("distinguishedName").Value.ToString()
+                Using entrada As DirectoryServices.DirectoryEntry = resultado.GetDirectoryEntry()
+                    nodo = entrada.Properties("distinguishedName").Value.ToString()
+                End Using
                 nodoGeneralTotal.Add(nodo)
 
             Catch ex As System.FormatException
@@ -307,6 +325,10 @@ Partial Public Class GenericClass
             End Try
 
         Next
+
+        resultados.Dispose()
+        buscador.Dispose()
+        Conexion.Dispose()
 
         Return nodoGeneralTotal
 

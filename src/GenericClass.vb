@@ -24,6 +24,12 @@ Partial Public Class GenericClass
         Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
     End Function
 
+    Private Shared Sub DisposeSearch(ByVal results As SearchResultCollection, ByVal searcher As DirectorySearcher, ByVal entry As DirectoryEntry)
+        results.Dispose()
+        searcher.Dispose()
+        entry.Dispose()
+    End Sub
+
     Public Shared Function GetComputerList() As IList(Of String)
         ' Creates the enterprise root
         Dim entry As New DirectoryEntry()
@@ -31,11 +37,12 @@ Partial Public Class GenericClass
         entry.Password = Settings.adminPassword
         ' The admin credentials and authentication flags on this entry are what the searcher uses
         ' for FindAll.
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim root As New DirectorySearcher(entry)
-        ' Every object of class computer is returned, with no paging or size limit set on the
-        ' searcher.
+        ' Every object of class computer is returned. Paging lets the search continue past the
+        ' server's per-query size limit.
+        root.PageSize = 1000
         root.Filter = "(&(objectClass=computer))"
         root.SearchScope = SearchScope.Subtree
         Dim complist As List(Of String)
@@ -74,10 +81,14 @@ Partial Public Class GenericClass
                     MsgBox("Error al obtener los nombres de los equipos, Error al acceder a al ubicación física del dato " + eMiss.Message)
                 Catch eMiss2 As System.MissingFieldException
                     MsgBox("Error al obtener los nombres de los equipos, Error al acceder a al ubicación física del dato, no existe " + eMiss2.Message)
+                Finally
+                    computer.Dispose()
                 End Try
 
             Next
         End If
+        computer.Dispose()
+        DisposeSearch(results, root, entry)
         ' With no matches the list is empty, never Nothing.
         Return complist
     End Function
@@ -87,7 +98,7 @@ Partial Public Class GenericClass
         Dim ent As New DirectoryEntry
         ent.Username = Settings.adminLogon
         ent.Password = Settings.adminPassword
-        ent.AuthenticationType = AuthenticationTypes.Delegation
+        ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
         root1.Filter = "(&(objectClass=computer) (distinguishedName=" + EscapeLdapValue(UserDN) + "))"
@@ -100,13 +111,16 @@ Partial Public Class GenericClass
         If results.Count = 0 Then
             ' This method signals "not found" with the text "No hay Datos", while the other
             ' lookups return "". Callers must test for the right sentinel.
+            DisposeSearch(results, root1, ent)
             Return "No hay Datos"
         Else
             result = results.Item(0)
+            Dim computer As DirectoryEntry = Nothing
             Try
                 ' Only the first match is used. A distinguishedName matches at most one object.
-                If result.GetDirectoryEntry.Properties.Item("sAMAccountName").Value Is Nothing = False Then
-                    Return result.GetDirectoryEntry.Properties.Item("sAMAccountName").Value.ToString()
+                computer = result.GetDirectoryEntry
+                If computer.Properties.Item("sAMAccountName").Value Is Nothing = False Then
+                    Return computer.Properties.Item("sAMAccountName").Value.ToString()
 
 
                 Else
@@ -129,6 +143,9 @@ Partial Public Class GenericClass
                 MsgBox("Error al obtener el nombre de login del equipo, Error al acceder a al ubicación física del dato " + eMiss.Message)
             Catch eMiss2 As System.MissingFieldException
                 MsgBox("Error al obtener el nombre de login del equipo, Error al acceder a al ubicación física del dato, no existe " + eMiss2.Message)
+            Finally
+                If computer IsNot Nothing Then computer.Dispose()
+                DisposeSearch(results, root1, ent)
             End Try
 
         End If
@@ -138,7 +155,7 @@ Partial Public Class GenericClass
         Dim ent As New DirectoryEntry
         ent.Username = Settings.adminLogon
         ent.Password = Settings.adminPassword
-        ent.AuthenticationType = AuthenticationTypes.Delegation
+        ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
         ' UserName must be the sAMAccountName, including any trailing "$" that computer accounts
@@ -153,15 +170,17 @@ Partial Public Class GenericClass
         If results.Count = 0 Then
             ' An empty string means either no such computer or an empty attribute. The two cases
             ' cannot be told apart.
+            DisposeSearch(results, root1, ent)
             Return ""
         Else
-
+            Dim computer As DirectoryEntry = Nothing
             Try
                 result = results.Item(0)
                 ' UserProperty is the LDAP attribute name. An attribute the entry lacks gives a
                 ' Nothing value here, which yields "".
-                If result.GetDirectoryEntry.Properties.Item(UserProperty).Value Is Nothing = False Then
-                    Return result.GetDirectoryEntry.Properties.Item(UserProperty).Value.ToString()
+                computer = result.GetDirectoryEntry
+                If computer.Properties.Item(UserProperty).Value Is Nothing = False Then
+                    Return computer.Properties.Item(UserProperty).Value.ToString()
                 Else
                     Return ""
                 End If
@@ -181,6 +200,9 @@ Partial Public Class GenericClass
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato " + eMiss.Message)
             Catch eMiss2 As System.MissingFieldException
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " + eMiss2.Message)
+            Finally
+                If computer IsNot Nothing Then computer.Dispose()
+                DisposeSearch(results, root1, ent)
             End Try
         End If
     End Function
@@ -190,7 +212,7 @@ Partial Public Class GenericClass
         Dim ent As New DirectoryEntry
         ent.Username = Settings.adminLogon
         ent.Password = Settings.adminPassword
-        ent.AuthenticationType = AuthenticationTypes.Delegation
+        ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
         root1.Filter = "(&(objectClass=computer) (sAMAccountName=" + EscapeLdapValue(UserName) + "))"
@@ -202,11 +224,11 @@ Partial Public Class GenericClass
 
         ' No match returns "" without contacting the entry at all.
         If results.Count = 0 Then
+            DisposeSearch(results, root1, ent)
             Return ""
         Else
-            ' The entry is rebuilt from the path alone, so it binds with the calling user's
-            ' context, not the admin logon set on ent.
-            result = New DirectoryEntry(results.Item(0).Path)
+            ' The entry is rebuilt from the path with the admin logon and authentication set on ent.
+            result = New DirectoryEntry(results.Item(0).Path, Settings.adminLogon, Settings.adminPassword, ent.AuthenticationType)
             Try
                 ' Loading only this one attribute from the server makes the value current instead
                 ' of the copy cached by the search.
@@ -235,6 +257,9 @@ Partial Public Class GenericClass
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato " + eMiss.Message)
             Catch eMiss2 As System.MissingFieldException
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " + eMiss2.Message)
+            Finally
+                result.Dispose()
+                DisposeSearch(results, root1, ent)
             End Try
         End If
     End Function
@@ -248,7 +273,7 @@ Partial Public Class GenericClass
         Dim ent As New DirectoryEntry
         ent.Username = Settings.adminLogon
         ent.Password = Settings.adminPassword
-        ent.AuthenticationType = AuthenticationTypes.Delegation
+        ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
         ' UserDN is matched against cn, not distinguishedName. cn is unique only within one
@@ -261,12 +286,15 @@ Partial Public Class GenericClass
         results = root1.FindAll()
 
         If results.Count = 0 Then
+            DisposeSearch(results, root1, ent)
             Return ""
         Else
             result = results.Item(0)
+            Dim computer As DirectoryEntry = Nothing
             Try
-                If result.GetDirectoryEntry.Properties.Item("sAMAccountName").Value Is Nothing = False Then
-                    Return result.GetDirectoryEntry.Properties.Item("sAMAccountName").Value.ToString()
+                computer = result.GetDirectoryEntry
+                If computer.Properties.Item("sAMAccountName").Value Is Nothing = False Then
+                    Return computer.Properties.Item("sAMAccountName").Value.ToString()
                 Else
                     Return ""
                 End If
@@ -287,6 +315,9 @@ Partial Public Class GenericClass
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato " + eMiss.Message)
             Catch eMiss2 As System.MissingFieldException
                 MsgBox("Error al obtener el valor del atributo del equipo, Error al obtener el valor del atributo del equipo, Error al acceder a al ubicación física del dato, no existe " + eMiss2.Message)
+            Finally
+                If computer IsNot Nothing Then computer.Dispose()
+                DisposeSearch(results, root1, ent)
             End Try
         End If
 

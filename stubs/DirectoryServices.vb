@@ -501,6 +501,8 @@ Namespace System.DirectoryServices
         Public Property SearchScope As SearchScope = SearchScope.Subtree
         Public ReadOnly Property PropertiesToLoad As New Specialized.StringCollection
         Public Property PropertyNamesOnly As Boolean
+        ''' <summary>The stand-in has no server size limit, so every page comes back at once.</summary>
+        Public Property PageSize As Integer
 
         Public Function FindOne() As SearchResult
             Dim all As SearchResultCollection = FindAll()

@@ -29,6 +29,7 @@ Public Class IExplorer
         'recoger datos de IExplorer 
         La = WMIClass.IExplorerDatos(ComputerTextBox.Text)
 
+        EquipoAceptado = False
         If (La IsNot Nothing) Then
             EnabledRadioButton.Enabled = True
             DisabledRadioButton.Enabled = True
@@ -50,28 +51,29 @@ Public Class IExplorer
             proxy = La(1)
             separador = proxy.Split(separadores)
             ' "host:8080" splits into host and port. With no colon, or more than one, the whole
-            ' string goes into ProxyTextBox and PortTextBox keeps its previous text.
+            ' string goes into ProxyTextBox and PortTextBox is cleared.
             If separador.Count = 2 Then
                 ProxyTextBox.Text = separador(0)
                 PortTextBox.Text = separador(1)
             Else
                 ProxyTextBox.Text = La(1)
+                PortTextBox.Text = ""
             End If
             Dim excepciones As String
             local = False
             excepciones = La(2)
             If La(2).Contains(";<local>") Then
                 local = True
-                ' ";<local>" is 8 characters, so this cuts it off the end of the list before
+                ' This takes ";<local>" out of the list before
                 ' showing it. For example, "*.corp;<local>" is shown as "*.corp". The marker is
                 ' added back on save when local is True.
-                excepciones = excepciones.Substring(0, excepciones.Length - 8)
+                excepciones = excepciones.Replace(";<local>", "")
             End If
 
             ExceptionsTextBox.Enabled = True
             ExceptionsTextBox.Text = excepciones
-            ' AcceptButton_Click refuses to save until this is set, so saving needs at least one
-            ' load that returned data.
+            ' AcceptButton_Click refuses to save until this is set, so saving needs the last
+            ' load to have returned data.
             EquipoAceptado = True
         End If
         Me.Cursor = Cursors.Default
@@ -93,7 +95,7 @@ Public Class IExplorer
                     estado = 0
                 End If
 
-                If estado = -1 Or ProxyTextBox.Text = "" Then
+                If estado = -1 Or ProxyTextBox.Text = "" Or PortTextBox.Text = "" Then
                     Me.Cursor = Cursors.Default
                     MsgBox(" Se ha de establecer, por lo menos, si está habilitado, el proxy y su puerto")
                     Exit Sub

@@ -49,12 +49,16 @@ Public Class Impersonation
             sDomain = Environment.MachineName
         End If
 
+        EndImpersonation()
+
         Try
             If LogonUserA(sUserName, sDomain, sPassword, LOGON32_LOGON_INTERACTIVE, LOGON32_PROVIDER_DEFAULT, _
               hToken) <> 0 Then
                 If DuplicateToken(hToken, SECURITY_IMPERSONATION_LEVEL.SecurityImpersonation, hTokenDuplicate) <> 0 Then
                     oWindowsIdentity = New WindowsIdentity(hTokenDuplicate)
-                    m_oImpersonationContext = oWindowsIdentity.Impersonate()
+                    Using oWindowsIdentity
+                        m_oImpersonationContext = oWindowsIdentity.Impersonate()
+                    End Using
 
                     If (m_oImpersonationContext IsNot Nothing) Then
                         m_bImpersonationActive = True

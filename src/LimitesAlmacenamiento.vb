@@ -17,6 +17,9 @@ Public Class LimitesAlmacenamiento
     Dim deniedSendLimit As Boolean = False
     Dim deniedSendRecieveLimit As Boolean = False
     Dim warningIssue As Boolean = False
+    Dim warningIssueNoLeido As Boolean = False
+    Dim deniedSendLimitNoLeido As Boolean = False
+    Dim deniedSendRecieveLimitNoLeido As Boolean = False
 
     ''' <summary>
     ''' Must be called before the form is shown, because Load reads Usuario.
@@ -72,6 +75,7 @@ Public Class LimitesAlmacenamiento
                     warningIssue = True
                 End If
             Catch ex As Exception
+                warningIssueNoLeido = True
                 MsgBox("Error al obtener el dato que establece el límite para el buzón de correo en el que salta la alarma por excesiva carga para el usuario " & ex.Message)
                 logString &= vbNewLine & "Error al obtener el dato que establece el límite para el buzón de correo en el que salta la alarma por excesiva carga para el usuario " & Usuario & ex.Message
                 todoCorrecto = True
@@ -87,6 +91,7 @@ Public Class LimitesAlmacenamiento
                     deniedSendLimit = True
                 End If
             Catch ex As Exception
+                deniedSendLimitNoLeido = True
                 MsgBox("Error al obtener el dato que establece el límite para el buzón de correo en el que se prohibe el envío por excesiva carga para el usuario " & ex.Message)
                 logString &= vbNewLine & "Error al obtener el dato que establece el límite para el buzón de correo en el que se prohibe el envío por excesiva carga para el usuario " & Usuario & ex.Message
                 todoCorrecto = True
@@ -102,6 +107,7 @@ Public Class LimitesAlmacenamiento
                     deniedSendRecieveLimit = True
                 End If
             Catch ex As Exception
+                deniedSendRecieveLimitNoLeido = True
                 MsgBox("Error al obtener el dato que establece el límite para el buzón de correo en el que se prohibe el envío y recepción por excesiva carga para el usuario " & ex.Message)
                 logString &= vbNewLine & "Error al obtener el dato que establece el límite para el buzón de correo en el que se prohibe el envío y recepción por excesiva carga para el usuario " & Usuario & ex.Message
                 todoCorrecto = True
@@ -154,6 +160,7 @@ Public Class LimitesAlmacenamiento
 
     Private Sub DeniedSendLimitCheckBox_Click(sender As System.Object, e As System.EventArgs) Handles DeniedSendLimitCheckBox.Click
         If Not primero Then
+            deniedSendLimitNoLeido = False
             If DeniedSendLimitCheckBox.Checked Then
                 DeniedSendLimitTextBox.Enabled = True
                 AcceptButton.Enabled = True
@@ -170,6 +177,7 @@ Public Class LimitesAlmacenamiento
 
     Private Sub DeniedSendReciveLimitCheckBox_Click(sender As System.Object, e As System.EventArgs) Handles DeniedSendReciveLimitCheckBox.Click
         If Not primero Then
+            deniedSendRecieveLimitNoLeido = False
             If DeniedSendReciveLimitCheckBox.Checked Then
                 DeniedSendRecieveLimitTextBox.Enabled = True
                 AcceptButton.Enabled = True
@@ -185,6 +193,7 @@ Public Class LimitesAlmacenamiento
 
     Private Sub WarningIssueCheckBox_Click(sender As System.Object, e As System.EventArgs) Handles WarningIssueCheckBox.Click
         If Not primero Then
+            warningIssueNoLeido = False
             If WarningIssueCheckBox.Checked Then
                 WarningIssueTextBox.Enabled = True
                 AcceptButton.Enabled = True
@@ -238,7 +247,7 @@ Public Class LimitesAlmacenamiento
 
     ''' <summary>
     ''' Any exception outside the inner Try blocks, including one from ClearUserProperty, lands in
-    ''' the outer Catch, which logs it and ends the whole application with End.
+    ''' the outer Catch, which logs and shows it and leaves the dialog open.
     ''' </summary>
     Private Sub AcceptButton_Click(sender As System.Object, e As System.EventArgs) Handles AcceptButton.Click
         Try
@@ -263,7 +272,10 @@ Public Class LimitesAlmacenamiento
                     ' blocks below clear every custom limit. Keep this block before them.
                     deniedSendLimit = False
                     warningIssue = False
+                    warningIssueNoLeido = False
                     deniedSendRecieveLimit = False
+                    deniedSendLimitNoLeido = False
+                    deniedSendRecieveLimitNoLeido = False
                 Else
                     logString &= vbNewLine & "Quitar límites por defecto" & Usuario
                     Try
@@ -295,7 +307,7 @@ Public Class LimitesAlmacenamiento
                     End Try
 
                 End If
-            Else
+            ElseIf Not warningIssueNoLeido Then
                 ' Clearing uses the account name and UserClass, while setting uses the
                 ' distinguished name and MailClass.
                 UserClass.ClearUserProperty(Usuario, "mDBStorageQuota")
@@ -315,7 +327,7 @@ Public Class LimitesAlmacenamiento
                         todoCorrecto = True
                     End Try
                 End If
-            Else
+            ElseIf Not deniedSendLimitNoLeido Then
                 UserClass.ClearUserProperty(Usuario, "mDBOverQuotaLimit")
             End If
 
@@ -333,7 +345,7 @@ Public Class LimitesAlmacenamiento
                         todoCorrecto = True
                     End Try
                 End If
-            Else
+            ElseIf Not deniedSendRecieveLimitNoLeido Then
                 UserClass.ClearUserProperty(Usuario, "mDBOverHardQuotaLimit")
             End If
 
@@ -347,9 +359,10 @@ Public Class LimitesAlmacenamiento
                 Me.Close()
             End If
         Catch ex As Exception
-            ' End stops the process at once. No further form events run after it.
+            ' The error is logged and shown, and the dialog stays open.
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Asterisk)
-            End
+            Me.Cursor = Cursors.Default
+            MsgBox("Error " & ex.Message)
         End Try
     End Sub
 

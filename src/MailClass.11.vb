@@ -126,7 +126,7 @@ Partial Public Class MailClass
         ' Only these two exception types are caught; any other commit error reaches the caller.
         Try
             userentry.CommitChanges()
-        Catch ee As AccessViolationException
+        Catch ee As UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al equipo " & ee.Message)
         Catch eq As ConstraintException
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " & eq.Message)
@@ -168,7 +168,17 @@ Partial Public Class MailClass
             permisoA = 2
         End If
         ' Only the first matching account is used.
+        If resMbox.Count = 0 Then
+            resMbox.Dispose()
+            seaMBX.Dispose()
+            adminentry.Dispose()
+            MsgBox("No se encontró el usuario " & User)
+            Exit Sub
+        End If
         Dim mailUsers As New DirectoryEntry(resMbox(0).Path)
+        resMbox.Dispose()
+        seaMBX.Dispose()
+        adminentry.Dispose()
         mailUsers.Username = Settings.adminLogon
         mailUsers.Password = Settings.adminPassword
         mailUsers.AuthenticationType = AuthenticationTypes.Delegation
@@ -181,11 +191,11 @@ Partial Public Class MailClass
         dacl = sec.DiscretionaryAcl
         Dim ace As Object
         ace = CreateObject("AccessControlEntry")
-        ' Existing entries whose trustee text contains the name are overwritten with the new mask
-        ' and type. No entry is added when none matches, and a contained match also hits longer
-        ' names.
+        ' Existing entries whose trustee equals the user's trustee are overwritten with the new mask
+        ' and type. No entry is added when none matches.
+        Dim trus As String = GetTrustee(User)
         For Each ace In dacl
-            If ace.trustee.contains(User) Then
+            If ace.trustee = trus Then
                 If Allow Then
                     ace.AccessMask = permisoA
                     ace.AceType = 0
@@ -201,6 +211,7 @@ Partial Public Class MailClass
         ' The rights are assigned back to the mailbox before the commit writes them.
         MAPIMBX.MailboxRights = sec
         mailUsers.CommitChanges()
+        mailUsers.Dispose()
 
     End Sub
 
@@ -238,7 +249,17 @@ Partial Public Class MailClass
         ElseIf Permission = "Cuenta externa asociada" Then
             permisoA = 2
         End If
+        If resBuscar.Count = 0 Then
+            resBuscar.Dispose()
+            sea.Dispose()
+            adminentry.Dispose()
+            MsgBox("No se encontró el usuario " & logonU)
+            Exit Sub
+        End If
         Dim userentry As New DirectoryEntry(resBuscar(0).Path)
+        resBuscar.Dispose()
+        sea.Dispose()
+        adminentry.Dispose()
         userentry.Username = Settings.adminLogon
         userentry.Password = Settings.adminPassword
         userentry.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
@@ -272,11 +293,12 @@ Partial Public Class MailClass
         MAPIMBX.MailboxRights = sec
         Try
             userentry.CommitChanges()
-        Catch ee As AccessViolationException
+        Catch ee As UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al buzón " & ee.Message)
         Catch eq As ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una buzón " & eq.Message)
         End Try
+        userentry.Dispose()
     End Sub
 
     Public Shared Sub RemoveAceFromDaclNT(ByVal User As String, ByVal logonU As String, ByVal Permission As String, ByVal tipo As String)
@@ -386,7 +408,7 @@ Partial Public Class MailClass
 
                     ' For the other rights, any overlapping bit removes the whole entry.
                     If newAce.accessMask And permisoA Then
-                        If newAce.AceType = acepTipo Then
+                        If newAce.AceType = acepTipo AndAlso (soG <> "send as" OrElse String.Equals(CStr(newAce.ObjectType), "{AB721A54-1E2F-11D0-9819-00AA0040529B}", StringComparison.OrdinalIgnoreCase)) AndAlso (soG <> "send to" OrElse String.Equals(CStr(newAce.ObjectType), "{AB721A55-1E2F-11D0-9819-00AA0040529B}", StringComparison.OrdinalIgnoreCase)) Then
                             dacl.RemoveAce(newAce)
                         End If
                     End If

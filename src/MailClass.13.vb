@@ -129,7 +129,11 @@ Partial Public Class MailClass
         ' that Ace.trustee reports.
         trusteeq = GetTrustee(User)
         Dim tipoJ, typM As Boolean
+        Dim aceSnapshot As New List(Of Object)
         For Each Ace In dacl
+            aceSnapshot.Add(Ace)
+        Next
+        For Each Ace In aceSnapshot
             If Ace.trustee = trusteeq Then
 
                 ' Full control needs the masks to be exactly equal. An ACE that grants only part
@@ -178,7 +182,7 @@ Partial Public Class MailClass
         ' reaches the caller.
         Try
             newComputer.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al equipo " + ex.Message)
         Catch ex As ConstraintException
             MsgBox("Error, Al quitar el permiso al usuario se viola una restricción " + ex.Message)
@@ -234,7 +238,13 @@ Partial Public Class MailClass
 
 
         ' Assumes the search found the account and uses only the first match.
+        If Results.Count = 0 Then
+            Results.Dispose()
+            MsgBox("No se encontró la cuenta " + logonU)
+            Return False
+        End If
         newObject = New DirectoryEntry(Results(0).Path)
+        Results.Dispose()
         Try
             ' Reads the Exchange mailbox security descriptor through CDOEXM, not the account's
             ' ntSecurityDescriptor.
@@ -258,6 +268,10 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " + ex.Message)
         End Try
+
+        If mbxacl_dacl Is Nothing Then
+            Return Hay
+        End If
 
         Dim Ace As Object = CreateObject("AccessControlEntry")
         Dim typeQ As Object
@@ -303,6 +317,7 @@ Partial Public Class MailClass
         Dim userResultO As SearchResultCollection = searcher.FindAll()
         ' GetObject binds through ADSI with the current process credentials, not adminLogon.
         Dim GroupObject As Object = GetObject(userResultO(0).Path)
+        userResultO.Dispose()
         Dim securityD As ActiveDs.SecurityDescriptor
         Dim DiscretionaryACl As ActiveDs.AccessControlList
         Dim Hay As Boolean = False
@@ -313,6 +328,8 @@ Partial Public Class MailClass
         searcher.SearchScope = DirectoryServices.SearchScope.Subtree
         Dim userResultP As SearchResultCollection = searcher.FindAll()
         Dim userEntryP As DirectoryEntry = New DirectoryEntry(userResultP(0).Path)
+        userResultP.Dispose()
+        searcher.Dispose()
 
         Dim Ace As Object
         Try
@@ -337,8 +354,15 @@ Partial Public Class MailClass
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " + ex.Message)
         End Try
 
+        If DiscretionaryACl Is Nothing Then
+            Return Hay
+        End If
+
         Dim userP As String
 
+        If userEntryP.Properties("userPrincipalName").Value Is Nothing Then
+            Return False
+        End If
         userP = userEntryP.Properties("userPrincipalName").Value.ToString
 
         Dim ArrayIt() As String = userP.Split("@")

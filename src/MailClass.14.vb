@@ -32,6 +32,9 @@ Partial Public Class MailClass
 
         Dim src_Dn As SearchResultCollection = ds.FindAll()
         Dim managerEntry As New DirectoryEntry(src_Dn(0).Path)
+        managerEntry.Username = adminLogon
+        managerEntry.Password = adminPassword
+        managerEntry.AuthenticationType = AuthenticationTypes.Delegation
 
         Try
             Dim sd As ActiveDs.IADsSecurityDescriptor = GroupEntry.Properties("ntSecurityDescriptor").Value
@@ -48,16 +51,20 @@ Partial Public Class MailClass
                 ' Only entries equal to what the grant branch writes are removed: same trustee,
                 ' mask bit 32, AceType 5 and the same objectType. The manager's other entries on
                 ' the group are left in place.
+                Dim toRemove As New List(Of Object)
                 For Each Ace In DACL
                     If Ace.trustee = DistinguishedName Then
                         If Ace.accessMask And 32 Then
                             If Ace.AceType = 5 Then
                                 If Ace.objectType = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}" Then
-                                    DACL.RemoveAce(Ace)
+                                    toRemove.Add(Ace)
                                 End If
                             End If
                         End If
                     End If
+                Next
+                For Each Ace In toRemove
+                    DACL.RemoveAce(Ace)
                 Next
             ElseIf tipo = True Then
                 Ace.trustee = DistinguishedName
@@ -90,6 +97,13 @@ Partial Public Class MailClass
             MsgBox("Error al añadir los permisos al administrador,  acceder a al ubicación física del dato en el large integer " & ex.Message)
         Catch ex As MissingFieldException
             MsgBox("Error al añadir los permisos al administrador, al acceder a al ubicación física del dato, no existe " & ex.Message)
+        Finally
+            managerEntry.Dispose()
+            src_Dn.Dispose()
+            GroupEntry.Dispose()
+            src_GroupName.Dispose()
+            ds.Dispose()
+            de.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -157,9 +171,14 @@ Partial Public Class MailClass
                     MsgBox("Error al obtener la dirección,  acceder a al ubicación física del dato en el large integer " & ex.Message)
                 Catch ex As MissingFieldException
                     MsgBox("Error al obtener la dirección, al acceder a al ubicación física del dato, no existe " & ex.Message)
+                Finally
+                    searchEntry.Dispose()
                 End Try
             End If
         End If
+        mysearchResultColl.Dispose()
+        mySearcher.Dispose()
+        entry.Dispose()
         Return resp
 
     End Function
@@ -221,6 +240,13 @@ Partial Public Class MailClass
         Catch ex As ConstraintException
 
             MsgBox("Error, Al quitar los permisos al usuario " & User & " se viola una restricción " & ex.Message)
+        Finally
+            de.Dispose()
+            searchResultColl2.Dispose()
+            deUser.Dispose()
+            searchResultColl.Dispose()
+            mySearcher.Dispose()
+            deGroup.Dispose()
         End Try
     End Sub
 

@@ -44,7 +44,7 @@ Partial Public Class MailClass
 
             searchEntry.Username = Settings.adminLogon
             searchEntry.Password = Settings.adminPassword
-            searchEntry.AuthenticationType = AuthenticationTypes.Delegation
+            searchEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
             searcher = New DirectorySearcher
 
@@ -59,7 +59,13 @@ Partial Public Class MailClass
                 ' Only the first match is used. Path is the LDAP path used below to bind to the
                 ' group for writing.
                 GroupDN = sitesResults.Item(0).Path
+                sitesResults.Dispose()
+                searcher.Dispose()
+                searchEntry.Dispose()
             Else
+                sitesResults.Dispose()
+                searcher.Dispose()
+                searchEntry.Dispose()
                 MsgBox("El grupo no existe")
                 Return
             End If
@@ -101,7 +107,12 @@ Partial Public Class MailClass
 
             Else
                 MsgBox("Error con el Grupo Administrativo")
+                Return
+            End If
 
+            If legacyExchangeDN Is Nothing Then
+                MsgBox("Error con el Grupo Administrativo")
+                Return
             End If
 
             'dual authority here
@@ -137,7 +148,7 @@ Partial Public Class MailClass
                 ' together. With the alias "ventas", legacyExchangeDN becomes the admin group's
                 ' legacyExchangeDN followed by "/cn=Recipients/cn=ventas".
                 GroupEntry.CommitChanges()
-            Catch ex As AccessViolationException
+            Catch ex As UnauthorizedAccessException
                 MsgBox("Error al habilitar el correo del nuevo grupo, No tiene permisos para poder hacerlo " + ex.Message)
             Catch ex As ArgumentNullException
                 MsgBox("Error al habilitar el correo del nuevo grupo, No se pueden introducir argumentos nulos " + ex.Message)
@@ -146,9 +157,10 @@ Partial Public Class MailClass
             End Try
 
         Catch ex As Exception
-            ' Errors of any type not caught above end here and are only written to the console.
-            ' The user sees no message.
+            ' Errors of any type not caught above end here, are written to the console and are
+            ' shown to the user.
             Console.WriteLine(ex)
+            MsgBox("Error al habilitar el correo del grupo : " & ex.ToString)
         End Try
 
     End Sub
@@ -184,7 +196,13 @@ Partial Public Class MailClass
 
             If (sitesResults.Count <> 0) Then
                 GroupDN = sitesResults.Item(0).Path
+                sitesResults.Dispose()
+                searcher.Dispose()
+                searchEntry.Dispose()
             Else
+                sitesResults.Dispose()
+                searcher.Dispose()
+                searchEntry.Dispose()
                 MsgBox("El grupo no existe")
                 Return
             End If
@@ -220,6 +238,7 @@ Partial Public Class MailClass
 
         Catch ex As Exception
             Console.WriteLine(ex)
+            MsgBox("Error al deshabilitar el correo del grupo : " & ex.ToString)
         End Try
 
     End Sub
@@ -253,15 +272,21 @@ Partial Public Class MailClass
 
         ' Any object whose proxyAddresses holds the address counts, not only users, because the
         ' filter has no objectClass.
-        If (sitesResults.Count > 0) Then
+        Try
+            If (sitesResults.Count > 0) Then
 
-            Return (True)
+                Return (True)
 
-        Else
+            Else
 
-            Return (False)
+                Return (False)
 
-        End If
+            End If
+        Finally
+            sitesResults.Dispose()
+            searcher.Dispose()
+            searchEntry.Dispose()
+        End Try
 
     End Function
 
@@ -620,6 +645,7 @@ Partial Public Class MailClass
 
             searchResults = dirSearcher.FindOne()
 
+            userEntry.Dispose()
             userEntry = searchResults.GetDirectoryEntry
 
             userEntry.Username = Settings.adminLogon
@@ -657,6 +683,7 @@ Partial Public Class MailClass
             MsgBox("Error al añadir el usuario con permisos de envio a: " & ex.ToString)
         Finally
             mailRecipient.Dispose()
+            userEntry.Dispose()
             searchRoot.Dispose()
             dirSearcher.Dispose()
 

@@ -58,16 +58,15 @@ Partial Public Class MailClass
             objSearchADAM.Filter = "(&(objectClass=user) " + "(sAMAccountName=" + EscapeFilterValue(userDN) + "))"
             objSearchADAM.PropertiesToLoad.Add("authOrig")
             objResult = objSearchADAM.FindOne()
-            objUser = objResult.GetDirectoryEntry()
-            objUser.Username = Settings.adminLogon
-            objUser.Password = Settings.adminPassword
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
         
 
             If objResult Is Nothing Then
                 response = False
             Else
                 objUser = objResult.GetDirectoryEntry()
+                objUser.Username = Settings.adminLogon
+                objUser.Password = Settings.adminPassword
+                objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 ' This is a case-sensitive substring test, not an equality test. Every value is
                 ' checked even after a match; the result only changes from False to True.
                 For Each proxy As String In objUser.Properties("authOrig")
@@ -109,7 +108,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim newProxyList As New List(Of String)
             For Each proxy As String In objUser.Properties("authOrig")
@@ -167,7 +166,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The same searcher is reused. This filter has no objectClass term, so userDN2 may
             ' name a user, a group or any other object with that sAMAccountName. PropertiesToLoad
@@ -181,7 +180,7 @@ Partial Public Class MailClass
             objUser2.Username = Settings.adminLogon
             objUser2.Password = Settings.adminPassword
 
-            objUser2.AuthenticationType = AuthenticationTypes.Delegation
+            objUser2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The existing values are copied first because assigning Value replaces the whole
             ' attribute. Without the copy, the new DN would be the only value.
@@ -206,6 +205,7 @@ Partial Public Class MailClass
             MsgBox("Error al añadir el usuario con permisos de envio a: " & ex.ToString())
         Finally
             objUser.Dispose()
+            objUser2.Dispose()
             objADAM.Dispose()
             objSearchADAM.Dispose()
             objResult = Nothing
@@ -232,14 +232,13 @@ Partial Public Class MailClass
             objSearchADAM.Filter = "(&(objectClass=user) " + "(sAMAccountName=" + EscapeFilterValue(userDN) + "))"
             objSearchADAM.PropertiesToLoad.Add("unauthOrig")
             objResult = objSearchADAM.FindOne()
-            objUser = objResult.GetDirectoryEntry()
-            objUser.Username = Settings.adminLogon
-            objUser.Password = Settings.adminPassword
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
             If objResult Is Nothing Then
                 response = False
             Else
                 objUser = objResult.GetDirectoryEntry()
+                objUser.Username = Settings.adminLogon
+                objUser.Password = Settings.adminPassword
+                objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 For Each proxy As String In objUser.Properties("unauthOrig")
                     If proxy.Contains(UserClass.GetUserDN(userDN2)) Then
                         response = True
@@ -279,7 +278,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim newProxyList As New List(Of String)
             For Each proxy As String In objUser.Properties("unauthOrig")
@@ -335,7 +334,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Both lists are copied before either attribute is assigned. Assigning authOrig first
             ' and then reading it would copy the new values back and lose the old ones.
@@ -398,7 +397,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim newProxyList As New List(Of String)
             For Each proxy As String In objUser.Properties("unauthOrig")
@@ -452,7 +451,7 @@ Partial Public Class MailClass
             objUser.Username = Settings.adminLogon
             objUser.Password = Settings.adminPassword
 
-            objUser.AuthenticationType = AuthenticationTypes.Delegation
+            objUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Both lists are read in full before either attribute is replaced, for the same reason
             ' as in ChangeOrigAuth.

@@ -33,7 +33,7 @@ Partial Public Class MailClass
             ' Only the entry that gets written carries the admin credentials. The search itself
             ' binds with a parameterless DirectoryEntry, that is, the current user's credentials
             ' against the default domain.
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             Dim lNewList As New List(Of String)
@@ -154,6 +154,7 @@ Partial Public Class MailClass
 
         Finally
             myLDAPConnection.Dispose()
+            myLDAPConnection2.Dispose()
             directoryObject.Dispose()
             mySearcher.Dispose()
             mySearchResultColl = Nothing
@@ -233,6 +234,7 @@ Partial Public Class MailClass
 
         Finally
             myLDAPConnection.Dispose()
+            myLDAPConnection2.Dispose()
             directoryObject.Dispose()
             mySearcher.Dispose()
             mySearchResultColl = Nothing
@@ -260,15 +262,13 @@ Partial Public Class MailClass
 
             mySearchResultColl = mySearcher.FindOne()
 
-            myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
-            myLDAPConnection.Username = Settings.adminLogon
-            myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
-
             If mySearchResultColl Is Nothing Then
                 bInGroup = False
             Else
                 myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
+                myLDAPConnection.Username = Settings.adminLogon
+                myLDAPConnection.Password = Settings.adminPassword
+                myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
                 For Each strName As String In myLDAPConnection.Properties("unauthOrig")
                     ' UCase on both sides makes this a case-insensitive substring test. Any entry
                     ' containing the user's DN counts as a match, not only an exact one.
@@ -312,15 +312,13 @@ Partial Public Class MailClass
 
             mySearchResultColl = mySearcher.FindOne()
 
-            myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
-            myLDAPConnection.Username = Settings.adminLogon
-            myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
-
             If mySearchResultColl Is Nothing Then
                 bInGroup = False
             Else
                 myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
+                myLDAPConnection.Username = Settings.adminLogon
+                myLDAPConnection.Password = Settings.adminPassword
+                myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
                 For Each strName As String In myLDAPConnection.Properties("authOrig")
                     If UCase(strName).Contains(UCase(UserClass.GetUserDN(userDN2))) Then bInGroup = True
                 Next

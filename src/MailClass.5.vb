@@ -34,7 +34,7 @@ Partial Public Class MailClass
             ' and commits as that account rather than as the account used for the search.
             usrEntry.Username = Settings.adminLogon
             usrEntry.Password = Settings.adminPassword
-            usrEntry.AuthenticationType = AuthenticationTypes.Delegation
+            usrEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Asigna el valor del número máximo de destinatarios por mensaje. Si el valor de la propiedad msExchRecipLimit es 
             'NULL, Exchange utiliza el parámetro del sistema (msExchNumRecipilimit). Si el valor de la propiedad msExchNumRecipilimit es NULL, se supone que 
@@ -286,7 +286,14 @@ Partial Public Class MailClass
         Dim dNames As List(Of String) = New List(Of String)()
         ' Only the first match is used, and values(0) throws if no account matched. GetObject
         ' binds by path without the admin credentials set on dirEntryObj.
-        Dim ent As Object = GetObject(values(0).Path, vbNullString)
+        Dim ent As Object = Nothing
+        Try
+            ent = GetObject(values(0).Path, vbNullString)
+        Finally
+            values.Dispose()
+            dirSearcherObj.Dispose()
+            dirEntryObj.Dispose()
+        End Try
         Dim MBRXS As Object = Nothing
 
         Try
@@ -309,6 +316,7 @@ Partial Public Class MailClass
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " + e.Message)
         End Try
 
+        If MBRXS Is Nothing Then Return dNames
         Dim myDacl As Object = MBRXS.DiscretionaryAcl
         Dim ace As Object = CreateObject("AccessControlEntry")
 
@@ -377,7 +385,14 @@ Partial Public Class MailClass
         Dim values As SearchResultCollection = dirSearcherObj.FindAll()
         Dim dNames As List(Of String) = New List(Of String)()
 
-        Dim ent As Object = GetObject(values(0).Path, vbNullString)
+        Dim ent As Object = Nothing
+        Try
+            ent = GetObject(values(0).Path, vbNullString)
+        Finally
+            values.Dispose()
+            dirSearcherObj.Dispose()
+            dirEntryObj.Dispose()
+        End Try
         Dim MBRXS As Object = Nothing
 
         Try
@@ -404,6 +419,7 @@ Partial Public Class MailClass
             MsgBox("Error al obtener los objetos con permisos sobre, al acceder a al ubicación física del dato, no existe " + e.Message)
         End Try
 
+        If MBRXS Is Nothing Then Return dNames
         Dim myDacl As Object = MBRXS.DiscretionaryAcl
         Dim ace As Object = CreateObject("AccessControlEntry")
 

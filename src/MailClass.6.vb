@@ -29,6 +29,7 @@ Partial Public Class MailClass
         ' Only the first search hit is used. If there is no match, this line throws before any
         ' rights are touched.
         Dim entryDir As New DirectoryEntry((resultsPath(0).Path))
+        resultsPath.Dispose()
         entryDir.Username = Settings.adminLogon
         entryDir.Password = Settings.adminPassword
         entryDir.AuthenticationType = AuthenticationTypes.Delegation
@@ -37,10 +38,14 @@ Partial Public Class MailClass
         adsDacl = adsSecurityDescriptor.DiscretionaryAcl
         ace = CreateObject("AccessControlEntry")
 
+        Dim acesToRemove As New List(Of Object)
         For Each ace In adsDacl
             ' The trustee is kept whenever its name contains "SELF" anywhere, not only when it
             ' equals that account.
-            If Not ace.trustee.contains("SELF") Then adsDacl.RemoveAce(ace)
+            If Not ace.trustee.contains("SELF") Then acesToRemove.Add(ace)
+        Next
+        For Each ace In acesToRemove
+            adsDacl.RemoveAce(ace)
         Next
         ' The edited ACL has to be set back on the descriptor, and the descriptor back on
         ' MailboxRights, before CommitChanges writes anything.
@@ -66,6 +71,10 @@ Partial Public Class MailClass
             MsgBox("Error al eliminar los permisos,  acceder a al ubicación física del dato en el large integer " & ex.Message)
         Catch ex As MissingFieldException
             MsgBox("Error al eliminar los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
+        Finally
+            entryDir.Dispose()
+            ds.Dispose()
+            rootEntry.Dispose()
         End Try
     End Sub
 
@@ -157,6 +166,7 @@ Partial Public Class MailClass
         Catch ex As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex.Message)
         End Try
+        If base Is Nothing Then Return obtenerPermiso
 
         adsDacl = base.DiscretionaryAcl
         Dim ace As Object

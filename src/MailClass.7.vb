@@ -72,6 +72,9 @@ Partial Public Class MailClass
         Catch mfe As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " + mfe.Message)
         End Try
+        If ReadPermissions Is Nothing Then
+            Return result
+        End If
         Dacl = ReadPermissions.DiscretionaryAcl
         Ace = CreateObject("AccessControlEntry")
         ' Entries are matched by trustee string, so GetTrustee must return the form the access

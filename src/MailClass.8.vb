@@ -128,7 +128,8 @@ Partial Public Class MailClass
         End If
         ' lgUser is appended straight after the server name, so it must already be a distinguished
         ' name.
-        objObjectEntry = GetObject("LDAP://" & Settings.ldapServerName & "/" + lgUser)
+        adLDAP.Path = "LDAP://" & Settings.ldapServerName & "/" + lgUser
+        objObjectEntry = adLDAP.NativeObject
         Try
             objSecurityDescriptor = objObjectEntry.Get("ntSecurityDescriptor")
         Catch ex As System.FormatException
@@ -148,6 +149,7 @@ Partial Public Class MailClass
         Catch ex As System.MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " + ex.Message)
         End Try
+        If objSecurityDescriptor Is Nothing Then Return AcePermission
         ACL = objSecurityDescriptor.DiscretionaryAcl
         Ace = CreateObject("AccessControlEntry")
         ' Trustees are compared as plain strings. The value from GetTrustee must therefore match

@@ -17,6 +17,7 @@ Partial Public Class MailClass
         df.Password = Settings.adminPassword
         df.AuthenticationType = AuthenticationTypes.Delegation
         Dim de As DirectoryServices.DirectoryEntry
+        Try
 
         Dim dirs As New List(Of String)() 'inicializar una lista
 
@@ -60,7 +61,7 @@ Partial Public Class MailClass
         de = New DirectoryEntry("LDAP://" + Settings.ldapServerName + "/" + logonU)
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sd As ActiveDs.IADsSecurityDescriptor
         ' The whole existing descriptor is read here and written back below, so the new entry is
@@ -147,5 +148,9 @@ Partial Public Class MailClass
         de.Properties("ntSecurityDescriptor").Value = sd
         ' No change reaches the directory until this call.
         de.CommitChanges()
+        Finally
+            If de IsNot Nothing Then de.Dispose()
+            df.Dispose()
+        End Try
     End Sub
 End Class

@@ -26,7 +26,7 @@ Partial Public Class MailClass
             Dim dirUser As DirectoryEntry = New DirectoryEntry()
             dirUser.Username = Settings.adminLogon
             dirUser.Password = Settings.adminPassword
-            dirUser.AuthenticationType = AuthenticationTypes.Delegation
+            dirUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim srchUser As DirectorySearcher = New DirectorySearcher()
             srchUser.SearchRoot = dirUser
@@ -36,7 +36,9 @@ Partial Public Class MailClass
             ' Only the first matching user is used.
             If (colResultsUser.Count <> 0) Then
                 sPath = colResultsUser(0).Path
+                colResultsUser.Dispose()
             Else
+                colResultsUser.Dispose()
                 MsgBox("El usuario no existe")
                 Exit Sub
             End If
@@ -45,7 +47,7 @@ Partial Public Class MailClass
             Dim dirRootDse As DirectoryEntry = New DirectoryEntry("LDAP://RootDSE")
             dirRootDse.Username = Settings.adminLogon
             dirRootDse.Password = Settings.adminPassword
-            dirRootDse.AuthenticationType = AuthenticationTypes.Delegation
+            dirRootDse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Exchange server objects live in the configuration partition, not the domain one. The
             ' search therefore starts from RootDSE's configurationNamingContext.
@@ -87,7 +89,7 @@ Partial Public Class MailClass
             dirEntUser = New DirectoryEntry(sPath)
             dirEntUser.Username = Settings.adminLogon
             dirEntUser.Password = Settings.adminPassword
-            dirEntUser.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim sAccountName As String = CType(dirEntUser.Properties("sAMAccountname").Value, String)
 
@@ -102,10 +104,14 @@ Partial Public Class MailClass
                 'primero habilitamos el usuario
                 Dim DirMailbox As DirectoryEntry
 
+                If sstorePath Is Nothing Then
+                    MsgBox("Error con el Mailbox")
+                    Exit Sub
+                End If
                 DirMailbox = New DirectoryEntry(sstorePath)
                 DirMailbox.Username = Settings.adminLogon
                 DirMailbox.Password = Settings.adminPassword
-                DirMailbox.AuthenticationType = AuthenticationTypes.Delegation
+                DirMailbox.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 ' The mailbox calls take the store's distinguished name, not the LDAP path
                 ' returned by the search.
@@ -138,9 +144,9 @@ Partial Public Class MailClass
             End Try
 
         Catch ex As Exception
-            ' Any other exception is written only to the console, so the administrator sees no
-            ' message.
+            ' Any other exception is written to the console and shown to the administrator.
             Console.WriteLine(ex)
+            MsgBox(ex.Message & vbCrLf & ex.ToString)
         End Try
 
     End Sub
@@ -149,7 +155,7 @@ Partial Public Class MailClass
         Dim dirUser As DirectoryEntry = UserClass.GetDirectoryEntry
         dirUser.Username = Settings.adminLogon
         dirUser.Password = Settings.adminPassword
-        dirUser.AuthenticationType = AuthenticationTypes.Delegation
+        dirUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ldapUser As DirectorySearcher = New DirectorySearcher(dirUser)
         ldapUser.Filter = "(&(objectClass=user)(sAMAccountName=" + EscapeLdapFilterValue(User) + "))"
@@ -159,9 +165,11 @@ Partial Public Class MailClass
 
         Dim dUser As DirectoryEntry
         If Not objUser Is Nothing Then
-            ' This entry is bound without the admin credentials set on dirUser, so the commit runs
-            ' under the caller's own logon.
+            ' This entry is bound with the same admin credentials set on dirUser.
             dUser = New DirectoryEntry(objUser.Path)
+            dUser.Username = Settings.adminLogon
+            dUser.Password = Settings.adminPassword
+            dUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' homeMDB is set only for users whose mailbox is in a store. Users without it keep
             ' their alias unchanged.
@@ -197,7 +205,7 @@ Partial Public Class MailClass
             Dim dirEntry As DirectoryEntry = New DirectoryEntry
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             Dim dirSearch As DirectorySearcher = New DirectorySearcher
@@ -208,9 +216,10 @@ Partial Public Class MailClass
             If searchResults.Count <> 0 Then
                 ' Bind to the object to enable its mailbox.
                 Dim userEntry As DirectoryEntry = New DirectoryEntry(searchResults.Item(0).Path)
+                searchResults.Dispose()
                 userEntry.Username = Settings.adminLogon
                 userEntry.Password = Settings.adminPassword
-                userEntry.AuthenticationType = AuthenticationTypes.Delegation
+                userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
                 If Not userEntry Is Nothing Then
@@ -236,6 +245,7 @@ Partial Public Class MailClass
                     Return False
                 End If
             Else
+                searchResults.Dispose()
                 MsgBox("El usuario no existe")
             End If
         Catch ex As Exception
@@ -254,7 +264,7 @@ Partial Public Class MailClass
 
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim dirSearch As DirectorySearcher = New DirectorySearcher
             dirSearch.SearchRoot = dirEntry
@@ -263,10 +273,11 @@ Partial Public Class MailClass
             Dim searchResults As SearchResultCollection = dirSearch.FindAll()
             If searchResults.Count <> 0 Then
                 Dim userEntry As DirectoryEntry = New DirectoryEntry(searchResults.Item(0).Path)
+                searchResults.Dispose()
 
                 userEntry.Username = Settings.adminLogon
                 userEntry.Password = Settings.adminPassword
-                userEntry.AuthenticationType = AuthenticationTypes.Delegation
+                userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 If Not userEntry Is Nothing Then
 
@@ -289,6 +300,7 @@ Partial Public Class MailClass
                     Return False
                 End If
             Else
+                searchResults.Dispose()
                 MsgBox("El usuario no existe")
             End If
         Catch ex As Exception
@@ -305,13 +317,13 @@ Partial Public Class MailClass
             Dim dirRootDse As DirectoryEntry = New DirectoryEntry("LDAP://RootDSE")
             dirRootDse.Username = Settings.adminLogon
             dirRootDse.Password = Settings.adminPassword
-            dirRootDse.AuthenticationType = AuthenticationTypes.Delegation
+            dirRootDse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim sConfigurationNamingContext As String = "LDAP://" + dirRootDse.Properties("configurationNamingContext").Value
             Dim deConfigurationNC As DirectoryEntry = New DirectoryEntry(sConfigurationNamingContext)
             deConfigurationNC.Username = Settings.adminLogon
             deConfigurationNC.Password = Settings.adminPassword
-            deConfigurationNC.AuthenticationType = AuthenticationTypes.Delegation
+            deConfigurationNC.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Add the query and specify the property values to retrieve. 
             Dim deSearcher As DirectorySearcher = New DirectorySearcher(deConfigurationNC)
@@ -339,10 +351,14 @@ Partial Public Class MailClass
             End If
             'Obtenemos la nueva DN del Mailstore
             Dim NewDirMB As DirectoryEntry
+            If sstorePath Is Nothing Then
+                MsgBox("Error con el Mailbox")
+                Return False
+            End If
             NewDirMB = New DirectoryEntry(sstorePath)
             NewDirMB.Username = Settings.adminLogon
             NewDirMB.Password = Settings.adminPassword
-            NewDirMB.AuthenticationType = AuthenticationTypes.Delegation
+            NewDirMB.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim sDatabase As String = CType(NewDirMB.Properties("distinguishedName").Value, String)
 
@@ -352,7 +368,7 @@ Partial Public Class MailClass
             Dim dirEntry As DirectoryEntry = New DirectoryEntry
             dirEntry.Username = Settings.adminLogon
             dirEntry.Password = Settings.adminPassword
-            dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+            dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim dirSearch As DirectorySearcher = New DirectorySearcher
             dirSearch.SearchRoot = dirEntry
@@ -361,9 +377,10 @@ Partial Public Class MailClass
             Dim searchResults As SearchResultCollection = dirSearch.FindAll()
             If searchResults.Count <> 0 Then
                 Dim userEntry As DirectoryEntry = New DirectoryEntry(searchResults.Item(0).Path)
+                searchResults.Dispose()
                 userEntry.Username = Settings.adminLogon
                 userEntry.Password = Settings.adminPassword
-                userEntry.AuthenticationType = AuthenticationTypes.Delegation
+                userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 If Not userEntry Is Nothing Then
 
@@ -391,6 +408,7 @@ Partial Public Class MailClass
                     Return False
                 End If
             Else
+                searchResults.Dispose()
                 MsgBox("El usuario no existe")
             End If
         Catch ex As Exception

@@ -88,7 +88,8 @@ Partial Public Class MailClass
         Dim ldapuser As Object
         ' lgUser is appended after the server name as the object's path, so it must already be a
         ' full distinguished name.
-        ldapuser = GetObject("LDAP://" & Settings.ldapServerName & "/" & lgUser)
+        e.Path = "LDAP://" & Settings.ldapServerName & "/" & lgUser
+        ldapuser = e.NativeObject
         Dim desc As Object
         Try
             desc = ldapuser.Get("ntSecurityDescriptor")
@@ -109,6 +110,7 @@ Partial Public Class MailClass
         Catch ex8 As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex8.Message)
         End Try
+        If desc Is Nothing Then Return HAVEACE
         Dim dacl As Object
         dacl = desc.DiscretionaryAcl
         Dim ACE As Object
@@ -250,11 +252,15 @@ Partial Public Class MailClass
         Exchangemb.MailboxRights = SD
         Try
             en2.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al buzón " & ex.Message)
         Catch ex2 As ConstraintException
             MsgBox("Error, Al conceder el permiso al buzón se viola una restricción " & ex2.Message)
         End Try
+        en2.Dispose()
+        src2.Dispose()
+        search2.Dispose()
+        en1.Dispose()
 
     End Sub
 

@@ -69,7 +69,7 @@ Public Class Mover
         'Si el directorio es distinto de la raiz
         Try
             If TreeView1.SelectedNode IsNot Nothing Then
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If TreeView1.SelectedNode.Parent IsNot Nothing Then
                     ActionPerformed &= Chr(13) & Chr(10) & "objeto a mover:" & objeto
                     ActionPerformed &= Chr(13) & Chr(10) & "a la dirección:" & Actual_OU
                     ActionPerformed &= Chr(13) & Chr(10) & "Mover..."
@@ -89,7 +89,7 @@ Public Class Mover
                         ActionPerformed &= Chr(13) & Chr(10) & "Error: al mover un objeto del directorio activo " & ex.Message
                         falloAlMover = True
                     End Try
-                    ActionPerformed &= Chr(13) & Chr(10) & "objeto se ha movido"
+                    If Not falloAlMover Then ActionPerformed &= Chr(13) & Chr(10) & "objeto se ha movido"
                     Log(My.Application.Info.DirectoryPath & "\Log", ActionPerformed, False, MessageBoxIcon.Asterisk)
 
                     Me.Cursor = Cursors.Default

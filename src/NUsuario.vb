@@ -38,7 +38,7 @@ Public Class NUsuario
     Private Sub NextButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NextButton.Click
         If NamePanel.Visible Then
             Dim nombre As String = NameTextBox.Text
-            If GenericClass.ComputerExists(nombre) Then
+            If GenericClass.ComputerExists(nombre) Or GenericClass.ComputerExists(nombre + "$") Then
                 MsgBox("El nombre de equipo ya existe en el dominio." & vbCrLf & _
                                     "Elija otro e intentelo de nuevo.", MsgBoxStyle.Exclamation + vbOKOnly, _
                                  "Nuevo usuario")
@@ -223,6 +223,9 @@ Public Class NUsuario
                         logmessage += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto, el objeto al que conceder permisos de administración sobre el equipo no puede ser vacío " & ex.Message
                         HayError = True
                         NamePanel.Dock = DockStyle.None
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
+                        NextButton.Text = "Siguiente >"
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
                         NamePanel.Visible = False
@@ -232,6 +235,9 @@ Public Class NUsuario
                         logmessage += vbCrLf & "Error: al conceder permisos de administrador sobre el equipo a un objeto " & ex.Message
                         HayError = True
                         NamePanel.Dock = DockStyle.None
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
+                        NextButton.Text = "Siguiente >"
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
                         NamePanel.Visible = False
@@ -260,6 +266,9 @@ Public Class NUsuario
                         logmessage += vbCrLf & "Error: al asignar el GUID al equipo, el GUID del equipo no puede ser vacío " & ex.Message
                         HayError = True
                         NamePanel.Dock = DockStyle.None
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
+                        NextButton.Text = "Siguiente >"
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
                         NamePanel.Visible = False
@@ -269,6 +278,9 @@ Public Class NUsuario
                         logmessage += vbCrLf & "Error: al asignar el GUID al equipo " & ex.Message
                         HayError = True
                         NamePanel.Dock = DockStyle.None
+                        ResumePanel.Dock = DockStyle.None
+                        ResumePanel.Visible = False
+                        NextButton.Text = "Siguiente >"
                         ManagedByPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = True
                         NamePanel.Visible = False

@@ -18,7 +18,7 @@ Public Class NuevoEquipo
     Property DN_OU As String
     Property MailBoxStore As String
     Friend Sub loadObjectAdmin(ByVal user As String)
-        administrador = user
+        If user <> "" Then administrador = user
     End Sub
 
 
@@ -40,7 +40,7 @@ Public Class NuevoEquipo
 
         OULabel.Text = DN_OU
         ' This placeholder text also works as a flag: crearequipo skips the rights grant while the
-        ' box still contains "Default".
+        ' box still holds this exact placeholder.
         If UserMTextBox.Text = "" Then UserMTextBox.Text = "Default: Domain Admins"
 
     End Sub
@@ -109,6 +109,7 @@ Public Class NuevoEquipo
 
             NamePanel.Visible = True
             ManagedByPanel.Visible = False
+            NextButton.Enabled = NameTextBox.Text <> ""
 
 
         ElseIf ResumePanel.Visible = True Then
@@ -146,8 +147,8 @@ Public Class NuevoEquipo
         Añadir.ShowDialog()
         ' An empty logU means nothing was picked, and the displayed account is then left as it
         ' was.
-        administrador = Añadir.logU
-        If administrador <> "" Then
+        If Añadir.logU <> "" Then
+            administrador = Añadir.logU
             UserMTextBox.ReadOnly = False
             ' Tried as a user first, then as a group when the user lookup returns an empty string.
             UserMTextBox.Text = UserClass.GetUserPropertyRefresh(administrador, "canonicalName")
@@ -269,7 +270,7 @@ Public Class NuevoEquipo
                 s &= (vbCrLf + "Equipo creado")
 
 
-                If UserMTextBox.Text.Contains("Default") = False Then
+                If UserMTextBox.Text <> "Default: Domain Admins" Then
 
                     Try
                         GenericClass.RightsComputer(NameTextBox.Text & "$", administrador) 'Peligro
@@ -375,10 +376,12 @@ Public Class NuevoEquipo
                 Return False
             End If
         Catch ex As Exception
-            ' Any exception the inner handlers do not catch is logged here, and End then
-            ' terminates the whole application, not just this form.
+            ' Any exception the inner handlers do not catch is logged here, and the method then
+            ' reports failure and returns False, leaving the form open.
+            HayError = True
+            MsgBox("Error al crear un nuevo equipo " & ex.Message)
             GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Information)
-            End
+            Return False
         End Try
     End Function
 

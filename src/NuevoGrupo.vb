@@ -98,8 +98,8 @@ Public Class NuevoGrupo
                     ' The alias and administrative group fields stay disabled until MailCheckBox
                     ' is ticked, which also loads the combo box.
                     BackButton.Enabled = True
-                    AliasTextBox.Enabled = False
-                    AdminGroupComboBox.Enabled = False
+                    AliasTextBox.Enabled = MailCheckBox.Checked
+                    AdminGroupComboBox.Enabled = MailCheckBox.Checked
                 End If
             End If
 
@@ -329,6 +329,7 @@ Public Class NuevoGrupo
                         MsgBox("Error al habilitar el correo al grupo " & ex.Message)
                         Log = Log & vbNewLine & "Error: al habilitar el correo al grupo " & ex.Message
                         HayError = True
+                        NextButton.Text = "Siguiente>"
                         NamePanel.Dock = DockStyle.Fill
                         ResumePanel.Dock = DockStyle.None
                         ResumePanel.Visible = False

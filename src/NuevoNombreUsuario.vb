@@ -37,6 +37,7 @@ Public Class NuevoNombreUsuario
             Else
                 If Not checkRejexUName(UserLogNameTextBox.Text) Then
                     MsgBox("El nombre de usuario incluye caracteres no permitidos, no puede contener \/[]:;|=,+*?<>@" & Chr(34))
+                    error_ocurred = True
                 Else
                     Try
                         UserClass.SetUserProperty(Usuario, "sAMAccountName", UserLogNameTextBox.Text)
@@ -115,6 +116,7 @@ Public Class NuevoNombreUsuario
             Else
                 If Not checkRejexUName(FullNameTextBox.Text) Then
                     MsgBox("El nombre de usuario incluye caracteres no permitidos, no puede contener \/[]:;|=,+*?<>@" & Chr(34))
+                    error_ocurred = True
                 Else
                     Try
                         ' The rename runs after all attribute writes, which use the same Usuario

@@ -105,7 +105,9 @@ Public Class NuevoUsuario
                 NextButton.Text = "Siguiente>"
                 NamePanel.Dock = DockStyle.Fill
                 PasswordPanel.Dock = DockStyle.None
+                ResumePanel.Dock = DockStyle.None
                 PasswordPanel.Visible = False
+                ResumePanel.Visible = False
                 NamePanel.Visible = True
                 BackButton.Enabled = False
             Else
@@ -135,9 +137,14 @@ Public Class NuevoUsuario
         ElseIf ResumePanel.Visible = True Then
             NextButton.Text = "Siguiente >"
             ResumePanel.Dock = DockStyle.None
-            MailPanel.Dock = DockStyle.Fill
             ResumePanel.Visible = False
-            MailPanel.Visible = True
+            If GenericClass.CargarServidoresExch.Count = 0 Then
+                PasswordPanel.Dock = DockStyle.Fill
+                PasswordPanel.Visible = True
+            Else
+                MailPanel.Dock = DockStyle.Fill
+                MailPanel.Visible = True
+            End If
         End If
     End Sub
 
@@ -634,6 +641,9 @@ Public Class NuevoUsuario
                     ' includes any setting errors gathered in Aviso. The password is never added
                     ' to Aviso.
                     GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", Aviso, False, MessageBoxIcon.Information)
+                    If userDirectory IsNot Nothing Then
+                        userDirectory.Dispose()
+                    End If
                     Return True
                 Else
                     Return False
@@ -643,20 +653,21 @@ Public Class NuevoUsuario
             End If
 
         Catch ex As Exception
-            ' Any error not handled by the inner handlers is logged, and then End stops the whole
-            ' application at once, without raising the form's closing events.
+            ' Any error not handled by the inner handlers is logged and shown, and the wizard
+            ' returns to the name page.
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", [String].Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Information)
-            End
+            MsgBox("Error al crear el usuario " & ex.Message)
+            Return False
         End Try
     End Function
 
     ''' <summary>
     ''' Returns True only when the text has at least one character and none of \ / [ ] : ; | = , + *
-    ''' ? &lt; @ or a double quote. An empty string fails, so an empty full name is rejected too.
+    ''' ? &lt; &gt; @ or a double quote. An empty string fails, so an empty full name is rejected too.
     ''' For example, "Ana Ruiz" passes and "ana@ruiz" fails.
     ''' </summary>
     Private Function checkRejexUName(ByVal strFindin As String) As Boolean
-        Dim rxIP As New System.Text.RegularExpressions.Regex("^([^\\/\[\]:;\|=,\+\*\?<@""])+$")
+        Dim rxIP As New System.Text.RegularExpressions.Regex("^([^\\/\[\]:;\|=,\+\*\?<>@""])+$")
         ' prove that the match is a success 
         If rxIP.IsMatch(strFindin) Then
             Return True

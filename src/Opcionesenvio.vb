@@ -109,7 +109,7 @@ Public Class OpcionesEnvio
 
                 ForwardToTextBox.Text = Uid
                 DeliverbothCheckBox.Enabled = True
-                DeliverbothCheckBox.Checked = UserClass.GetUserProperty(Usuario, "DeliverAndRedirect")
+                If UserClass.GetUserProperty(Usuario, "DeliverAndRedirect") <> "" Then DeliverbothCheckBox.Checked = UserClass.GetUserProperty(Usuario, "DeliverAndRedirect")
             Else
                 ForwardToTextBox.Text = ""
                 NoneRadioButton.Checked = True

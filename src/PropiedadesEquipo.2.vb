@@ -43,9 +43,22 @@ Partial Public Class PropiedadesEquipo
 
         '----------------------------------GENERAL-------------------------
         Dim nombre As String
-        nombre = GenericClass.GetComputerProperty(Equipo, "cn")
-        NameLabel.Text = nombre
-        NameTextBox.Text = nombre
+        Try
+            nombre = GenericClass.GetComputerProperty(Equipo, "cn")
+            NameLabel.Text = nombre
+            NameTextBox.Text = nombre
+        Catch ex As Exception
+            MsgBox("Error al obtener el nombre del equipo " & ex.Message)
+            Errores = Errores & vbNewLine & "Error al obtener el nombre del equipo " & Equipo & ex.Message
+            ErrorBool = True
+            GeneralPanel.Visible = True
+            GeneralPanel.Dock = DockStyle.Fill
+            MemberOfPanel.Visible = False
+            OSPanel.Visible = False
+            ManagedByPanel.Visible = False
+            ObjectPanel.Visible = False
+            SecurityPanel.Visible = False
+        End Try
 
         Try
             DescriptionTextBox.Text = GenericClass.GetComputerProperty(Equipo, "description")
@@ -174,9 +187,8 @@ Partial Public Class PropiedadesEquipo
                     PrimaryGroupAdress = groupClass.getGroupadress(Groups.Item(i))
                     ' The folder column is the group's address with "/" plus the group name
                     ' removed, e.g. "dom.local/Grupos/Ventas" for group "Ventas" gives
-                    ' "dom.local/Grupos". Replace removes every occurrence, not only the trailing
-                    ' one.
-                    LviStr(1) = PrimaryGroupAdress.Replace("/" & Groups.Item(i), "")
+                    ' "dom.local/Grupos". Only the trailing occurrence is removed.
+                    LviStr(1) = If(PrimaryGroupAdress.EndsWith("/" & Groups.Item(i), StringComparison.Ordinal), PrimaryGroupAdress.Substring(0, PrimaryGroupAdress.Length - Groups.Item(i).Length - 1), PrimaryGroupAdress)
                     ListViewGroupItem = New ListViewItem(LviStr)
                     GroupsListView.Items.Add(ListViewGroupItem)
                 Next
@@ -184,7 +196,7 @@ Partial Public Class PropiedadesEquipo
             ReDim LviStr(1)
             LviStr(0) = PrimaryGroupString
             PrimaryGroupAdress = groupClass.getGroupadress(PrimaryGroupString)
-            LviStr(1) = PrimaryGroupAdress.Replace("/" & PrimaryGroupString, "")
+            LviStr(1) = If(PrimaryGroupAdress.EndsWith("/" & PrimaryGroupString, StringComparison.Ordinal), PrimaryGroupAdress.Substring(0, PrimaryGroupAdress.Length - PrimaryGroupString.Length - 1), PrimaryGroupAdress)
             ListViewGroupItem = New ListViewItem(LviStr)
             GroupsListView.Items.Add(ListViewGroupItem)
             ' The primary group is always added as the last row, so Count - 1 picks it for the
@@ -266,14 +278,9 @@ Partial Public Class PropiedadesEquipo
             Dim fechaCreador As Date
             fechaCreador = GenericClass.GetDateProperty(Equipo, "WhenCreated")
             Dim ts As TimeZone = TimeZone.CurrentTimeZone
-            ' The shift is a fixed +2 h when the current zone marks the unshifted date as daylight
-            ' time, else +1 h; e.g. a stored 10:00 shows as 12:00 on a daylight date and 11:00
-            ' otherwise.
-            If ts.IsDaylightSavingTime(fechaCreador) = True Then
-                fechaCreador = fechaCreador.AddHours(2)
-            Else
-                fechaCreador = fechaCreador.AddHours(1)
-            End If
+            ' The stored UTC value is converted to the current zone's local time, daylight
+            ' saving included.
+            fechaCreador = ts.ToLocalTime(fechaCreador)
 
             WhenCreatedLabel.Text = fechaCreador
         Catch ex As Exception
@@ -293,11 +300,7 @@ Partial Public Class PropiedadesEquipo
             Dim fechaCreador As Date
             fechaCreador = GenericClass.GetDateProperty(Equipo, "WhenChanged")
             Dim ts As TimeZone = TimeZone.CurrentTimeZone
-            If ts.IsDaylightSavingTime(fechaCreador) = True Then
-                fechaCreador = fechaCreador.AddHours(2)
-            Else
-                fechaCreador = fechaCreador.AddHours(1)
-            End If
+            fechaCreador = ts.ToLocalTime(fechaCreador)
 
             WhenChangedLabel.Text = fechaCreador
         Catch ex As Exception

@@ -2,7 +2,7 @@ Module Settings
 
     '' Datos de la cuenta de Administración del DC
     Public adminLogon As String = "CORP\administrator".ToCharArray
-    Public adminPassword As String = "<ADMIN_PASSWORD>".ToCharArray
+    Public adminPassword As String = ""
     '' LDAP 
     Public ldapServerName As String = "dc01.corp.example".ToCharArray
     '' Datos del Dominio donde se va a crear el Usuario

@@ -151,8 +151,12 @@ Public Class TareasExchange
             End If
         ElseIf NuevoBuzónPanel.Visible Then
             ' The store name is the second "/"-separated field of the list entry, so an entry
-            ' without "/" makes MailBoxStore(1) throw. A store must be selected, or SelectedItem
-            ' is Nothing and ToString throws.
+            ' without "/" makes MailBoxStore(1) throw. A server and a store must be selected
+            ' before continuing.
+            If MailboxStoreComboBox.SelectedItem Is Nothing OrElse ServerComboBox.SelectedItem Is Nothing Then
+                MsgBox("Se han de seleccionar el Servidor y el MailboxStore")
+                Exit Sub
+            End If
             Dim cadena As String = MailboxStoreComboBox.SelectedItem.ToString
             Dim MailBoxStore As String() = cadena.Split("/")
 
@@ -289,6 +293,8 @@ Public Class TareasExchange
             ' When HayError is True the Finalizar click leaves the form open.
             If HayError = False Then
                 Close()
+            Else
+                CancelButton.Enabled = True
             End If
         End If
     End Sub
@@ -404,8 +410,8 @@ Public Class TareasExchange
 
         'Recogemos los datos del usuario quitando el servidor seleccionado 
         Dim home As String = UserClass.GetUserProperty(Usuario, "homeMDB")
-        ' Every store whose entry contains the current store name is left out. This is a substring
-        ' test, so a current store "A" also hides "A1".
+        ' Every store whose entry has a "/"-separated field equal to the current store name is
+        ' left out.
         Dim LDAPEntry As String() = home.Split(",")
         Dim BuzonActual As String = LDAPEntry(0).Replace("CN=", "")
 
@@ -413,7 +419,7 @@ Public Class TareasExchange
         For i As Integer = 0 To ListaMailboxes.Count - 1
             ' - Exchange puede tener solo un buzon por BBDD.
             Dim buzón As String = ListaMailboxes(i)
-            If Not (buzón.Contains(BuzonActual)) Then
+            If Array.IndexOf(buzón.Split("/"c), BuzonActual) < 0 Then
                 MailboxMComboBox.Items.Add(ListaMailboxes(i))
             End If
         Next

@@ -16,7 +16,7 @@ Partial Public Class UserClass
         Dim oRoot As New DirectoryEntry
         oRoot.Username = Settings.adminLogon
         oRoot.Password = Settings.adminPassword
-        oRoot.AuthenticationType = AuthenticationTypes.Delegation
+        oRoot.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
 
 
         ' A DirectoryEntry with no path binds to the root of the current domain, so the subtree
@@ -30,6 +30,7 @@ Partial Public Class UserClass
         Dim colResults As SearchResultCollection = ouDirSearch.FindAll()
 
         If colResults.Count = 0 Then
+            colResults.Dispose()
             ' The return value is a boxed Integer 0 when no user matches. When a handler below
             ' runs, the function falls through and returns Nothing.
             Return 0
@@ -38,6 +39,7 @@ Partial Public Class UserClass
         Dim result As SearchResult
         ' Only the first match is used, because sAMAccountName is unique within a domain.
         result = colResults(0)
+        colResults.Dispose()
 
         Try
 
@@ -115,6 +117,7 @@ Partial Public Class UserClass
         Dim colResults As SearchResultCollection = ouDirSearch.FindAll()
 
         If colResults.Count = 0 Then
+            colResults.Dispose()
             ' A missing user returns 0, and every handler below exits with the Long default 0 too.
             ' A real attribute value of 0 cannot be told apart from these cases.
             Return 0
@@ -123,6 +126,7 @@ Partial Public Class UserClass
         ' The entry is rebound to the result's path with the admin credentials, so the refresh and
         ' read below run under the same account as the search.
         Dim result As New DirectoryEntry(colResults(0).Path)
+        colResults.Dispose()
         result.Username = Settings.adminLogon
         result.Password = Settings.adminPassword
         result.AuthenticationType = AuthenticationTypes.Delegation
@@ -212,6 +216,7 @@ Partial Public Class UserClass
         Dim result As DirectoryEntry
 
         If colResults.Count = 0 Then
+            colResults.Dispose()
             MsgBox("No hay Datos obteniendo dato")
             ' A missing user returns -1, while the handlers below exit with the Integer default 0.
             Return -1
@@ -220,6 +225,7 @@ Partial Public Class UserClass
         ' This entry is created without the admin credentials, so the read runs under the process
         ' account, unlike GetUserPropertyInt.
         result = New DirectoryEntry(colResults(0).Path)
+        colResults.Dispose()
 
         Try
 
@@ -299,9 +305,15 @@ Partial Public Class UserClass
 
         Dim colResults As SearchResultCollection = ouDirSearch.FindAll()
 
+        If colResults.Count = 0 Then
+            colResults.Dispose()
+            Return Nothing
+        End If
+
         'primero se obtiene el DN del usuario
 
         Dim userEntry As New DirectoryEntry(colResults(0).Path)
+        colResults.Dispose()
         ' The DN is read once and reused both for the member filter and for locating the primary
         ' group.
         Dim distinguishedName As String = userEntry.Properties("distinguishedName").Value.ToString
@@ -346,6 +358,7 @@ Partial Public Class UserClass
                 ' Count + 1 when every group has been stored.
                 i += 1
             Next
+            colResults1.Dispose()
 
             ' If an exception is caught, this is never reached and the function returns Nothing
             ' rather than an array.

@@ -87,7 +87,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         ' The account name is escaped, so characters such as * or ( match literally and cannot
@@ -114,7 +114,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Assigning Value replaces every existing value with this single one. It stays in the
             ' local cache until CommitChanges.
@@ -131,7 +131,10 @@ Partial Public Class UserClass
             Catch ex As System.AccessViolationException
                 MsgBox("No tienes permisos para asignar este dato a " & UserProperty & ex.Message)
             End Try
+            objDE.Close()
         End If
+        objResults.Dispose()
+        objRootDSE.Close()
     End Sub
 
     ''' <summary>
@@ -172,11 +175,11 @@ Partial Public Class UserClass
             objDE.Password = adminPassword
             objDE.AuthenticationType = AuthenticationTypes.Delegation
 
-            objDE.Properties(UserProperty).Value = Datos
-
-            ' Here the refresh comes after the assignment. SetUserPropertyBoolR and
-            ' SetUserPropertyInt load the property first and then assign.
+            ' As in SetUserPropertyBoolR and SetUserPropertyInt, the property is loaded first and
+            ' then assigned.
             objDE.RefreshCache(New String() {UserProperty})
+
+            objDE.Properties(UserProperty).Value = Datos
 
 
             objDE.CommitChanges()
@@ -465,9 +468,8 @@ Partial Public Class UserClass
     End Sub
 
     ''' <summary>
-    ''' Unlike the other setters, Count is not checked, so a name with no match throws at
-    ''' objResults(0). No credentials are set on objDE, so the write binds with the default
-    ''' credentials of the running process.
+    ''' As in the other setters, a name with no match shows a message and nothing is written.
+    ''' The admin logon is set on objDE before the write.
     ''' </summary>
     Public Shared Sub setUserPropertyObject(ByVal UserName As String, ByVal UserProperty As String, ByVal dat As Object)
 
@@ -489,7 +491,16 @@ Partial Public Class UserClass
 
         objResults = objSearcher.FindAll() ' => devuelve todos los objetos que se han encontrado en el de result
 
+        If objResults.Count = 0 Then
+            MsgBox("Error obteniendo dato")
+            Exit Sub
+        End If
+
         objDE = New DirectoryEntry(objResults(0).Path)
+
+        objDE.Username = adminLogon
+        objDE.Password = adminPassword
+        objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objDE.Properties(UserProperty).Value = dat
 

@@ -17,11 +17,12 @@ Partial Public Class UserClass
         ' The descriptor is read and committed while impersonating the admin.
         Dim Impersonation As Impersonation = New Impersonation()
         Impersonation.StartImpersonation(Settings.adminLogon, Settings.userDNSDomain, Settings.adminPassword)
+        Try
 
         ' Explicit credentials make the bind and commit use the admin account too.
         user.Username = Settings.adminLogon
         user.Password = Settings.adminPassword
-        user.AuthenticationType = AuthenticationTypes.Delegation
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Every rule below targets only this extended right.
         Dim extendedRightID As New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
@@ -51,7 +52,9 @@ Partial Public Class UserClass
 
         ' Rule changes stay local until this write.
         user.CommitChanges()
+        Finally
         Impersonation.EndImpersonation()
+        End Try
     End Sub
 
     ''' <summary>

@@ -20,15 +20,15 @@ Partial Public Class UserClass
             'Aseguramos permisos de acceso completo
             AdE.Username = Settings.adminLogon
             AdE.Password = Settings.adminPassword
-            AdE.AuthenticationType = AuthenticationTypes.Delegation
+            AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-            Dim SearchAD As New DirectorySearcher(AdE)
+            Using SearchAD As New DirectorySearcher(AdE)
             ' The DN is matched as a filter value, so it needs the filter escaping, not DN
             ' escaping.
             SearchAD.Filter = "(&(objectClass=user) (distinguishedName=" + EscapeLdapFilterValue(UserDN) + "))"
             SearchAD.SearchScope = SearchScope.Subtree
             Dim ResultAD As SearchResult
-            Dim coll As SearchResultCollection = SearchAD.FindAll
+            Using coll As SearchResultCollection = SearchAD.FindAll
 
             ' "No hay Datos" is returned both when no user matches and when the user has no
             ' sAMAccountName, so callers cannot tell those cases apart.
@@ -37,12 +37,16 @@ Partial Public Class UserClass
             Else
                 ' Only the first result is used; any further matches are ignored.
                 ResultAD = coll.Item(0)
-                If Not ResultAD.GetDirectoryEntry.Properties("sAMAccountName").Value Is Nothing Then
-                    Return ResultAD.GetDirectoryEntry.Properties("sAMAccountName").Value.ToString
+                Using UserEntry As DirectoryEntry = ResultAD.GetDirectoryEntry
+                If Not UserEntry.Properties("sAMAccountName").Value Is Nothing Then
+                    Return UserEntry.Properties("sAMAccountName").Value.ToString
                 Else
                     Return "No hay Datos"
                 End If
+                End Using
             End If
+            End Using
+            End Using
 
         Catch ex1 As AccessViolationException
             MsgBox("Error al acceder al nombre de login del usuario, No tienes permisos para obtener el nombre de login del usuario " + ex1.Message)
@@ -156,12 +160,13 @@ Partial Public Class UserClass
             objSearcher.SearchRoot = de
             objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
             Dim objDirectoryEntry As DirectoryEntry = Nothing
-            Dim Collection As SearchResultCollection = objSearcher.FindAll()
+            Using Collection As SearchResultCollection = objSearcher.FindAll()
             ' UserName must match an existing user. With no result, Item(0) throws, and that
             ' exception is not among those caught here. The new entry is built from the path
             ' alone, so it binds with the current Windows user rather than the admin account.
             objDirectoryEntry = New DirectoryEntry(Collection.Item(0).Path)
             Return objDirectoryEntry
+            End Using
 
         Catch ex1 As AccessViolationException
             MsgBox("Error al acceder al directorio activo, No tienes permisos para obtener la entrada de directorio activo " + ex1.Message)
@@ -236,18 +241,22 @@ Partial Public Class UserClass
         SearchAD.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"
         SearchAD.SearchScope = SearchScope.Subtree
         Dim ResultAD As SearchResult
-        Dim coll As SearchResultCollection = SearchAD.FindAll
+        Using coll As SearchResultCollection = SearchAD.FindAll
         If coll.Count = 0 Then
             Return ""
         Else
             ResultAD = coll.Item(0)
-            ' Each GetDirectoryEntry call creates a separate entry object, so the check and the
-            ' read do not share one.
-            If Not ResultAD.GetDirectoryEntry.Properties(UserProperty).Value Is Nothing Then
+            ' One entry object is shared by the check and the read.
+            Using UserEntry As DirectoryEntry = ResultAD.GetDirectoryEntry
+            If Not UserEntry.Properties(UserProperty).Value Is Nothing Then
                 Try
-                    ' For a multi-valued attribute, Value is an object array, and ToString gives
-                    ' the array's type name rather than the values.
-                    Return ResultAD.GetDirectoryEntry.Properties(UserProperty).Value.ToString
+                    ' For a multi-valued attribute, Value is an object array, and its values are
+                    ' joined with ";".
+                    Dim PropValue As Object = UserEntry.Properties(UserProperty).Value
+                    If TypeOf PropValue Is Object() Then
+                        Return String.Join(";", CType(PropValue, Object()))
+                    End If
+                    Return PropValue.ToString
                 Catch ex0 As FormatException
                     MsgBox("Error al acceder al atributo del usuario, Error de formato del dato a obtener en  " + UserProperty + ex0.Message)
                 Catch ex1 As AccessViolationException
@@ -268,9 +277,11 @@ Partial Public Class UserClass
             Else
                 Return ""
             End If
+            End Using
 
 
         End If
+        End Using
 
 
     End Function ' GetUserProperty

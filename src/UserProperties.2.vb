@@ -893,10 +893,14 @@ Partial Public Class UserProperties
                     Dim arrgroup(1) As String
                     arrgroup(0) = arrgr(j)
                     pgname = groupclass.getGroupadress(arrgr(j))
-                    ' Every occurrence of "/" plus the group name is removed from the group's
+                    ' The trailing "/" plus the group name is removed from the group's
                     ' path, leaving its containing folder. For example, "dom/Users/Admins" becomes
                     ' "dom/Users".
-                    arrgroup(1) = pgname.Replace("/" & arrgr(j), "")
+                    If pgname.EndsWith("/" & arrgr(j), StringComparison.Ordinal) Then
+                        arrgroup(1) = pgname.Substring(0, pgname.Length - arrgr(j).Length - 1)
+                    Else
+                        arrgroup(1) = pgname
+                    End If
                     TempNode = New System.Windows.Forms.ListViewItem(arrgroup)
                     GroupsListView.Items.Add(TempNode)
                 Next
@@ -970,14 +974,9 @@ Partial Public Class UserProperties
         Try
             Dim whencre As Date = GenericClass.GetDateProperty(Usuario, "WhenCreated")
             Dim t As TimeZone = TimeZone.CurrentTimeZone
-            ' The stored time is shifted by a fixed hour, or two hours when the local zone reports
-            ' daylight saving time for that date. For example, 10:00 read on a summer date shows
-            ' as 12:00. The local zone's actual offset is not applied.
-            If t.IsDaylightSavingTime(whencre) = True Then
-                whencre = whencre.AddHours(2)
-            Else
-                whencre = whencre.AddHours(1)
-            End If
+            ' The stored time is converted to the local zone, using the zone's actual offset for
+            ' that date.
+            whencre = t.ToLocalTime(whencre)
             WhenCreatedLabel.Text = whencre
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de creación del usuario " & ex.Message)
@@ -997,14 +996,10 @@ Partial Public Class UserProperties
         End Try
 
         Try
-            ' Uses the same fixed shift as the creation time above.
+            ' Converted to the local zone like the creation time above.
             Dim wchanged As Date = GenericClass.GetDateProperty(Usuario, "WhenChanged")
             Dim t As TimeZone = TimeZone.CurrentTimeZone
-            If t.IsDaylightSavingTime(wchanged) = True Then
-                wchanged = wchanged.AddHours(2)
-            Else
-                wchanged = wchanged.AddHours(1)
-            End If
+            wchanged = t.ToLocalTime(wchanged)
             WhenChangedLabel.Text = wchanged
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de modificación del usuario " & ex.Message)

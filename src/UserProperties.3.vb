@@ -98,8 +98,8 @@ Partial Public Class UserProperties
                     UsersGroupsListView.Items.Add(item)
                 Next
             Catch ex As Exception
-                ' After this error the method still goes on to build the permission list. It does
-                ' not return here.
+                ' After this error the method still goes on to build the permission list if any
+                ' names were loaded. It does not return here.
                 MsgBox("Error al obtener los objetos con permisos sobre el usuario " + ex.Message)
                 logMsg += vbNewLine + "Error al obtener los objetos con permisos sobre el usuario de " + Usuario + ex.Message
                 GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", logMsg, False, MessageBoxIcon.Information)
@@ -118,6 +118,22 @@ Partial Public Class UserProperties
             ' Setting Sorting reorders the items already added, so Items(0) below is the first
             ' name in ascending order, not the first one GetDaclNamesNT returned.
             UsersGroupsListView.Sorting = System.Windows.Forms.SortOrder.Ascending
+            If UsersGroupsListView.Items.Count = 0 Then
+                primera = False
+                Me.Cursor = Cursors.Default
+                GeneralPanel.Visible = False
+                SecurityPanel.Dock = DockStyle.Fill
+                AccountPanel.Visible = False
+                ProfilePanel.Visible = False
+                ExchGneralPanel.Visible = False
+                EchMailPanel.Visible = False
+                EchGenFeaturesPanel.Visible = False
+                ExchAdvFeaturesPanel.Visible = False
+                ObjectPanel.Visible = False
+                MemberOfPanel.Visible = False
+                SecurityPanel.Visible = True
+                Exit Sub
+            End If
 
             ' This one font is shared by all 56 mark subitems, 28 rows with 2 columns each.
             Dim fontAllowDeny As New Font("Wingdings", 12, FontStyle.Regular)

@@ -184,14 +184,14 @@ Partial Public Class UserProperties
         Añadir.Solo("group")
         Añadir.ShowDialog()
         ' grupoNocontiene turns True when the group is found, either among the directory
-        ' memberships or among rows already in the list.
+        ' memberships not queued for removal or among rows already in the list.
         Dim grupoNocontiene As Boolean = False
         Dim currentgroups() As String
 
         currentgroups = UserClass.GetUserGroups(Usuario)
         grupoNocontiene = False
         For i As Integer = 0 To currentgroups.Length - 1
-            If currentgroups(i) = Objeto Then
+            If currentgroups(i) = Objeto AndAlso Not (groupsToRemove = True AndAlso Array.IndexOf(removeGroups, Objeto) >= 0) Then
                 grupoNocontiene = True
             End If
         Next
@@ -228,6 +228,9 @@ Partial Public Class UserProperties
                     Dim item1 As New ListViewItem(subitemstring)
 
                     GroupsListView.Items.Add(item1)
+                    If groupsToRemove = True Then
+                        removeGroups = Array.FindAll(removeGroups, Function(g) g <> Objeto)
+                    End If
                     If primera = False Then
                         AcceptButton.Enabled = True
                         CancelButton.Enabled = True
@@ -259,6 +262,7 @@ Partial Public Class UserProperties
                     item.Remove()
                 End If
             Next
+            ReDim Preserve removerango(j - 1)
             ' Later removals append to removeGroups, e.g. 2 names already queued plus 3 new ones
             ' fill indices 2 to 4 of a 5-entry array. The first removal replaces the array
             ' instead.
@@ -439,7 +443,7 @@ Partial Public Class UserProperties
                     Dim editar As ListView.SelectedListViewItemCollection
                     editar = emailListView.SelectedItems
                     ' Only the first selected row takes the new address.
-                    editar(0).Text = Nmail
+                    If editar.Count > 0 Then editar(0).Text = Nmail
 
                     emailListView.Refresh()
 

@@ -191,6 +191,7 @@ Partial Public Class UserProperties
                 Next
             End With
             Dim Cont As Integer = 0
+            Dim fallo As Boolean = False
             Dim arrAllowDeny(27) As allowDeny
             For i = 0 To 27
                 Try
@@ -216,6 +217,7 @@ Partial Public Class UserProperties
                     ' On failure this entry keeps its default allowDeny with every field False, so
                     ' the permission shows as unmarked and the loop moves on to the next one.
                     MsgBox("Error al obtener el permiso " + PermisListView.Items(i).SubItems(0).Text + "sobre el usuario " + DN + " de " + UsersGroupsListView.Items(Cont).Text + ex.Message)
+                    fallo = True
                     GeneralPanel.Visible = False
                     SecurityPanel.Dock = DockStyle.Fill
                     AccountPanel.Visible = False
@@ -263,6 +265,7 @@ Partial Public Class UserProperties
                     PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                 End If
             Next
+            If fallo Then TodosPermisos.RemoveAt(0)
             primera = False
             PrimeraSeguridad = False
             Me.Cursor = Cursors.Default

@@ -2,10 +2,12 @@ Partial Public Class UserProperties
     Inherits System.Windows.Forms.Form
 
     Private Sub PermisListView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PermisListView.MouseUp
-        Dim seleccionado2 As Integer
+        Dim seleccionado2 As Integer = -1
         For n As Integer = 0 To TodosPermisos.Count - 1
             If TodosPermisos(n).usuario = UGNameLabel.Text Then seleccionado2 = n
         Next
+        ' A trustee whose permissions could not be read has no entry, so its grid is not edited.
+        If seleccionado2 = -1 Then Exit Sub
         Dim Columna As MyCell = WhichCell(PermisListView, e.X, e.Y)
         ' Col - 1 turns the 1-based column from WhichCell into a subitem index.
         If PermisListView.Items(Columna.Row).SubItems(Columna.Col - 1).ForeColor <> Color.DarkGray Then
@@ -184,6 +186,7 @@ Partial Public Class UserProperties
         For Each x As ListViewItem In UsersGroupsListView.SelectedItems
             seleccionado = x.Index
             UGNameLabel.Text = x.Text
+            Dim fallo As Boolean = False
             Dim encontrado As Boolean = False
             Dim itemencontrado As Integer = 0
             For i As Integer = 0 To TodosPermisos.Count - 1
@@ -218,6 +221,7 @@ Partial Public Class UserProperties
                         End If
                     Catch ex As Exception
                         MsgBox("Error al obtener el permiso " & PermisListView.Items(i).SubItems(0).Text & "sobre el usuario " & userDN & " de " & UsersGroupsListView.Items(itemadd).Text & ex.Message)
+                        fallo = True
                         GeneralPanel.Visible = False
                         SecurityPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -290,6 +294,7 @@ Partial Public Class UserProperties
                     End If
                 Next
             End If
+            If fallo Then TodosPermisos.RemoveAt(itemencontrado)
         Next
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

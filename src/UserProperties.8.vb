@@ -106,6 +106,7 @@ Public Interface IADsLargeInteger
         For Each sel As ListViewItem In UsersGroupsListView.SelectedItems
             ' Remembers the index of the last selected item in the users and groups list.
             seleccionado = sel.Index
+            Dim fallo As Boolean = False
             UGNameLabel.Text = sel.Text 'Nombre del usuario o grupo del cual vamos a ver sus permisos
             'Comprobamos si ya hemos obtenido anteriormente sus permisos
             Dim existe As Boolean = False
@@ -141,6 +142,7 @@ Public Interface IADsLargeInteger
                         End If
                     Catch ex As Exception
                         MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(ih).SubItems(0).Text & "sobre el usuario " & usuarioDN & " de " & UsersGroupsListView.Items.Item(selectedIndex).Text & ex.Message)
+                        fallo = True
                         ' On failure, every panel except Security is hidden and Security fills the
                         ' form.
                         GeneralPanel.Visible = False 'si no se puede obtener los permisos ocultamos todas las propiedades
@@ -219,6 +221,7 @@ Public Interface IADsLargeInteger
                     End If
                 Next
             End If
+            If fallo Then TodosPermisos.RemoveAt(Indexint)
         Next
         Me.Cursor = Cursors.Default
     End Sub
@@ -230,6 +233,7 @@ Public Interface IADsLargeInteger
         ' it by name and only redraws it.
         For Each sel As ListViewItem In UsersGroupsListView.SelectedItems
             seleccionado = sel.Index
+            Dim fallo As Boolean = False
             UGNameLabel.Text = sel.Text 'Nombre del usuario o grupo del cual vamos a ver sus permisos
             'Comprobamos si ya hemos obtenido anteriormente sus permisos
             Dim existe As Boolean = False
@@ -261,6 +265,7 @@ Public Interface IADsLargeInteger
                         End If
                     Catch ex As Exception
                         MsgBox("Error al obtener el permiso " & PermisListView.Items.Item(ih).SubItems(0).Text & "sobre el usuario " & usuarioDN & " de " & UsersGroupsListView.Items.Item(selectedIndex).Text & ex.Message)
+                        fallo = True
                         GeneralPanel.Visible = False 'si no se puede obtener los permisos ocultamos todas las propiedades
                         SecurityPanel.Dock = DockStyle.Fill
                         AccountPanel.Visible = False
@@ -331,6 +336,7 @@ Public Interface IADsLargeInteger
                     End If
                 Next
             End If
+            If fallo Then TodosPermisos.RemoveAt(Indexint)
         Next
         Me.Cursor = Cursors.Default
     End Sub
@@ -343,12 +349,12 @@ Public Interface IADsLargeInteger
                 HlocPathTextBox.Enabled = True
                 ' Choosing a local path clears and disables the connect-drive fields, so only one
                 ' home folder kind stays active.
-                HConnectPath = False
                 Hlocpath = True
                 HConnComboBox1.Text = ""
                 HConnComboBox1.Enabled = False
                 TextBox3.Enabled = False
                 TextBox3.Text = ""
+                HConnectPath = False
             End If
             AcceptButton.Enabled = True
             CancelButton.Enabled = True

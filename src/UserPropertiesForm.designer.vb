@@ -983,7 +983,7 @@ Partial Class UserProperties
         'ExDateTimePicker
         '
         Me.ExDateTimePicker.Location = New System.Drawing.Point(139, 52)
-        Me.ExDateTimePicker.MinDate = New Date(2012, 1, 25, 0, 0, 0, 0)
+        Me.ExDateTimePicker.MinDate = System.Windows.Forms.DateTimePicker.MinimumDateTime
         Me.ExDateTimePicker.Name = "ExDateTimePicker"
         Me.ExDateTimePicker.Size = New System.Drawing.Size(232, 20)
         Me.ExDateTimePicker.TabIndex = 16

@@ -142,9 +142,8 @@ Public Class recursosCompartidosArbol
         End If
         subcarpeta = carpeta.Split("\"c)
         If (Not WMIClass.isDirectory("\\" & carpeta)) Then
-            ' TopNode is the first visible node, which matches the server node only while the tree
-            ' is scrolled to the top.
-            If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+            ' The server node is the root node added with the key "server".
+            If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                 ContextMenuStrip1.Enabled = False
             Else
                 ContextMenuStrip1.Items(0).Enabled = False
@@ -158,7 +157,7 @@ Public Class recursosCompartidosArbol
             ' "\\FS01\Datos", which is the share itself. "FS01\Datos\Obra" tests "\\FS01\Obra", so
             ' a subfolder is treated as a share root whenever a share of the same name exists.
             If Not (WMIClass.isDirectory("\\" & subcarpeta(0) & "\" & subcarpeta(subcarpeta.Length - 1))) Then
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                     ContextMenuStrip1.Items(0).Enabled = True
                     ContextMenuStrip1.Items(1).Enabled = True
                     ContextMenuStrip1.Items(2).Enabled = True
@@ -191,7 +190,7 @@ Public Class recursosCompartidosArbol
                 Me.Cursor = Cursors.Default
                 MsgBox("No se pueden modificar las carpertas de sistema")
             Else
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                     If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder crear otra dentro de ella")
                         sLog = sLog + ControlChars.NewLine + "Error: al crear la carpeta, se ha intentado crear la carpeta en un archivo"
@@ -222,10 +221,14 @@ Public Class recursosCompartidosArbol
                         Me.Cursor = Cursors.Default
                         sLog = sLog + ControlChars.NewLine + "Se ha creado una carpeta dentro de los recursos compartidos del servidor"
                     End If
+                Else
+                    Me.Cursor = Cursors.Default
+                    MsgBox("Se ha de seleccionar una carpeta dentro de los recursos compartidos del servidor")
+                    sLog = sLog + ControlChars.NewLine + "No se ha seleccionado una carpeta dentro de los recursos compartidos del servidor"
                 End If
             End If
-            ' Every outcome is written to the Log path next to the executable. When the top node
-            ' is selected, only the header line is written.
+            ' Every outcome is written to the Log path next to the executable. When the server
+            ' node is selected, a refusal line is written.
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", sLog, False, MessageBoxIcon.Asterisk)
         Catch ex As Exception
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Asterisk)
@@ -236,7 +239,7 @@ Public Class recursosCompartidosArbol
         Try
             Dim sLog As String = "-------Renombrar carpeta en recurso compartido-------"
             If Not TreeView1.SelectedNode Is Nothing Then
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                     If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
 
@@ -271,7 +274,7 @@ Public Class recursosCompartidosArbol
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", sLog, False, MessageBoxIcon.Asterisk)
         Catch ex As Exception
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Asterisk)
-            End
+            MsgBox(String.Format("Error  – ‘{0}’", ex.Message))
         End Try
     End Sub
 
@@ -280,7 +283,7 @@ Public Class recursosCompartidosArbol
             Dim sLog As String = "-------Eliminar carpeta en recurso compartido-------"
             If Not TreeView1.SelectedNode Is Nothing Then
                 Me.Cursor = Cursors.WaitCursor
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                     If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
                         Me.Cursor = Cursors.Default
                         MsgBox("Se debe seleccionar una carpeta para poder eliminarla")
@@ -323,7 +326,7 @@ Public Class recursosCompartidosArbol
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", sLog, False, MessageBoxIcon.Asterisk)
         Catch ex As Exception
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Asterisk)
-            End
+            MsgBox(String.Format("Error  – ‘{0}’", ex.Message))
         End Try
     End Sub
 
@@ -331,7 +334,7 @@ Public Class recursosCompartidosArbol
         Try
             Dim sLog As String = "-------Renombrar carpeta en recurso compartido-------"
             If Not TreeView1.SelectedNode Is Nothing Then
-                If Not TreeView1.SelectedNode.Equals(TreeView1.TopNode) Then
+                If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
                     If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para renombrarla"
@@ -362,7 +365,7 @@ Public Class recursosCompartidosArbol
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", sLog, False, MessageBoxIcon.Asterisk)
         Catch ex As Exception
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", String.Format("Error  – ‘{0}’", ex.Message), False, MessageBoxIcon.Asterisk)
-            End
+            MsgBox(String.Format("Error  – ‘{0}’", ex.Message))
         End Try
     End Sub
 
@@ -385,7 +388,7 @@ Public Class recursosCompartidosArbol
     Private Sub CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.Click
         ' Clipboard.SetText throws on an empty string, which is what Label2 holds after the form
         ' closes.
-        Clipboard.SetText(Label2.Text)
+        If Label2.Text <> "" Then Clipboard.SetText(Label2.Text)
     End Sub
 
 End Class

@@ -57,6 +57,7 @@ Namespace System.DirectoryServices
         Private _native As ActiveDs.DirectoryObject
         Private _security As ActiveDirectorySecurity
         Private _loaded As Boolean
+        Private _disposed As Boolean
         Friend NewClass As String
         Friend ReadOnly Cache As New Dictionary(Of String, PropertyValueCollection)(StringComparer.OrdinalIgnoreCase)
 
@@ -133,6 +134,7 @@ Namespace System.DirectoryServices
 
         ''' <summary>The DN this entry names (the domain's when the path names none), Nothing for RootDSE; checks the server.</summary>
         Friend Function Dn() As String
+            If _disposed Then Throw New ObjectDisposedException(GetType(DirectoryEntry).Name)
             Dim server As String = Nothing, d As String = Nothing
             SplitPath(_path, server, d)
             Stubs.DirectoryStore.CheckServer(server)
@@ -262,6 +264,7 @@ Namespace System.DirectoryServices
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then Close()
+            _disposed = True
             MyBase.Dispose(disposing)
         End Sub
 

@@ -53,9 +53,13 @@ Public Class RowActionsTests
                           menus.Add(cn & ":" & m.Items.Count)
                           m.Close()
                       Next
+                      ' The grid's own menu request, as Windows raises it, for a row that is not the selected one.
+                      Dim args As New DataGridViewCellContextMenuStripNeededEventArgs(0, a.DataGridView1.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("HiddenName").Value) = "Ventas").Index)
+                      GetType(DataGridView).GetMethod("OnCellContextMenuStripNeeded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {args})
+                      menus.Add("Ventas:" & args.ContextMenuStrip.Items.Count)
                       Ui.RowMenu(a, "Pedro Lopez", "Habilitar")
                   End Sub)
-        Same("Pedro Lopez:10|Ventas:6|FS01:7|Pedro Lopez:10", String.Join("|", menus), "menus shown")
+        Same("Pedro Lopez:10|Ventas:6|FS01:7|Pedro Lopez:10|Ventas:6", String.Join("|", menus), "menus shown")
         Holds(Not UserClass.isDisabled("plopez"), "Pedro Lopez enabled")
     End Sub
 

@@ -426,9 +426,9 @@ Partial Public Class PropiedadesGrupo
 
                     adress = groupClass.getGroupadress(confgroups(j))
                     ' The folder column is the group's address with "/name" removed. Example:
-                    ' "dom/OU/G" for group "G" becomes "dom/OU". Replace removes every occurrence,
-                    ' not only the trailing one.
-                    item(1) = adress.Replace("/" & confgroups(j), "")
+                    ' "dom/OU/G" for group "G" becomes "dom/OU". Only the trailing occurrence is
+                    ' removed.
+                    item(1) = If(adress.EndsWith("/" & confgroups(j), StringComparison.Ordinal), adress.Substring(0, adress.Length - confgroups(j).Length - 1), adress)
 
                     miembro = New ListViewItem(item)
 
@@ -977,14 +977,9 @@ Partial Public Class PropiedadesGrupo
             Dim whencreated As Date
             whencreated = GenericClass.GetDateProperty(Grupo, "WhenCreated")
             Dim tz As TimeZone = TimeZone.CurrentTimeZone
-            ' The stored time is shifted by a fixed amount: two hours on dates inside the local
-            ' daylight-saving period, one hour on other dates. Example: 10:00 on a summer date
-            ' shows as 12:00, and on a winter date as 11:00.
-            If tz.IsDaylightSavingTime(whencreated) Then
-                whencreated = whencreated.AddHours(2)
-            Else
-                whencreated = whencreated.AddHours(1)
-            End If
+            ' The stored time is converted to the local zone, using the zone's actual offset for
+            ' that date.
+            whencreated = tz.ToLocalTime(whencreated)
             WhenCreatedLabel.Text = whencreated
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de creación del grupo " & ex.Message)
@@ -1006,12 +1001,8 @@ Partial Public Class PropiedadesGrupo
             Dim whenchanged As Date
             whenchanged = GenericClass.GetDateProperty(Grupo, "WhenChanged")
             Dim tz As TimeZone = TimeZone.CurrentTimeZone
-            ' This is the same fixed shift as WhenCreated, so both labels stay comparable.
-            If tz.IsDaylightSavingTime(whenchanged) Then
-                whenchanged = whenchanged.AddHours(2)
-            Else
-                whenchanged = whenchanged.AddHours(1)
-            End If
+            ' Converted to local time as WhenCreated is, so both labels stay comparable.
+            whenchanged = tz.ToLocalTime(whenchanged)
             WhenChangedLabel.Text = whenchanged
         Catch ex As Exception
             MsgBox("Error al obtener la fecha de modificación del grupo " & ex.Message)

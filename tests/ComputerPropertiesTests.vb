@@ -92,6 +92,7 @@ Public Class ComputerPropertiesTests
               End Sub)
         Same("corp.example/Computers/PC01|computer|4016|4016", shown, "object data")
         Same(New Date(2023, 9, 15), created.Date, "created")
+        Same(New Date(2023, 9, 15, 8, 30, 0, DateTimeKind.Utc).ToLocalTime(), created, "created, in local time")
     End Sub
 
     ' J36: Security lists the trustees and their rights; a trustee added through Añadir gets its rights on Aplicar.

@@ -147,6 +147,19 @@ Public Class RowActionsTests
         Same("lmartin2@corp.example Martin Gil", UserClass.GetUserProperty("lmartin2", "userPrincipalName") & " " & UserClass.GetUserProperty("lmartin2", "sn"), "UPN and surname")
     End Sub
 
+    ' Rename user: a logon name with a forbidden character is refused and the dialog stays open.
+    Public Sub RenameUserRefusesABadLogonNameAndStaysOpen()
+        Dim open As Boolean
+        Ui.OnShown(Of NuevoNombreUsuario)(Sub(f)
+                                               f.UserLogNameTextBox.Text = "lmartin,2"
+                                               f.AcceptButton.PerformClick()
+                                               open = f.Visible
+                                               f.Close()
+                                           End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Cambiar nombre"))
+        Holds(open, "dialog left open")
+    End Sub
+
     ' NuevoNombre: the name typed, Aceptar, and the window closed if Aceptar left it open.
     Private Sub TypeName(f As NuevoNombre, name As String)
         f.NombreTextBox.Text = name

@@ -89,6 +89,22 @@ Public Class SharesTests
         End Try
     End Sub
 
+    ' J39 with the tree scrolled so that the selected folder is its top node: the folder is deleted.
+    Public Sub FolderAtTheTopOfTheScrolledTreeIsDeleted()
+        Dim name = Unique()
+        IO.Directory.CreateDirectory(Datos & name)
+        Try
+            OpenShares(Sub(f)
+                           Folder(f, "Datos\" & name)
+                           f.TreeView1.TopNode = f.TreeView1.SelectedNode
+                           f.deleteButton.PerformClick()
+                       End Sub)
+            Holds(Not IO.Directory.Exists(Datos & name), "folder deleted: " & String.Join(";", Ui.Messages))
+        Finally
+            If IO.Directory.Exists(Datos & name) Then IO.Directory.Delete(Datos & name, True)
+        End Try
+    End Sub
+
     ' J40: Renombrar (folder menu) renames the selected folder.
     Public Sub FolderIsRenamed()
         Dim name = Unique(), newName = Unique()
@@ -139,6 +155,18 @@ Public Class SharesTests
                    copied = Clipboard.GetText()
                End Sub)
         Same("\\FS01\Datos\Obra", copied, "clipboard")
+    End Sub
+
+    ' J42 before a server is picked: the empty tree's menu copies nothing and the program goes on.
+    Public Sub CopyBeforeAServerIsPickedCopiesNothing()
+        Ui.OnShown(Of recursosCompartidosArbol)(Sub(f)
+                                                     Try
+                                                         f.CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.PerformClick()
+                                                     Finally
+                                                         f.Close()
+                                                     End Try
+                                                 End Sub)
+        Ui.Open(1)
     End Sub
 
     ' Rules and branches the jobs rest on.

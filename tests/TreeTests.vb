@@ -130,6 +130,29 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' The group wizard's mail fields stay usable when mail was ticked before going Back and Next.
+    Public Sub NewGroupWizardKeepsMailFieldsAfterBack()
+        Dim enabled As Boolean
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewGroupToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoGrupo)(Sub(w)
+                                      Try
+                                          w.GroupNameTextBox.Text = "Compras"
+                                          w.NextButton.PerformClick()
+                                          w.MailCheckBox.Checked = True
+                                          w.BackButton.PerformClick()
+                                          w.NextButton.PerformClick()
+                                          enabled = w.AliasTextBox.Enabled And w.AdminGroupComboBox.Enabled
+                                      Finally
+                                          CloseArbol()
+                                      End Try
+                                  End Sub)
+        Ui.Open(0)
+        Holds(enabled, "alias and administrative group enabled")
+    End Sub
+
     ' J6: the new computer wizard creates an enabled computer in the (nested) container, with its
     ' netboot GUID, and gives the account picked with "change" (issue 4) full control over it.
     Public Sub NewComputerWizardCreatesComputerForThePickedAdmin()
@@ -168,6 +191,45 @@ Public Class TreeTests
         Holds(MailClass.GetAcePermissionComputerNT("lmartin", dn, "Control total")(0), "picked account has full control")
         Dim netboot = New DirectoryServices.DirectoryEntry("LDAP://localhost/" & dn).Properties("netbootGUID").Value
         Same(New System.Guid(Guid).ToString(), New System.Guid(DirectCast(netboot, Byte())).ToString(), "netbootGUID")
+        Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' J6: Back from the managed page leaves Next usable for the valid name, and a second "change"
+    ' that is cancelled keeps the account picked before, which then gets full control.
+    Public Sub NewComputerWizardKeepsNameAndPickOnBackAndCancel()
+        Dim nextOnName As Boolean
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Madrid)
+                                 a.NewCompToolStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of Añadir)(Sub(p)
+                                  p.SearchTextBox.Text = "lmart"
+                                  p.SearchButton.PerformClick()
+                                  p.ObjectsListView.Items(0).Selected = True
+                                  p.AcceptButton.PerformClick()
+                              End Sub)
+        Ui.OnShown(Of Añadir)(Sub(p) p.CancelButton.PerformClick())
+        Ui.OnShown(Of NuevoEquipo)(Sub(w)
+                                       Try
+                                           w.NameTextBox.Text = "PC02"
+                                           w.ChangeButton.PerformClick()
+                                           w.ChangeButton.PerformClick()
+                                           w.NextButton.PerformClick()
+                                           w.ManagedByCheckBox.Checked = True
+                                           w.BackButton.PerformClick()
+                                           nextOnName = w.NextButton.Enabled
+                                           w.NextButton.PerformClick()
+                                           w.ManagedByCheckBox.Checked = False
+                                           w.NextButton.PerformClick()
+                                           w.NextButton.PerformClick()
+                                           Holds(Not w.Visible, "wizard closed after Finalizar: " & String.Join(" | ", Ui.Messages))
+                                       Finally
+                                           CloseArbol()
+                                       End Try
+                                   End Sub)
+        Ui.Open(0)
+        Holds(nextOnName, "Next enabled on the name page after Back")
+        Holds(MailClass.GetAcePermissionComputerNT("lmartin", "CN=PC02," & Madrid, "Control total")(0), "picked account has full control")
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
@@ -264,6 +326,33 @@ Public Class TreeTests
         Holds(Ui.Messages(2).StartsWith("Las contraseñas no coinciden"), "mismatch refused")
         Same("El usuario no cumple con los requisitos de seguridad para las contraseñas", Ui.Messages(3), "weak password refused")
         Holds(Not UserClass.UserExists("esanz"), "no user left behind")
+    End Sub
+
+    ' A password the domain refuses on Finalizar leaves the new user wizard on the name page alone,
+    ' not under the summary page.
+    Public Sub NewUserWizardRefusalShowsOnlyTheNamePage()
+        Dim summaryShown As Boolean = True
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 Ui.Container(a, Empresa)
+                                 a.NewUserStripButton.PerformClick()
+                             End Sub)
+        Ui.OnShown(Of NuevoUsuario)(Sub(w)
+                                        Try
+                                            w.FirstNameTextBox.Text = "Elena"
+                                            w.LogonNameTextBox.Text = "esanz"
+                                            w.NextButton.PerformClick()
+                                            w.PasswordTextBox.Text = "abc"
+                                            w.ConfirmPasswordTextBox.Text = "abc"
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            w.NextButton.PerformClick()
+                                            summaryShown = w.ResumePanel.Visible
+                                        Finally
+                                            CloseArbol()
+                                        End Try
+                                    End Sub)
+        Ui.Open(0)
+        Holds(Not summaryShown, "summary page hidden after the refusal")
     End Sub
 
     ' The group wizard refuses a name any user, group or computer has and a forbidden character;

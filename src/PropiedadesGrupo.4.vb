@@ -268,7 +268,7 @@ Partial Public Class PropiedadesGrupo
                             ' The path returned ends in "/" plus the group name, and removing it
                             ' leaves the container path. For example, "dom/Groups/G1" becomes
                             ' "dom/Groups".
-                            Dim name3 As String = name2.Replace("/" + Objeto, "")
+                            Dim name3 As String = If(name2.EndsWith("/" + Objeto, StringComparison.Ordinal), name2.Substring(0, name2.Length - Objeto.Length - 1), name2)
                             Dim SubItems() As String = New String() {Objeto, name3}
                             Dim newitem2 As ListViewItem = New ListViewItem(SubItems)
                             GroupsListView.Items.Add(newitem2)

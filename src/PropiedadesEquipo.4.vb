@@ -313,9 +313,9 @@ Partial Public Class PropiedadesEquipo
             Else
                 If Not Me.Objeto = "" Then
                     ' The second column is the group path with "/name" removed. For example
-                    ' "dom/Equipos/Grupo1" with Objeto "Grupo1" gives "dom/Equipos". Replace drops
-                    ' every occurrence, not only the last.
-                    Dim str As String = edGroup.Replace("/" & Me.Objeto, "")
+                    ' "dom/Equipos/Grupo1" with Objeto "Grupo1" gives "dom/Equipos". Only the
+                    ' trailing occurrence is dropped.
+                    Dim str As String = If(edGroup.EndsWith("/" & Me.Objeto, StringComparison.Ordinal), edGroup.Substring(0, edGroup.Length - Me.Objeto.Length - 1), edGroup)
                     Dim list(1) As String
                     list(0) = Me.Objeto
                     list(1) = str

@@ -156,6 +156,23 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' E-mail addresses: Modificar with no address selected changes none.
+    Public Sub EditingWithNoAddressSelectedChangesNone()
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "ana@ventas.corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Props("Ana Garcia",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  f.emailListView.SelectedItems.Clear()
+                  f.EditmailButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("SMTP:agarcia@corp.example smtp:ana.garcia@corp.example", String.Join(" ", CType(UserClass.GetUserPropertyObject("agarcia", "proxyAddresses"), Object())), "addresses kept")
+        Quiet()
+    End Sub
+
     ' Issue 25: a click on Exchange, raised as Mono raises it (the button's Click), opens its menu for
     ' a user with a mailbox, whose items open their panels; a user without one is told so.
     Public Sub ExchangeButtonOpensItsMenu()
@@ -232,18 +249,35 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Member Of: a group removed and added back before Aplicar is kept.
+    Public Sub MemberOfKeepsAGroupAddedBackBeforeApply()
+        Pick("Ventas")
+        Props("Ana Garcia",
+              Sub(f)
+                  f.MemberOfToolStripButton.PerformClick()
+                  f.GroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Ventas").Selected = True
+                  f.RemoveMemberOfButton.PerformClick()
+                  f.AddMemberOfButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("Domain Users Ventas", String.Join(" ", UserClass.GetUserGroups("agarcia")), "groups")
+        Quiet()
+    End Sub
+
     ' J17 Object: canonical name, class, creation and USNs; a saved change raises uSNChanged.
     Public Sub ObjectPanelShowsTheEntry()
-        Dim shown = ""
+        Dim shown = "", created = ""
         Props("Ana Garcia",
               Sub(f)
                   f.ObjectToolStripButton.PerformClick()
                   shown = f.canonicoTextBox.Text & "|" & f.ObjClassLabel.Text & "|" & f.uSNCreatedLabel.Text & "|" & f.uSNChangedLabel.Text
+                  created = f.WhenCreatedLabel.Text
                   f.WebTextBox.Text = "http://ventas.corp.example"
                   f.ApplyButton.PerformClick()
               End Sub,
               Sub(f) Holds(CLng(f.uSNChangedLabel.Text) > 4017, "uSNChanged raised: " & f.uSNChangedLabel.Text))
         Same("corp.example/Empresa/Ana Garcia|user|4017|4017", shown, "object panel")
+        Same(CStr(New Date(2023, 9, 15, 8, 30, 0, DateTimeKind.Utc).ToLocalTime()), created, "creation time in the local zone")
         Quiet()
     End Sub
 

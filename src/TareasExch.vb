@@ -407,6 +407,8 @@ Public Class TareasExch
 
                     Me.Close()
 
+                Else
+                    CancelButton.Enabled = True
                 End If
             End If
 
@@ -566,11 +568,11 @@ Public Class TareasExch
 
         MailboxMComboBox.Items.Clear()
 
-        ' Any store whose entry contains the current store's name as a substring is left out, so
-        ' the mailbox is never offered its own store.
+        ' Any store whose entry has a "/"-separated field equal to the current store's name is
+        ' left out, so the mailbox is never offered its own store.
         For i As Integer = 0 To Mailboxes.Count - 1
 
-            If Not Mailboxes(i).Contains(mailbox) Then
+            If Array.IndexOf(Mailboxes(i).Split("/"c), mailbox) < 0 Then
                 MailboxMComboBox.Items.Add(Mailboxes(i))
             End If
 

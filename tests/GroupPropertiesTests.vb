@@ -345,6 +345,26 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
+    ' Security: unticking "Enviar a" of a trustee that may also "Enviar como" removes only
+    ' "Enviar a".
+    Public Sub UntickingSendToKeepsSendAs()
+        Props("Ventas",
+              Sub(f)
+                  MailClass.AddAceToDaclNT("lmartin", GenericClass.GetDN("Ventas"), "Enviar como", "Allow")
+                  MailClass.AddAceToDaclNT("lmartin", GenericClass.GetDN("Ventas"), "Enviar a", "Allow")
+              End Sub,
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  ClickTrustee(f, "lmartin")
+                  ClickRight(f, 7)
+                  ClickRight(f, 7)
+                  f.AcceptButton.PerformClick()
+              End Sub)
+        Holds(Allowed("lmartin", "Enviar como"), "send as kept")
+        Holds(Not Allowed("lmartin", "Enviar a"), "send to removed")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
     ' E-mail addresses: a malformed address and removing the primary one are refused; the
     ' addresses stay as they were on Aplicar.
     Public Sub EmailAddressRulesRefuseBadChanges()

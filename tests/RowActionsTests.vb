@@ -244,6 +244,17 @@ Public Class RowActionsTests
         Same(Store.Replace("Mailbox Store", "Archive Store"), UserClass.GetUserProperty("agarcia", "homeMDB"), "homeMDB")
     End Sub
 
+    ' J8: a store whose name holds the current store's name is offered as the move's target.
+    Public Sub ExchangeTaskOffersAStoreNamedLikeTheCurrentOne()
+        Dim listed As String = ""
+        ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
+                                                        Call New DirectoryServices.DirectoryEntry("LDAP://localhost/" & Store.Replace("Mailbox Store", "Archive Store")).Rename("CN=Mailbox Store (FS01) 2")
+                                                        f.ServerMComboBox.SelectedItem = "FS01"
+                                                        listed = Items(f.MailboxMComboBox)
+                                                    End Sub)
+        Same("First Storage Group/Mailbox Store (FS01) 2", listed, "stores listed")
+    End Sub
+
     ' J8: the user's mailbox is deleted.
     Public Sub ExchangeTaskDeletesTheMailbox()
         ExchangeTask("Ana Garcia", "Eliminar Buzón", Sub(f)

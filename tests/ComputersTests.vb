@@ -31,6 +31,29 @@ Public Class ComputersTests
         End Using
     End Sub
 
+    ' J43: a second computer's settings are shown as its own: no port kept from the first, and a
+    ' "<local>" inside the exception list taken out whole.
+    Public Sub ProxySettingsOfASecondLoadAreItsOwn()
+        Using k = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings")
+            k.SetValue("ProxyServer", "proxy.corp.example:3128")
+        End Using
+        Dim shown As String = ""
+        Ui.OnShown(Of IExplorer)(Sub(f)
+                                      f.ComputerTextBox.Text = "PC01"
+                                      f.SearchButton.PerformClick()
+                                      Using k = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings")
+                                          k.SetValue("ProxyServer", "proxy2.corp.example")
+                                          k.SetValue("ProxyOverride", "*.corp.example;<local>;10.*")
+                                      End Using
+                                      f.ComputerTextBox.Text = "FS01"
+                                      f.SearchButton.PerformClick()
+                                      shown = f.ProxyTextBox.Text & "|" & f.PortTextBox.Text & "|" & f.ExceptionsTextBox.Text
+                                      f.Close()
+                                  End Sub)
+        Ui.Open(2)
+        Same("proxy2.corp.example||*.corp.example;10.*", shown, "second load shown")
+    End Sub
+
     ' J45: RenombrarPerfil renames the profile folder; a missing profile is refused.
     Public Sub ProfileFolderIsRenamed()
         IO.Directory.CreateDirectory(ProfilesPath & "perfiltest")

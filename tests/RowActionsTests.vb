@@ -86,6 +86,29 @@ Public Class RowActionsTests
         Same("CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("Ventas"), "second move")
     End Sub
 
+    ' J7 Move: in a tree longer than Mover shows, a container scrolled to the top is a destination
+    ' like any other.
+    Public Sub MoveIntoTheContainerAtTheTopOfTheTree()
+        Dim top = ""
+        Using root As New System.DirectoryServices.DirectoryEntry("LDAP://localhost/DC=corp,DC=example")
+            For i = 1 To 20
+                root.Children.Add("OU=Zona" & i, "organizationalUnit").CommitChanges()
+            Next
+        End Using
+        Ui.OnShown(Of Mover)(Sub(f)
+                                 f.TreeView1.SelectedNode = f.TreeView1.Nodes(0).Nodes(Empresa)
+                                 f.TreeView1.SelectedNode = f.TreeView1.SelectedNode.Nodes(Madrid)
+                                 f.TreeView1.TopNode = f.TreeView1.SelectedNode
+                                 top = f.TreeView1.TopNode.Text
+                                 f.AcceptButton.PerformClick()
+                                 If f.Visible Then f.Close()
+                             End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Mover"))
+        Same("Madrid", top, "container at the top of the tree")
+        Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
+        Same("", String.Join(" | ", Ui.Messages), "message boxes")
+    End Sub
+
     ' J7 Delete: a user, once disabled, is deleted with its mailbox.
     Public Sub DeleteRowActionDeletesTheUserAndMailbox()
         Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())

@@ -18,6 +18,23 @@ Public Class StartTests
         Same("Arbol recursosCompartidosArbol IExplorer RenombrarPerfil", String.Join(" ", opened), "areas opened")
     End Sub
 
+    ' J1: a blank line in Conf\Conf.txt is passed over, and the lines after it are still read.
+    Public Sub AdminToolReadsConfPastABlankLine()
+        Dim conf = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Conf", "Conf.txt")
+        Dim text = File.ReadAllBytes(conf), server = WindowsApplication1.Settings.ldapServerName
+        Try
+            File.WriteAllBytes(conf, {13, 10}.Select(Function(b) CByte(b)).Concat(text).ToArray())
+            WindowsApplication1.Settings.ldapServerName = ""
+            WindowsApplication1.My.MyProject.Forms.AdminTool.Show()
+            Same("localhost", WindowsApplication1.Settings.ldapServerName, "server")
+        Finally
+            ' A reader left open is closed by its finalizer before the file is put back.
+            GC.Collect() : GC.WaitForPendingFinalizers()
+            File.WriteAllBytes(conf, text)
+            WindowsApplication1.Settings.ldapServerName = server
+        End Try
+    End Sub
+
     Private ReadOnly opened As New List(Of String)
 
     Private Sub Note(f As Form)

@@ -356,6 +356,19 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' J20 Delivery options: forwarding set with no copy-to-owner flag stored is shown without an error.
+    Public Sub DeliveryOptionsShowForwardingWithoutCopyFlag()
+        Dim shown = ""
+        MailClass.SetForwardingAddress("CN=Ana Garcia," & Empresa, "CN=Luis Martin," & Empresa)
+        Ui.OnShown(Of OpcionesEnvio)(Sub(d)
+                                         shown = d.ForwardToTextBox.Text & " " & d.DeliverbothCheckBox.Checked
+                                         d.Close()
+                                     End Sub)
+        Props("Ana Garcia", Sub(f) Dialog(f.CaracteristicasDeExchangeToolStripMenuItem, f.DeliveryOptionsButton))
+        Same("lmartin False", shown, "shown")
+        Quiet()
+    End Sub
+
     ' J21 Storage limits: own limits instead of the store's defaults.
     Public Sub StorageLimitsSaveAndShow()
         Dim shown = ""

@@ -53,9 +53,13 @@ Public Class RowActionsTests
                           menus.Add(cn & ":" & m.Items.Count)
                           m.Close()
                       Next
+                      ' The grid's own menu request, as Windows raises it, for a row that is not the selected one.
+                      Dim args As New DataGridViewCellContextMenuStripNeededEventArgs(0, a.DataGridView1.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("HiddenName").Value) = "Ventas").Index)
+                      GetType(DataGridView).GetMethod("OnCellContextMenuStripNeeded", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(a.DataGridView1, New Object() {args})
+                      menus.Add("Ventas:" & args.ContextMenuStrip.Items.Count)
                       Ui.RowMenu(a, "Pedro Lopez", "Habilitar")
                   End Sub)
-        Same("Pedro Lopez:10|Ventas:6|FS01:7|Pedro Lopez:10", String.Join("|", menus), "menus shown")
+        Same("Pedro Lopez:10|Ventas:6|FS01:7|Pedro Lopez:10|Ventas:6", String.Join("|", menus), "menus shown")
         Holds(Not UserClass.isDisabled("plopez"), "Pedro Lopez enabled")
     End Sub
 
@@ -80,6 +84,29 @@ Public Class RowActionsTests
         Same("True True", String.Join(" ", inView), "Aceptar in view each time")
         Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
         Same("CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("Ventas"), "second move")
+    End Sub
+
+    ' J7 Move: in a tree longer than Mover shows, a container scrolled to the top is a destination
+    ' like any other.
+    Public Sub MoveIntoTheContainerAtTheTopOfTheTree()
+        Dim top = ""
+        Using root As New System.DirectoryServices.DirectoryEntry("LDAP://localhost/DC=corp,DC=example")
+            For i = 1 To 20
+                root.Children.Add("OU=Zona" & i, "organizationalUnit").CommitChanges()
+            Next
+        End Using
+        Ui.OnShown(Of Mover)(Sub(f)
+                                 f.TreeView1.SelectedNode = f.TreeView1.Nodes(0).Nodes(Empresa)
+                                 f.TreeView1.SelectedNode = f.TreeView1.SelectedNode.Nodes(Madrid)
+                                 f.TreeView1.TopNode = f.TreeView1.SelectedNode
+                                 top = f.TreeView1.TopNode.Text
+                                 f.AcceptButton.PerformClick()
+                                 If f.Visible Then f.Close()
+                             End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Mover"))
+        Same("Madrid", top, "container at the top of the tree")
+        Same("CN=Luis Martin," & Madrid, GenericClass.GetDN("lmartin"), "new DN")
+        Same("", String.Join(" | ", Ui.Messages), "message boxes")
     End Sub
 
     ' J7 Delete: a user, once disabled, is deleted with its mailbox.
@@ -141,6 +168,19 @@ Public Class RowActionsTests
         InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Cambiar nombre"))
         Same("CN=Luis Martin Gil," & Empresa, GenericClass.GetDN("lmartin2"), "new DN")
         Same("lmartin2@corp.example Martin Gil", UserClass.GetUserProperty("lmartin2", "userPrincipalName") & " " & UserClass.GetUserProperty("lmartin2", "sn"), "UPN and surname")
+    End Sub
+
+    ' Rename user: a logon name with a forbidden character is refused and the dialog stays open.
+    Public Sub RenameUserRefusesABadLogonNameAndStaysOpen()
+        Dim open As Boolean
+        Ui.OnShown(Of NuevoNombreUsuario)(Sub(f)
+                                               f.UserLogNameTextBox.Text = "lmartin,2"
+                                               f.AcceptButton.PerformClick()
+                                               open = f.Visible
+                                               f.Close()
+                                           End Sub)
+        InEmpresa(Sub(a) Ui.RowMenu(a, "Luis Martin", "Cambiar nombre"))
+        Holds(open, "dialog left open")
     End Sub
 
     ' NuevoNombre: the name typed, Aceptar, and the window closed if Aceptar left it open.
@@ -225,6 +265,17 @@ Public Class RowActionsTests
                                                     End Sub)
         Same("FS01/First Storage Group/Mailbox Store (FS01) FS01 First Storage Group/Archive Store (FS01)", listed, "current store, servers and stores listed")
         Same(Store.Replace("Mailbox Store", "Archive Store"), UserClass.GetUserProperty("agarcia", "homeMDB"), "homeMDB")
+    End Sub
+
+    ' J8: a store whose name holds the current store's name is offered as the move's target.
+    Public Sub ExchangeTaskOffersAStoreNamedLikeTheCurrentOne()
+        Dim listed As String = ""
+        ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
+                                                        Call New DirectoryServices.DirectoryEntry("LDAP://localhost/" & Store.Replace("Mailbox Store", "Archive Store")).Rename("CN=Mailbox Store (FS01) 2")
+                                                        f.ServerMComboBox.SelectedItem = "FS01"
+                                                        listed = Items(f.MailboxMComboBox)
+                                                    End Sub)
+        Same("First Storage Group/Mailbox Store (FS01) 2", listed, "stores listed")
     End Sub
 
     ' J8: the user's mailbox is deleted.

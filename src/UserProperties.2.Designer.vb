@@ -1,4 +1,0 @@
-Partial Class UserProperties
-    Inherits System.Windows.Forms.Form
-
-End Class

@@ -78,8 +78,8 @@ Partial Public Class MailClass
         End Try
     End Sub
 
-    'Sacar la guarradita
-    Public Shared Sub GetGuarradita(ByVal User As String, ByVal lgUser As String)
+    ' Muestra las entradas de la DACL cuyo trustee contiene "Account"
+    Public Shared Sub ShowAccountAces(ByVal User As String, ByVal lgUser As String)
         Dim entry As DirectoryEntry = New DirectoryEntry
         Dim member As String
         Dim obj As Object

@@ -39,7 +39,7 @@ Public Class ComputerPropertiesTests
         GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {e})
     End Sub
 
-    ' J32: General and OS show the computer's values; a new name and description are saved by Aceptar.
+    ' General and OS show the computer's values; a new name and description are saved by Aceptar.
     Public Sub GeneralRenamesAndDescribesTheComputer()
         Dim shown As String = ""
         Dim closed As Boolean
@@ -56,7 +56,7 @@ Public Class ComputerPropertiesTests
         Same("Puesto de almacen", GenericClass.GetComputerProperty("PC02$", "description"), "description")
     End Sub
 
-    ' J33: Member Of adds the computer to a group picked in Añadir; Aplicar saves it.
+    ' Member Of adds the computer to a group picked in Añadir; Aplicar saves it.
     Public Sub MemberOfAddsTheComputerToAGroup()
         Dim listed As String = ""
         Pick("Venta")
@@ -70,7 +70,7 @@ Public Class ComputerPropertiesTests
         Holds(GenericClass.GetComputerGroups("PC01$").Contains("Ventas"), "member of Ventas: " & String.Join(";", Ui.Messages))
     End Sub
 
-    ' J34: Managed by takes the user picked in Añadir; Aceptar saves it.
+    ' Managed by takes the user picked in Añadir; Aceptar saves it.
     Public Sub ManagedBySetsThePickedUser()
         Pick("agarcia")
         Props(Sub(f)
@@ -81,7 +81,7 @@ Public Class ComputerPropertiesTests
         Same("CN=Ana Garcia,OU=Empresa,DC=corp,DC=example", GenericClass.GetComputerProperty("PC01$", "managedBy"), "managedBy: " & String.Join(";", Ui.Messages))
     End Sub
 
-    ' J35: Object shows the canonical name, class, creation date and USNs.
+    ' Object shows the canonical name, class, creation date and USNs.
     Public Sub ObjectShowsTheDirectoryData()
         Dim shown As String = ""
         Dim created As Date
@@ -95,7 +95,7 @@ Public Class ComputerPropertiesTests
         Same(New Date(2023, 9, 15, 8, 30, 0, DateTimeKind.Utc).ToLocalTime(), created, "created, in local time")
     End Sub
 
-    ' J36: Security lists the trustees and their rights; a trustee added through Añadir gets its rights on Aplicar.
+    ' Security lists the trustees and their rights; a trustee added through Añadir gets its rights on Aplicar.
     Public Sub SecurityGrantsAnAddedTrustee()
         Dim trustees As String = ""
         Pick("Soporte")
@@ -109,7 +109,7 @@ Public Class ComputerPropertiesTests
         Holds(MailClass.GetAcePermissionComputerNT("Soporte", PC01, "Lectura")(0), "Soporte may read")
     End Sub
 
-    ' J36: ticking a right of a trustee already in the ACL is saved by Aceptar (issue 13: modificado).
+    ' Ticking a right of a trustee already in the ACL is saved by Aceptar (modificado).
     Public Sub SecurityChangesAnExistingTrusteesRight()
         Props(Sub(f)
                   f.SecurityStripButton.PerformClick()

@@ -4,7 +4,7 @@ Public Class ComputersTests
 
     Private Const ProfilesPath As String = "\\PC01\C$\Documents and Settings\"
 
-    ' J43, J44: IExplorer reads a computer's proxy settings and saves them back.
+    ' IExplorer reads a computer's proxy settings and saves them back.
     Public Sub ProxySettingsAreReadAndSaved()
         Using k = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings")
             k.SetValue("ProxyEnable", 1, RegistryValueKind.DWord)
@@ -31,7 +31,7 @@ Public Class ComputersTests
         End Using
     End Sub
 
-    ' J43: a second computer's settings are shown as its own: no port kept from the first, and a
+    ' A second computer's settings are shown as its own: no port kept from the first, and a
     ' "<local>" inside the exception list taken out whole.
     Public Sub ProxySettingsOfASecondLoadAreItsOwn()
         Using k = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Internet Settings")
@@ -54,7 +54,7 @@ Public Class ComputersTests
         Same("proxy2.corp.example||*.corp.example;10.*", shown, "second load shown")
     End Sub
 
-    ' J45: RenombrarPerfil renames the profile folder; a missing profile is refused.
+    ' RenombrarPerfil renames the profile folder; a missing profile is refused.
     Public Sub ProfileFolderIsRenamed()
         IO.Directory.CreateDirectory(ProfilesPath & "perfiltest")
         Ui.OnShown(Of RenombrarPerfil)(Sub(f)

@@ -70,7 +70,7 @@ Public Class GroupPropertiesTests
         Return String.Join(",", l.Items.Cast(Of ListViewItem)().Select(Function(x) x.Text).OrderBy(Function(x) x))
     End Function
 
-    ' J23 General: rename, description and mail saved with Aplicar (twice), in the directory and on reopening.
+    ' General: rename, description and mail saved with Aplicar (twice), in the directory and on reopening.
     Public Sub GeneralChangesAreSaved()
         Dim shown = ""
         Props("Ventas,Comercial",
@@ -90,7 +90,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J24 Members: a user picked with Añadir added, a member removed, saved with Aceptar.
+    ' Members: a user picked with Añadir added, a member removed, saved with Aceptar.
     Public Sub MembersChangesAreSaved()
         Dim shown = ""
         Pick("agarcia")
@@ -108,7 +108,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J25 Member Of: a group picked with Añadir joined, saved with Aplicar.
+    ' Member Of: a group picked with Añadir joined, saved with Aplicar.
     Public Sub MemberOfChangesAreSaved()
         Dim shown = ""
         Pick("Soporte")
@@ -124,7 +124,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J26 Managed by: a user picked with Añadir becomes the manager who may change the members, saved with Aceptar.
+    ' Managed by: a user picked with Añadir becomes the manager who may change the members, saved with Aceptar.
     Public Sub ManagerChangesAreSaved()
         Dim shown = ""
         Pick("lmartin")
@@ -142,7 +142,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J27 Exchange general: alias, display name, size limit and "only from" a sender picked with
+    ' Exchange general: alias, display name, size limit and "only from" a sender picked with
     ' Añadir saved with Aplicar; then "authenticated senders only" alone with a second Aplicar.
     Public Sub ExchangeGeneralChangesAreSaved()
         Dim shown = ""
@@ -170,7 +170,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J28 E-mail addresses: an address added with the email dialog and made primary, saved with
+    ' E-mail addresses: an address added with the email dialog and made primary, saved with
     ' Aceptar; the other kinds of address stay.
     Public Sub EmailAddressesAreSaved()
         Dim shown = ""
@@ -181,7 +181,7 @@ Public Class GroupPropertiesTests
         Props("Todos",
               Sub(f)
                   f.ExchangeToolStripSplitButton.PerformClick()
-                  Holds(f.ExchangeToolStripSplitButton.DropDown.Visible, "Exchange menu opened (issue 25)")
+                  Holds(f.ExchangeToolStripSplitButton.DropDown.Visible, "Exchange menu opened")
                   f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
                   f.NewmailButton.PerformClick()
                   f.emailListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = "plantilla@corp.example").Selected = True
@@ -195,7 +195,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J29 Exchange advanced: simple display name, expansion server, hidden from address lists,
+    ' Exchange advanced: simple display name, expansion server, hidden from address lists,
     ' out-of-office replies and delivery reports to the sender, saved with Aplicar.
     Public Sub ExchangeAdvancedChangesAreSaved()
         Dim shown = ""
@@ -217,7 +217,7 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J30 Object: the read-only panel shows the directory's canonical name, class, creation and
+    ' Object: the read-only panel shows the directory's canonical name, class, creation and
     ' update sequence numbers; a saved change raises the latter.
     Public Sub ObjectPanelShowsTheDirectoryValues()
         Dim shown = "", changed = ""
@@ -233,7 +233,7 @@ Public Class GroupPropertiesTests
         Holds(CLng(changed) > 4022, "update sequence number raised: " & changed)
     End Sub
 
-    ' J31 Security: a trustee picked with Añadir gets the default read rights and Escritura
+    ' Security: a trustee picked with Añadir gets the default read rights and Escritura
     ' ticked, saved with Aceptar.
     Public Sub SecurityChangesAreSaved()
         Dim shown = ""

@@ -27,7 +27,7 @@ Public Class RowActionsTests
         End While
     End Sub
 
-    ' J7 Properties: the row's own properties window opens for a user, a group and a computer.
+    ' Properties: the row's own properties window opens for a user, a group and a computer.
     Public Sub PropertiesOpensTheRowsWindow()
         Dim shown As New List(Of String)
         Ui.OnShown(Of UserProperties)(Sub(f) Closed(f, shown, f.FirstNameTextBox.Text))
@@ -42,7 +42,7 @@ Public Class RowActionsTests
         Same("Luis|Ventas|FS01", String.Join("|", shown), "windows shown")
     End Sub
 
-    ' Issue 22: a right click on a row opens that row's own menu, its items drawn on it each time it
+    ' A right click on a row opens that row's own menu, its items drawn on it each time it
     ' opens, and an item chosen there does its job.
     Public Sub RightClickOnARowOpensItsMenu()
         Dim menus As New List(Of String)
@@ -63,8 +63,8 @@ Public Class RowActionsTests
         Holds(Not UserClass.isDisabled("plopez"), "Pedro Lopez enabled")
     End Sub
 
-    ' J7 Move: Mover moves the object into the container picked in its tree, each time it is chosen
-    ' in one run, with its Aceptar in its client area (issue 29).
+    ' Move: Mover moves the object into the container picked in its tree, each time it is chosen
+    ' in one run, with its Aceptar in its client area.
     Public Sub MoveRowActionMovesTheObject()
         Dim inView As New List(Of Boolean)
         For Each dns In {({Empresa, Madrid}), ({"CN=Users,DC=corp,DC=example"})}
@@ -86,7 +86,7 @@ Public Class RowActionsTests
         Same("CN=Ventas,CN=Users,DC=corp,DC=example", GenericClass.GetDN("Ventas"), "second move")
     End Sub
 
-    ' J7 Move: in a tree longer than Mover shows, a container scrolled to the top is a destination
+    ' Move: in a tree longer than Mover shows, a container scrolled to the top is a destination
     ' like any other.
     Public Sub MoveIntoTheContainerAtTheTopOfTheTree()
         Dim top = ""
@@ -109,7 +109,7 @@ Public Class RowActionsTests
         Same("", String.Join(" | ", Ui.Messages), "message boxes")
     End Sub
 
-    ' J7 Delete: a user, once disabled, is deleted with its mailbox.
+    ' Delete: a user, once disabled, is deleted with its mailbox.
     Public Sub DeleteRowActionDeletesTheUserAndMailbox()
         Ui.OnShown(Of EliminarAviso)(Sub(f) f.AcceptButton.PerformClick())
         InEmpresa(Sub(a)
@@ -120,7 +120,7 @@ Public Class RowActionsTests
         Same("", String.Join(" | ", Ui.Messages), "errors shown")
     End Sub
 
-    ' J7 Enable/Disable: the account is disabled and enabled again; the other flags stay (issue 10.3).
+    ' Enable/Disable: the account is disabled and enabled again; the other flags stay.
     Public Sub DisableAndEnableKeepTheOtherFlags()
         Dim flags As New List(Of String)
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -139,7 +139,7 @@ Public Class RowActionsTests
         Return Date.UtcNow - Date.FromFileTimeUtc(UserClass.GetUserPropertyInt(logon, "pwdLastSet"))
     End Function
 
-    ' J7 Reset password: a mismatched confirmation is refused (nothing set), then the directory sets
+    ' Reset password: a mismatched confirmation is refused (nothing set), then the directory sets
     ' the new password (pwdLastSet is now).
     Public Sub ResetPasswordRefusesMismatchThenSetsThePassword()
         Dim afterMismatch As TimeSpan
@@ -157,7 +157,7 @@ Public Class RowActionsTests
         Holds(PasswordSetAgo("lmartin").TotalMinutes < 1, "password set now: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J7 Rename user: NuevoNombreUsuario changes the logon name, names and full name (the CN).
+    ' Rename user: NuevoNombreUsuario changes the logon name, names and full name (the CN).
     Public Sub RenameUserRenamesLogonAndFullName()
         Ui.OnShown(Of NuevoNombreUsuario)(Sub(f)
                                                f.UserLogNameTextBox.Text = "lmartin2"
@@ -190,7 +190,7 @@ Public Class RowActionsTests
         If f.Visible Then f.Close()
     End Sub
 
-    ' J7 Rename group/computer: NuevoNombre renames a group (a space is allowed) and a computer (issue 10.1).
+    ' Rename group/computer: NuevoNombre renames a group (a space is allowed) and a computer.
     Public Sub RenameGroupAndComputer()
         Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "Ventas Sur"))
         Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "FS02"))
@@ -202,7 +202,7 @@ Public Class RowActionsTests
         Same("CN=FS02," & Empresa, GenericClass.GetDN("FS01$"), "computer DN")
     End Sub
 
-    ' J7 Copy: a user, a group and a computer are copied into the current container.
+    ' Copy: a user, a group and a computer are copied into the current container.
     Public Sub CopyMakesACopyOfEachKind()
         Dim before = 0, after = 0
         InEmpresa(Sub(a)
@@ -234,7 +234,7 @@ Public Class RowActionsTests
         Return String.Join(",", c.Items.Cast(Of Object)())
     End Function
 
-    ' J8: a user without a mailbox gets one in the store picked from the seed's server (issue 14.1).
+    ' A user without a mailbox gets one in the store picked from the seed's server.
     Public Sub ExchangeTaskCreatesAMailbox()
         Dim listed As String = ""
         ExchangeTask("Luis Martin", "Crear Buzón", Sub(f)
@@ -251,7 +251,7 @@ Public Class RowActionsTests
         Same("luis.martin", UserClass.GetUserProperty("lmartin", "mailNickname"), "alias")
     End Sub
 
-    ' J8: a mailbox is moved to the server's other store (issue 14.1).
+    ' A mailbox is moved to the server's other store.
     Public Sub ExchangeTaskMovesTheMailbox()
         Dim listed As String = ""
         ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
@@ -267,7 +267,7 @@ Public Class RowActionsTests
         Same(Store.Replace("Mailbox Store", "Archive Store"), UserClass.GetUserProperty("agarcia", "homeMDB"), "homeMDB")
     End Sub
 
-    ' J8: a store whose name holds the current store's name is offered as the move's target.
+    ' A store whose name holds the current store's name is offered as the move's target.
     Public Sub ExchangeTaskOffersAStoreNamedLikeTheCurrentOne()
         Dim listed As String = ""
         ExchangeTask("Ana Garcia", "Mover Buzón", Sub(f)
@@ -278,7 +278,7 @@ Public Class RowActionsTests
         Same("First Storage Group/Mailbox Store (FS01) 2", listed, "stores listed")
     End Sub
 
-    ' J8: the user's mailbox is deleted.
+    ' The user's mailbox is deleted.
     Public Sub ExchangeTaskDeletesTheMailbox()
         ExchangeTask("Ana Garcia", "Eliminar Buzón", Sub(f)
                                                            f.NextButton.PerformClick()
@@ -287,7 +287,7 @@ Public Class RowActionsTests
         Same("", UserClass.GetUserProperty("agarcia", "homeMDB") & UserClass.GetUserProperty("agarcia", "legacyExchangeDN"), "mailbox attributes")
     End Sub
 
-    ' J8: a group gets mail in the administrative group picked from the seed (issue 14.1).
+    ' A group gets mail in the administrative group picked from the seed.
     Public Sub ExchangeTaskMailEnablesAGroup()
         Dim listed As String = ""
         ExchangeTask("Soporte", "Establecer correo", Sub(f)
@@ -302,7 +302,7 @@ Public Class RowActionsTests
         Same("soporte", groupClass.GetGroupProperty("Soporte", "mailNickname"), "alias")
     End Sub
 
-    ' J8 (issue 17): a user given a mailbox and a group given mail open their properties without an
+    ' A user given a mailbox and a group given mail open their properties without an
     ' error, list the address stamped from the alias and save one more with Aceptar.
     Public Sub MailEnabledRecipientsTakeAddresses()
         ExchangeTask("Luis Martin", "Crear Buzón", Sub(f)
@@ -349,7 +349,7 @@ Public Class RowActionsTests
         Same("", String.Join(" | ", Ui.Messages), "message boxes")
     End Sub
 
-    ' J8: a mail-enabled group loses its mail.
+    ' A mail-enabled group loses its mail.
     Public Sub ExchangeTaskMailDisablesAGroup()
         ExchangeTask("Todos", "Eliminar correo", Sub(f)
                                                        f.NextButton.PerformClick()
@@ -370,7 +370,7 @@ Public Class RowActionsTests
         Holds(GenericClass.GetDN("lmartin") <> "" AndAlso GenericClass.GetDN("Soporte") = "", "user kept, group deleted")
     End Sub
 
-    ' Rules (issue 10.1-2): a computer name with a space is refused; closing NuevoNombre without
+    ' Rules: a computer name with a space is refused; closing NuevoNombre without
     ' Aceptar renames nothing, not even to the name typed for the previous object.
     Public Sub RenameRefusesABadComputerNameAndCloseRenamesNothing()
         Ui.OnShown(Of NuevoNombre)(Sub(f) TypeName(f, "Soporte TI"))
@@ -390,7 +390,7 @@ Public Class RowActionsTests
         Same("No se pueden realizar tareas relacionadas con Exchange cuando el usuario está deshabilitado", String.Join(" | ", Ui.Messages), "messages")
     End Sub
 
-    ' Issue 10.4: a double-click on a container row opens it once; on a user row it opens one
+    ' A double-click on a container row opens it once; on a user row it opens one
     ' properties window.
     Public Sub DoubleClickOpensAContainerOrPropertiesOnce()
         Dim opened = 0

@@ -32,7 +32,7 @@ Public Class SharesTests
         Return "tcomp" & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
 
-    ' J37: the server list offers FS01 (a Windows server of the directory), the tree lists its shares
+    ' The server list offers FS01 (a Windows server of the directory), the tree lists its shares
     ' and a share's subfolders.
     Public Sub ServerSharesAndSubfoldersAreListed()
         Dim servers As String = "", shares As String = "", subfolders As String = "", path As String = ""
@@ -50,9 +50,8 @@ Public Class SharesTests
         Same("\\FS01\Datos\Proyectos\2026", path, "path shown")
     End Sub
 
-    ' J38: Añadir Carpeta creates the named folder in the selected one. The tree rebuilt then keeps
-    ' no removed folder selected, so Añadir and Eliminar ask for a folder and the program goes on
-    ' (issue 24).
+    ' Añadir Carpeta creates the named folder in the selected one. The tree rebuilt then keeps
+    ' no removed folder selected, so Añadir and Eliminar ask for a folder and the program goes on.
     Public Sub NewFolderIsCreated()
         Dim name = Unique()
         Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)
@@ -74,7 +73,7 @@ Public Class SharesTests
         End Try
     End Sub
 
-    ' J39: Eliminar Carpeta deletes the selected folder with its content.
+    ' Eliminar Carpeta deletes the selected folder with its content.
     Public Sub FolderIsDeleted()
         Dim name = Unique()
         IO.Directory.CreateDirectory(Datos & name & "\sub")
@@ -89,7 +88,7 @@ Public Class SharesTests
         End Try
     End Sub
 
-    ' J39 with the tree scrolled so that the selected folder is its top node: the folder is deleted.
+    ' With the tree scrolled so that the selected folder is its top node: the folder is deleted.
     Public Sub FolderAtTheTopOfTheScrolledTreeIsDeleted()
         Dim name = Unique()
         IO.Directory.CreateDirectory(Datos & name)
@@ -105,7 +104,7 @@ Public Class SharesTests
         End Try
     End Sub
 
-    ' J40: Renombrar (folder menu) renames the selected folder.
+    ' Renombrar (folder menu) renames the selected folder.
     Public Sub FolderIsRenamed()
         Dim name = Unique(), newName = Unique()
         IO.Directory.CreateDirectory(Datos & name)
@@ -126,7 +125,7 @@ Public Class SharesTests
         End Try
     End Sub
 
-    ' J41: Seguridad opens the selected folder's security window, whose load reads the folder's ACL
+    ' Seguridad opens the selected folder's security window, whose load reads the folder's ACL
     ' through WMIClass.getElementsP. Mono refuses that read (README): the job stops there on this
     ' machine, where the window reports the failed read and closes, and Recursos compartidos goes on.
     Public Sub FolderSecurityReachesTheAclRead()
@@ -146,7 +145,7 @@ Public Class SharesTests
         Same(Datos & name, copied, "path copied after the report")
     End Sub
 
-    ' J42: the folder menu copies the selected folder's path to the clipboard.
+    ' The folder menu copies the selected folder's path to the clipboard.
     Public Sub FolderPathIsCopied()
         Dim copied As String = ""
         OpenShares(Sub(f)
@@ -157,7 +156,7 @@ Public Class SharesTests
         Same("\\FS01\Datos\Obra", copied, "clipboard")
     End Sub
 
-    ' J42 before a server is picked: the empty tree's menu copies nothing and the program goes on.
+    ' Before a server is picked: the empty tree's menu copies nothing and the program goes on.
     Public Sub CopyBeforeAServerIsPickedCopiesNothing()
         Ui.OnShown(Of recursosCompartidosArbol)(Sub(f)
                                                      Try
@@ -199,7 +198,7 @@ Public Class SharesTests
     End Sub
 
     ' A name or address dialog closed without Aceptar acts on nothing, whatever was accepted in it
-    ' before: no folder is made, no removed address comes back (issue 18).
+    ' before: no folder is made, no removed address comes back.
     Public Sub ClosedDialogsActOnNothing()
         Dim name = Unique(), listed = ""
         Ui.OnShown(Of NombreNuevaCarpeta)(Sub(d)

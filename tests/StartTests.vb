@@ -1,6 +1,6 @@
 Public Class StartTests
 
-    ' J1: AdminTool_Load reads Conf\Conf.txt into Settings; Aceptar opens the area picked in the combo.
+    ' AdminTool_Load reads Conf\Conf.txt into Settings; Aceptar opens the area picked in the combo.
     Public Sub AdminToolReadsConfAndOpensEachArea()
         Dim admin = WindowsApplication1.My.MyProject.Forms.AdminTool
         admin.Show()
@@ -18,7 +18,7 @@ Public Class StartTests
         Same("Arbol recursosCompartidosArbol IExplorer RenombrarPerfil", String.Join(" ", opened), "areas opened")
     End Sub
 
-    ' J1: a blank line in Conf\Conf.txt is passed over, and the lines after it are still read.
+    ' A blank line in Conf\Conf.txt is passed over, and the lines after it are still read.
     Public Sub AdminToolReadsConfPastABlankLine()
         Dim conf = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Conf", "Conf.txt")
         Dim text = File.ReadAllBytes(conf), server = WindowsApplication1.Settings.ldapServerName

@@ -5,7 +5,7 @@ Public Class TreeTests
     Private Const Empresa As String = "OU=Empresa,DC=corp,DC=example"
     Private Const Madrid As String = "OU=Madrid,OU=Empresa,DC=corp,DC=example"
 
-    ' J2: the tree lists the containers, the grid a container's objects with the icon of each
+    ' The tree lists the containers, the grid a container's objects with the icon of each
     ' user's state, F5, the menu and the button reload it, and the name header sorts it.
     Public Sub BrowseShowsContainersObjectsIconsRefreshesAndSorts()
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -37,7 +37,7 @@ Public Class TreeTests
         Ui.Open(0)
     End Sub
 
-    ' J3: the search button finds an object under the selected container and opens its properties.
+    ' The search button finds an object under the selected container and opens its properties.
     Public Sub SearchFindsUnderTheContainerAndOpensProperties()
         Dim found As String = "", opened As String = ""
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -61,7 +61,7 @@ Public Class TreeTests
         Same("cdiaz", opened, "properties opened")
     End Sub
 
-    ' J4: the new user wizard creates the user in the (nested) container, with must-change-password
+    ' The new user wizard creates the user in the (nested) container, with must-change-password
     ' and a mailbox.
     Public Sub NewUserWizardCreatesUserWithMailbox()
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -101,7 +101,7 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J5: the new group wizard creates a domain local security group, mail-enabled, in the (nested)
+    ' The new group wizard creates a domain local security group, mail-enabled, in the (nested)
     ' container.
     Public Sub NewGroupWizardCreatesMailEnabledGroup()
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -153,8 +153,8 @@ Public Class TreeTests
         Holds(enabled, "alias and administrative group enabled")
     End Sub
 
-    ' J6: the new computer wizard creates an enabled computer in the (nested) container, with its
-    ' netboot GUID, and gives the account picked with "change" (issue 4) full control over it.
+    ' The new computer wizard creates an enabled computer in the (nested) container, with its
+    ' netboot GUID, and gives the account picked with "change" full control over it.
     Public Sub NewComputerWizardCreatesComputerForThePickedAdmin()
         Const Guid As String = "0123456789abcdef0123456789ABCDEF"
         Dim shown As String = ""
@@ -194,7 +194,7 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J6: Back from the managed page leaves Next usable for the valid name, and a second "change"
+    ' Back from the managed page leaves Next usable for the valid name, and a second "change"
     ' that is cancelled keeps the account picked before, which then gets full control.
     Public Sub NewComputerWizardKeepsNameAndPickOnBackAndCancel()
         Dim nextOnName As Boolean
@@ -233,7 +233,7 @@ Public Class TreeTests
         Same(0, Ui.Messages.Count, "no messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' J4 flags: never expires, cannot change and disabled, with no mailbox; must-change is
+    ' Flags: never expires, cannot change and disabled, with no mailbox; must-change is
     ' unticked when never-expires is ticked, and the password is set as changed now.
     Public Sub NewUserWizardSetsPasswordAndAccountFlags()
         Ui.OnShown(Of Arbol)(Sub(a)
@@ -458,7 +458,7 @@ Public Class TreeTests
                                                                                          End Function))
     End Function
 
-    ' J7 Unlock: the row action unlocks a locked user.
+    ' Unlock: the row action unlocks a locked user.
     Public Sub UnlockRowActionUnlocksTheUser()
         Holds(UserClass.isUserlocked("mruiz"), "seed user locked")
         Ui.OnShown(Of Arbol)(Sub(a)

@@ -25,7 +25,7 @@ Public Class UserPropertiesTests
         Ui.Open(0)
     End Sub
 
-    ' J9 General: office, telephone and description saved with Aplicar, shown on reopening.
+    ' General: office, telephone and description saved with Aplicar, shown on reopening.
     Public Sub GeneralPanelSavesAndShows()
         Dim shown = ""
         Props("Ana Garcia",
@@ -41,7 +41,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J10 Account: cannot change password, never expires, disabled and an expiry date, saved with
+    ' Account: cannot change password, never expires, disabled and an expiry date, saved with
     ' Aceptar (which closes the window), shown on reopening.
     Public Sub AccountPanelSavesAndShows()
         Dim expiry = Date.Today.AddDays(30), closed = False, shown = ""
@@ -67,7 +67,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J10 Account: unchecking "Cuenta bloqueada" alone enables Aplicar and unlocks; "must change
+    ' Account: unchecking "Cuenta bloqueada" alone enables Aplicar and unlocks; "must change
     ' password" sets pwdLastSet to 0.
     Public Sub AccountPanelUnlocksAndForcesPasswordChange()
         Dim applyEnabled = False
@@ -86,7 +86,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J11 Profile: profile path, logon script and a local home folder (which clears the home drive).
+    ' Profile: profile path, logon script and a local home folder (which clears the home drive).
     Public Sub ProfilePanelSavesAndShows()
         Dim shown = ""
         Props("Ana Garcia",
@@ -104,7 +104,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' A home drive typed into its box, with no item selected, is saved with Aplicar (issue 31).
+    ' A home drive typed into its box, with no item selected, is saved with Aplicar.
     Public Sub ProfileSavesATypedHomeDrive()
         Props("Ana Garcia",
               Sub(f)
@@ -118,7 +118,7 @@ Public Class UserPropertiesTests
         Same("K:", UserClass.GetUserProperty("agarcia", "homeDrive"), "home drive")
     End Sub
 
-    ' J12 Exchange general: the alias.
+    ' Exchange general: the alias.
     Public Sub ExchangeGeneralSavesAlias()
         Dim shown = ""
         Props("Ana Garcia",
@@ -134,7 +134,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J13 E-mail addresses: a new address through the email dialog, made primary.
+    ' E-mail addresses: a new address through the email dialog, made primary.
     Public Sub EmailAddressesAddAndSetPrimary()
         Dim shown = ""
         Ui.OnShown(Of email)(Sub(d)
@@ -173,7 +173,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' Issue 25: a click on Exchange, raised as Mono raises it (the button's Click), opens its menu for
+    ' A click on Exchange, raised as Mono raises it (the button's Click), opens its menu for
     ' a user with a mailbox, whose items open their panels; a user without one is told so.
     Public Sub ExchangeButtonOpensItsMenu()
         Dim opened = "", addresses = False
@@ -194,7 +194,7 @@ Public Class UserPropertiesTests
         Same("EL usuario no tiene buzón de correo", String.Join("|", Ui.Messages), "messages")
     End Sub
 
-    ' J14 Exchange features: OWA, POP3 and Outlook Mobile Access disabled.
+    ' Exchange features: OWA, POP3 and Outlook Mobile Access disabled.
     Public Sub ExchangeFeaturesSaveAndShow()
         Dim shown = ""
         Props("Ana Garcia",
@@ -213,7 +213,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J15 Exchange advanced: simple display name, hidden from address lists, X.400 downgrade.
+    ' Exchange advanced: simple display name, hidden from address lists, X.400 downgrade.
     Public Sub ExchangeAdvancedSavesAndShows()
         Dim shown = ""
         Props("Ana Garcia",
@@ -231,7 +231,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J16 Member Of: a group picked with Añadir is joined, a removed one left.
+    ' Member Of: a group picked with Añadir is joined, a removed one left.
     Public Sub MemberOfAddsAndRemovesGroups()
         Dim shown = ""
         Pick("Soporte")
@@ -264,7 +264,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J17 Object: canonical name, class, creation and USNs; a saved change raises uSNChanged.
+    ' Object: canonical name, class, creation and USNs; a saved change raises uSNChanged.
     Public Sub ObjectPanelShowsTheEntry()
         Dim shown = "", created = ""
         Props("Ana Garcia",
@@ -281,7 +281,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J18 Security: a trustee picked with Añadir gets read rights on the user object.
+    ' Security: a trustee picked with Añadir gets read rights on the user object.
     Public Sub SecurityAddsTrustee()
         Dim shown = ""
         Pick("lmartin")
@@ -300,7 +300,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J19 Delivery restrictions: sizes, authenticated senders only and "only from" a sender added
+    ' Delivery restrictions: sizes, authenticated senders only and "only from" a sender added
     ' through UsuarioA, saved with Aceptar and shown on reopening.
     Public Sub DeliveryRestrictionsSaveAndShow()
         Dim shown = ""
@@ -332,7 +332,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J20 Delivery options: a delegate picked with Añadir, forwarding to another mailbox and a
+    ' Delivery options: a delegate picked with Añadir, forwarding to another mailbox and a
     ' recipient limit, saved with Aceptar and shown on reopening.
     Public Sub DeliveryOptionsSaveAndShow()
         Dim shown = ""
@@ -356,7 +356,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J20 Delivery options: forwarding set with no copy-to-owner flag stored is shown without an error.
+    ' Delivery options: forwarding set with no copy-to-owner flag stored is shown without an error.
     Public Sub DeliveryOptionsShowForwardingWithoutCopyFlag()
         Dim shown = ""
         MailClass.SetForwardingAddress("CN=Ana Garcia," & Empresa, "CN=Luis Martin," & Empresa)
@@ -369,7 +369,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J21 Storage limits: own limits instead of the store's defaults.
+    ' Storage limits: own limits instead of the store's defaults.
     Public Sub StorageLimitsSaveAndShow()
         Dim shown = ""
         Ui.OnShown(Of LimitesAlmacenamiento)(Sub(d)
@@ -393,7 +393,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' J22 Mailbox rights (a window shown without waiting): a user picked with Añadir is given full
+    ' Mailbox rights (a window shown without waiting): a user picked with Añadir is given full
     ' mailbox access with Aplicar, shown on reopening.
     Public Sub MailboxRightsAddTrustee()
         Dim shown = ""
@@ -417,7 +417,7 @@ Public Class UserPropertiesTests
     End Sub
 
     ' Mailbox rights: a trustee removed with Eliminar and then Aceptar loses its rights and is not
-    ' listed on reopening (issue 18.3).
+    ' listed on reopening.
     Public Sub MailboxRightsRemovedWithAceptar()
         Dim before = "", shown = ""
         Props("Ana Garcia",
@@ -443,7 +443,7 @@ Public Class UserPropertiesTests
 
     ' Security of a user, group and computer (Aplicar on one object, Aceptar on another) and a
     ' mailbox's rights: the first shown trustee and one more removed, each clicked then Quitar or
-    ' Eliminar. No error box; both are gone from the ACLs, the others stay (issue 23).
+    ' Eliminar. No error box; both are gone from the ACLs, the others stay.
     Public Sub SecurityRemovesTheFirstShownTrusteeAndOneMore()
         Dim shown = "", right = "", before = True
         Dim quit = Sub(lv As ListView, b As Button, other As String)

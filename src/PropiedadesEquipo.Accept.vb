@@ -555,7 +555,7 @@ Partial Public Class PropiedadesEquipo
 
                 Dim users2 As IList(Of String) = MailClass.GetDaclNamesNT(Equipo)
                 Dim yaEsta As Boolean = False
-                Dim agi As Integer
+                Dim indicePermiso As Integer
                 For i As Integer = 0 To UsersToRemove.Count - 1
                     yaEsta = False
                     For j As Integer = 0 To users2.Count - 1
@@ -569,7 +569,7 @@ Partial Public Class PropiedadesEquipo
                     If yaEsta Then
                         For j As Integer = 0 To TodosPermisos.Count - 1
                             If TodosPermisos(j).usuario = UsersToRemove(i) Then
-                                agi = j
+                                indicePermiso = j
                             End If
                         Next
                         registro = registro + vbNewLine + UsersToRemove(i)
@@ -589,7 +589,7 @@ Partial Public Class PropiedadesEquipo
                             MemberOfPanel.Visible = False
                             ObjectPanel.Visible = False
                         End Try
-                        If agi < TodosPermisos.Count AndAlso TodosPermisos(agi).usuario = UsersToRemove(i) Then TodosPermisos.RemoveAt(agi)
+                        If indicePermiso < TodosPermisos.Count AndAlso TodosPermisos(indicePermiso).usuario = UsersToRemove(i) Then TodosPermisos.RemoveAt(indicePermiso)
                     End If
                 Next
             End If

@@ -402,8 +402,8 @@ Partial Public Class PropiedadesEquipo
                 clog = clog & Chr(13) & Chr(10) & "Conceder permisos a:"
                 Dim entrada As Boolean
                 ' The DACL names are read once, before the loop. A principal granted during this
-                ' loop is not added to dorg.
-                Dim dorg As IList(Of String) = MailClass.GetDaclNamesNT(Equipo) 'obtenemos los nombres de los usuarios o grupos de la lista de control 
+                ' loop is not added to nombresDacl.
+                Dim nombresDacl As IList(Of String) = MailClass.GetDaclNamesNT(Equipo) 'obtenemos los nombres de los usuarios o grupos de la lista de control 
 
                 'bucle para ver si algún usuario de los que hay en listview de permisos se ha añadido
                 For j = 0 To UsersGroupsListView.Items.Count - 1
@@ -412,10 +412,10 @@ Partial Public Class PropiedadesEquipo
                     'si se encuentra se sale del bucle y no se hace nada que el nombre que se encuentra ya en el DACL
                     'si no está se va al "if" inferior y se le conceden los permisos que tenga 
 
-                    For u = 0 To dorg.Count - 1 'este bucle busca entre los nombres que hay en el Dacl que sea igual que algún nombre de la listview de permisos
+                    For u = 0 To nombresDacl.Count - 1 'este bucle busca entre los nombres que hay en el Dacl que sea igual que algún nombre de la listview de permisos
                         ' This is an exact, case-sensitive string comparison against the name
                         ' shown in the list.
-                        If dorg(u) = UsersGroupsListView.Items(j).Text Then 'si aparece el nombre del grupo o del usuario
+                        If nombresDacl(u) = UsersGroupsListView.Items(j).Text Then 'si aparece el nombre del grupo o del usuario
                             entrada = True
                         End If
                     Next

@@ -54,7 +54,6 @@ Partial Public Class PropiedadesEquipo
                 End If
             Next
             If Not esta = True Then
-                Dim port As Integer = itmX.Index
                 ' VP(19) gives 20 slots, 0 to 19, so PermisListView must hold at least 20 rows or
                 ' the loop throws.
                 Dim VP(19) As allowDeny
@@ -66,7 +65,7 @@ Partial Public Class PropiedadesEquipo
                     Try
                         ' The result is read at indexes 0 to 3, so it needs at least four
                         ' elements: allow, deny, and the two inherited flags.
-                        Dim sal() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(port).Text, DN, PermisListView.Items(l).SubItems(0).Text)
+                        Dim sal() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(seleccionado).Text, DN, PermisListView.Items(l).SubItems(0).Text)
                         VP(l).fijoA = sal(2)
                         VP(l).fijoD = sal(3)
                         If sal(0) Then
@@ -82,7 +81,7 @@ Partial Public Class PropiedadesEquipo
                     Catch ex As Exception
                         ' One message per failing right, so a single selection can raise up to 20
                         ' boxes.
-                        MsgBox("Error al asignar el permiso" & PermisListView.Items(l).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(port).Text & ex.Message)
+                        MsgBox("Error al asignar el permiso" & PermisListView.Items(l).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(seleccionado).Text & ex.Message)
                         ' Any read error switches to the security page, filling the form and
                         ' hiding the other pages.
                         SecurityPanel.Visible = True
@@ -95,7 +94,7 @@ Partial Public Class PropiedadesEquipo
                     End Try
                 Next
                 ' A freshly read entry starts unmodified, so only later edits mark it for saving.
-                Dim newUser As New Permissions With {.perms = VP, .modificado = False, .usuario = UsersGroupsListView.Items(port).Text}
+                Dim newUser As New Permissions With {.perms = VP, .modificado = False, .usuario = UsersGroupsListView.Items(seleccionado).Text}
                 TodosPermisos.Add(newUser)
                 cual = TodosPermisos.Count - 1
                 UGNameLabel.Text = TodosPermisos(cual).usuario
@@ -175,12 +174,11 @@ Partial Public Class PropiedadesEquipo
                 End If
             Next
             If Not esta = True Then
-                Dim port As Integer = itmX.Index
                 Dim VP(19) As allowDeny
                 Dim l As Integer
                 For l = 0 To 19
                     Try
-                        Dim sal() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(port).Text, DN, PermisListView.Items(l).SubItems(0).Text)
+                        Dim sal() As Boolean = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(seleccionado).Text, DN, PermisListView.Items(l).SubItems(0).Text)
                         VP(l).fijoA = sal(2)
                         VP(l).fijoD = sal(3)
                         If sal(0) Then
@@ -194,7 +192,7 @@ Partial Public Class PropiedadesEquipo
                             VP(l).deny = False
                         End If
                     Catch ex As Exception
-                        MsgBox("Error al asignar el permiso" & PermisListView.Items(l).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(port).Text & ex.Message)
+                        MsgBox("Error al asignar el permiso" & PermisListView.Items(l).SubItems(0).Text & "para el equipo" & Equipo & " a " & UsersGroupsListView.Items(seleccionado).Text & ex.Message)
                         SecurityPanel.Visible = True
                         SecurityPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = False
@@ -204,7 +202,7 @@ Partial Public Class PropiedadesEquipo
                         ObjectPanel.Visible = False
                     End Try
                 Next
-                Dim newUser As New Permissions With {.perms = VP, .modificado = False, .usuario = UsersGroupsListView.Items(port).Text}
+                Dim newUser As New Permissions With {.perms = VP, .modificado = False, .usuario = UsersGroupsListView.Items(seleccionado).Text}
                 TodosPermisos.Add(newUser)
                 cual = TodosPermisos.Count - 1
                 UGNameLabel.Text = TodosPermisos(cual).usuario

@@ -95,7 +95,7 @@ Partial Public Class PropiedadesEquipo
 
     Private Sub SecurityStripButton_Click(sender As Object, e As EventArgs) Handles SecurityStripButton.Click
         Dim log As String
-        Dim algo As Boolean = False
+        Dim hayError As Boolean = False
         ' sinsec holds the text "True" or "False", read through CBool. It is set to False below,
         ' so the directory is queried only on the first visit; later clicks just show the panel.
         If CBool(sinsec) Then
@@ -118,7 +118,7 @@ Partial Public Class PropiedadesEquipo
                 Catch Ex As Exception
                     MsgBox("Error al obtener objetos con permisos sobre el equipo " & Ex.Message)
                     log = log & vbNewLine & "Error al obtener objetos con permisos sobre el equipo " & Me.Equipo & Ex.Message
-                    algo = True
+                    hayError = True
                     ' The security page is shown here even when loading fails, matching what the
                     ' end of this method does.
                     SecurityPanel.Visible = True
@@ -198,7 +198,7 @@ Partial Public Class PropiedadesEquipo
                     Catch Ex As Exception
                         MsgBox("Error al asignar el permiso" + PermisListView.Items(i).SubItems(0).Text + "para el equipo" + Equipo + " a " + UsersGroupsListView.Items(posicion).Text + Ex.Message)
                         log = log + vbNewLine + "Error: al asignar permisos para el equipo a " + UsersGroupsListView.Items(posicion).Text + Ex.Message
-                        algo = True
+                        hayError = True
                         SecurityPanel.Visible = True
                         SecurityPanel.Dock = DockStyle.Fill
                         ManagedByPanel.Visible = False
@@ -242,7 +242,7 @@ Partial Public Class PropiedadesEquipo
             End If
             sinsec = CStr(False)
         End If
-        If algo Then
+        If hayError Then
             ' The log is written once, only when some step above failed, with all messages joined
             ' by new lines.
             GenericClass.Log(My.Application.Info.DirectoryPath + "\" + "Log", log, False, MessageBoxIcon.Information)

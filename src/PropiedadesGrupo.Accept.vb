@@ -1556,8 +1556,8 @@ Partial Public Class PropiedadesGrupo
                         ' all. Users already present are left to the modify step.
                         If encontrado = False Then
                             For L As Integer = 0 To TodosPermisos.Count - 1
-                                Dim ppg As Permissions = TodosPermisos(L)
-                                If ppg.usuario = UsersGroupsListView.Items(i).Text Then
+                                Dim permiso As Permissions = TodosPermisos(L)
+                                If permiso.usuario = UsersGroupsListView.Items(i).Text Then
                                     LogString = LogString & vbNewLine & UsersGroupsListView.Items(i).Text
                                     ' Permissions are addressed by index 0 to 9. perms must hold
                                     ' at least ten entries, and PermisListView must have at least
@@ -1565,10 +1565,9 @@ Partial Public Class PropiedadesGrupo
                                     ' of permission J. A mismatch in order would write the wrong
                                     ' permission.
                                     For J As Integer = 0 To 9
-                                        Dim poi As Permissions = TodosPermisos(L)
                                         ' In the add step, allow wins: a permission flagged both
                                         ' allow and deny gets only an Allow entry.
-                                        If poi.perms(J).allow = True Then
+                                        If permiso.perms(J).allow = True Then
                                             Try
                                                 MailClass.AddAceToDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "Allow")
                                             Catch ex As Exception
@@ -1586,7 +1585,7 @@ Partial Public Class PropiedadesGrupo
                                                 ObjectPanel.Visible = False
                                                 SecurityPanel.Visible = True
                                             End Try
-                                        ElseIf poi.perms(J).deny = True Then
+                                        ElseIf permiso.perms(J).deny = True Then
                                             Try
                                                 MailClass.AddAceToDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "deny")
                                             Catch ex As Exception
@@ -1608,8 +1607,7 @@ Partial Public Class PropiedadesGrupo
                                         End If
                                     Next
 
-                                    Dim paa As Permissions = TodosPermisos(L)
-                                    firstpermisuser = paa.usuario
+                                    firstpermisuser = permiso.usuario
                                 End If
 
                             Next
@@ -1623,7 +1621,7 @@ Partial Public Class PropiedadesGrupo
                     LogString = LogString & vbNewLine & "Modificar permisos respecto al grupo a:"
                     Dim checkacglist As IList(Of String) = MailClass.GetDaclNamesNT(Grupo)
                     Dim encontrado As Boolean = False
-                    Dim oaoa(1) As Boolean
+                    Dim existentes(1) As Boolean
 
                     For i As Integer = 0 To UsersGroupsListView.Items.Count - 1
                         For J As Integer = 0 To checkacglist.Count - 1
@@ -1639,31 +1637,30 @@ Partial Public Class PropiedadesGrupo
                                 ' added in this save is still checked here.
                                 If firstpermisuser <> UsersGroupsListView.Items(i).Text Then
 
-                                    Dim ppg As Permissions = TodosPermisos(L)
+                                    Dim permiso As Permissions = TodosPermisos(L)
 
 
                                     ' Only entries flagged modificado are compared with the
                                     ' object, so users whose permissions were not touched cost no
                                     ' directory reads.
-                                    If ppg.usuario = UsersGroupsListView.Items(i).Text And _
-                                    ppg.modificado = True Then
+                                    If permiso.usuario = UsersGroupsListView.Items(i).Text And _
+                                    permiso.modificado = True Then
                                         For J As Integer = 0 To 9
-                                            ' oaoa(0) reports whether an Allow entry for this
-                                            ' permission already exists, and oaoa(1) whether a
+                                            ' existentes(0) reports whether an Allow entry for this
+                                            ' permission already exists, and existentes(1) whether a
                                             ' Deny entry exists. The four checks below make the
                                             ' stored state match the wanted state one flag at a
                                             ' time. Example: the wanted state is allow = True and
-                                            ' deny = False, and oaoa = {False, True}. Then an
+                                            ' deny = False, and existentes = {False, True}. Then an
                                             ' Allow entry is added and the existing deny entry is
                                             ' removed. Unlike the add step, this step can leave
                                             ' both an Allow and a Deny entry in place when both
                                             ' flags are set.
-                                            oaoa = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text)
-                                            Dim poi As Permissions = TodosPermisos(L)
+                                            existentes = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text)
                                             ' si tiene el permiso Allow
-                                            If poi.perms(J).allow = True Then
+                                            If permiso.perms(J).allow = True Then
 
-                                                If oaoa(0) = False Then
+                                                If existentes(0) = False Then
                                                     LogString = LogString & vbNewLine & "Añadir permisos respecto al grupo a:" & UsersGroupsListView.Items(i).Text
                                                     Try
                                                         MailClass.AddAceToDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "Allow")
@@ -1685,9 +1682,9 @@ Partial Public Class PropiedadesGrupo
                                                 End If
                                             End If
 
-                                            If poi.perms(J).allow = False Then
+                                            If permiso.perms(J).allow = False Then
 
-                                                If oaoa(0) = True Then
+                                                If existentes(0) = True Then
                                                     LogString = LogString & vbNewLine & "Quitar permisos respecto al grupo a:" & UsersGroupsListView.Items(i).Text
                                                     Try
                                                         MailClass.RemoveAceFromDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "Allow")
@@ -1709,9 +1706,9 @@ Partial Public Class PropiedadesGrupo
                                                 End If
                                             End If
 
-                                            If poi.perms(J).deny = True Then
+                                            If permiso.perms(J).deny = True Then
 
-                                                If oaoa(1) = False Then
+                                                If existentes(1) = False Then
                                                     LogString = LogString & vbNewLine & "Añadir permisos respecto al grupo a:" & UsersGroupsListView.Items(i).Text
                                                     Try
                                                         MailClass.AddAceToDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "deny")
@@ -1732,10 +1729,10 @@ Partial Public Class PropiedadesGrupo
                                                     End Try
                                                 End If
                                             End If
-                                            If poi.perms(J).deny = False Then
+                                            If permiso.perms(J).deny = False Then
 
 
-                                                If oaoa(1) = True Then
+                                                If existentes(1) = True Then
                                                     LogString = LogString & vbNewLine & "Quitar permisos respecto al grupo a:" & UsersGroupsListView.Items(i).Text
                                                     Try
                                                         MailClass.RemoveAceFromDaclNT(UsersGroupsListView.Items(i).Text, pathLDAP, PermisListView.Items(J).SubItems(0).Text, "deny")
@@ -1783,8 +1780,8 @@ Partial Public Class PropiedadesGrupo
                         If encontrado = True Then
                             Dim borrar As Integer
                             For k As Integer = 0 To TodosPermisos.Count - 1
-                                Dim ppg As Permissions = TodosPermisos(k)
-                                If ppg.usuario = UsersToRemove(i) Then
+                                Dim permiso As Permissions = TodosPermisos(k)
+                                If permiso.usuario = UsersToRemove(i) Then
                                     borrar = k
                                 End If
                             Next

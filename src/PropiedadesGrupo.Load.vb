@@ -1129,18 +1129,18 @@ Partial Public Class PropiedadesGrupo
                 ReDim bOWCheck(j)
             Next
         End With
-        Dim xcard As Integer = 0
+        Dim primero As Integer = 0
         ' perms holds ten allowDeny entries, one per grid row and in the same order.
         Dim perms(9) As allowDeny
         For j As Integer = 0 To 9
             Try
                 Dim resultado() As Boolean
-                ' Only one principal's rights are read: xcard stays 0, so every pass asks about
+                ' Only one principal's rights are read: primero stays 0, so every pass asks about
                 ' UsersGroupsListView.Items(0). Setting Sorting to Ascending above re-sorts the
                 ' list first, so this is the alphabetically first name, not the first DACL entry.
                 ' If that list is empty, Items(0) throws here, inside the Try, and again below
                 ' outside any Try.
-                resultado = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(xcard).Text, GDN, PermisListView.Items(j).SubItems(0).Text)
+                resultado = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(primero).Text, GDN, PermisListView.Items(j).SubItems(0).Text)
                 ' resultado has a fixed layout: 0 allow, 1 deny, 2 fixed allow, 3 fixed deny. The
                 ' fixed flags only change the colour; the allow and deny flags choose the glyph.
                 perms(j).fijoA = resultado(2)
@@ -1157,9 +1157,9 @@ Partial Public Class PropiedadesGrupo
                 End If
             Catch ex As Exception
 
-                MsgBox("Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(xcard).Text & ex.Message)
+                MsgBox("Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message)
 
-                logTemp = logTemp & vbNewLine & "Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(xcard).Text & ex.Message
+                logTemp = logTemp & vbNewLine & "Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message
                 loge = True
                 GeneralPanel.Visible = False
                 SecurityPanel.Dock = DockStyle.Fill
@@ -1176,7 +1176,7 @@ Partial Public Class PropiedadesGrupo
         Dim todosgeneral As Permissions
         todosgeneral.perms = perms
         todosgeneral.modificado = False
-        todosgeneral.usuario = UsersGroupsListView.Items(xcard).Text
+        todosgeneral.usuario = UsersGroupsListView.Items(primero).Text
         TodosPermisos.Add(todosgeneral)
         UGNameLabel.Text = TodosPermisos(0).usuario
         ' Each cell gets both text and colour on every path, so no state from an earlier principal

@@ -36,15 +36,15 @@ Partial Public Class PropiedadesGrupo
     Private Sub AddButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddButton.Click
         Dim a As Integer
         Dim UserName As String
-        Dim UserName2 As String
-        Dim UserName3 As String
+        Dim canonicoObjeto As String
+        Dim canonicoGrupo As String
         Añadir.Solo("usergroup")
         Añadir.ShowDialog()
         If Objeto <> "" Then
-            Dim ast As Boolean = True
+            Dim admitido As Boolean = True
             For a = 0 To MembersListView.Items.Count - 1
                 If MembersListView.Items.Item(a).Text = Objeto Then
-                    ast = False
+                    admitido = False
                     MsgBox("El elemento seleccionado ya pertenece a la lista")
                 End If
 
@@ -53,49 +53,49 @@ Partial Public Class PropiedadesGrupo
             ' combination of flags passes this check.
             If groupClass.GetGroupProperty(Objeto, "systemFlags") = "-1946157056" Then
                 MsgBox("El grupo seleccionado, no puede ser miembro de otros grupos")
-                ast = False
+                admitido = False
             End If
 
-            If ast = True Then
+            If admitido = True Then
                 If Objeto = Grupo Then
                     MsgBox("El grupo no se puede añadir a sí mismo como miembro")
                 Else
-                    UserName2 = UserClass.GetUserPropertyRefresh(Objeto, "canonicalName")
+                    canonicoObjeto = UserClass.GetUserPropertyRefresh(Objeto, "canonicalName")
                     ' An empty canonical name from the user lookup means the object was not found
                     ' as a user, so the Else branch treats it as a group.
-                    If UserName2 <> "" Then
+                    If canonicoObjeto <> "" Then
 
-                        Dim a2 As String = groupClass.GetGroupProperty(Grupo, "groupType")
-                        UserName3 = groupClass.GetGroupPropertyRefresh(Grupo, "canonicalName")
-                        Dim r4 = UserName2.Split("/")
-                        Dim r3 = UserName3.Split("/")
+                        Dim tipoGrupo As String = groupClass.GetGroupProperty(Grupo, "groupType")
+                        canonicoGrupo = groupClass.GetGroupPropertyRefresh(Grupo, "canonicalName")
+                        Dim partesObjeto = canonicoObjeto.Split("/")
+                        Dim partesGrupo = canonicoGrupo.Split("/")
 
                         ' groupType values follow the directory's flags: 2 is global, 4 domain
                         ' local, 8 universal, and the negative forms add the security bit (for
                         ' example -2147483646 = &H80000002, a global security group). For either
                         ' global type, a user whose canonical name starts with a different domain
                         ' is refused. For example, "dom/Users/u1".Split("/")(0) gives "dom".
-                        If a2 = -2147483646 Or a2 = 2 Then
-                            If r3(0) <> r4(0) Then
+                        If tipoGrupo = -2147483646 Or tipoGrupo = 2 Then
+                            If partesGrupo(0) <> partesObjeto(0) Then
                                 MsgBox(Objeto + " no puede ser miembro de " + Grupo)
-                                ast = False
+                                admitido = False
                             End If
                         End If
 
                         ' Repeats the duplicate check against the first column, after the scope
-                        ' rules, so that ast stays False for a member already listed.
+                        ' rules, so that admitido stays False for a member already listed.
                         For a = 0 To MembersListView.Items.Count - 1
                             If MembersListView.Items.Item(a).SubItems(0).Text = Objeto Then
-                                ast = False
+                                admitido = False
                                 Exit For
                             End If
 
                         Next
-                        If ast = True Then
+                        If admitido = True Then
                             UserName = UserClass.GetUserProperty(Objeto, "userPrincipalName")
                             Dim SubItems(3) As String
                             SubItems(0) = Objeto
-                            SubItems(1) = UserName2
+                            SubItems(1) = canonicoObjeto
                             Dim newitem2 As ListViewItem = New ListViewItem(SubItems)
                             MembersListView.Items.Add(newitem2)
                         End If
@@ -103,41 +103,41 @@ Partial Public Class PropiedadesGrupo
 
                     Else
 
-                        UserName2 = groupClass.GetGroupPropertyRefresh(Objeto, "canonicalName")
-                        If UserName2 <> "" Then
-                            Dim a1 As String = groupClass.GetGroupProperty(Grupo, "groupType")
-                            Dim a0 As String = groupClass.GetGroupProperty(Objeto, "groupType")
-                            ' In this branch the member is a group. a1 is this group's type and a0
-                            ' is the candidate's type. A universal group refuses domain local
-                            ' members, and a global distribution group accepts only global
-                            ' members. A global security group refuses every group. A domain local
-                            ' security group refuses domain local members. Any other combination
-                            ' passes unchecked.
-                            If a1 = -2147483640 Or a1 = 8 Then
+                        canonicoObjeto = groupClass.GetGroupPropertyRefresh(Objeto, "canonicalName")
+                        If canonicoObjeto <> "" Then
+                            Dim tipoGrupo As String = groupClass.GetGroupProperty(Grupo, "groupType")
+                            Dim tipoObjeto As String = groupClass.GetGroupProperty(Objeto, "groupType")
+                            ' In this branch the member is a group. tipoGrupo is this group's type
+                            ' and tipoObjeto is the candidate's type. A universal group refuses
+                            ' domain local members, and a global distribution group accepts only
+                            ' global members. A global security group refuses every group. A domain
+                            ' local security group refuses domain local members. Any other
+                            ' combination passes unchecked.
+                            If tipoGrupo = -2147483640 Or tipoGrupo = 8 Then
 
-                                If a0 = -2147483644 Or a0 = 4 Then
-                                    ast = False
+                                If tipoObjeto = -2147483644 Or tipoObjeto = 4 Then
+                                    admitido = False
                                     MsgBox(Objeto + " no puede ser miembro de " + Grupo)
 
                                 End If
-                            ElseIf a1 = 2 Then
+                            ElseIf tipoGrupo = 2 Then
 
-                                If a0 = 2 Or a0 = -2147483646 Then
-                                    ast = True
+                                If tipoObjeto = 2 Or tipoObjeto = -2147483646 Then
+                                    admitido = True
                                 Else
-                                    ast = False
+                                    admitido = False
 
                                     MsgBox(Objeto + " no puede ser miembro de " + Grupo)
 
                                 End If
-                            ElseIf a1 = -2147483646 Then
-                                ast = False
+                            ElseIf tipoGrupo = -2147483646 Then
+                                admitido = False
 
                                 MsgBox(Objeto + " no puede ser miembro de " + Grupo)
 
-                            ElseIf a1 = -2147483644 Then
-                                If a0 = -2147483644 Or a0 = 4 Then
-                                    ast = False
+                            ElseIf tipoGrupo = -2147483644 Then
+                                If tipoObjeto = -2147483644 Or tipoObjeto = 4 Then
+                                    admitido = False
 
                                     MsgBox(Objeto + " no puede ser miembro de " + Grupo)
 
@@ -147,15 +147,15 @@ Partial Public Class PropiedadesGrupo
 
                             For a = 0 To MembersListView.Items.Count - 1
                                 If MembersListView.Items.Item(a).SubItems(0).Text = Objeto Then
-                                    ast = False
+                                    admitido = False
                                     Exit For
                                 End If
 
                             Next
-                            If ast = True Then
+                            If admitido = True Then
                                 Dim SubItems(3) As String
                                 SubItems(0) = Objeto
-                                SubItems(1) = UserName2
+                                SubItems(1) = canonicoObjeto
                                 Dim newitem2 As ListViewItem = New ListViewItem(SubItems)
                                 MembersListView.Items.Add(newitem2)
                             End If
@@ -205,71 +205,72 @@ Partial Public Class PropiedadesGrupo
     ''' </summary>
     Private Sub AddMemberOfButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddMemberOfButton.Click
         Dim a As Integer
-        Dim b, c As String
-        Dim namex As Boolean
+        Dim tipoDestino, tipoGrupo As String
+        Dim yaEsMiembro As Boolean
         Añadir.Padre("Pgrupo")
         Añadir.Solo("group")
         Añadir.ShowDialog()
         If Objeto <> "" Then
-            Dim asd As Boolean = True
+            Dim admitido As Boolean = True
             If Objeto = Grupo Then
                 MsgBox("El grupo no puede ser miembro de sí mismo")
             Else
-                b = groupClass.GetGroupProperty(Objeto, "groupType")
-                c = groupClass.GetGroupProperty(Grupo, "groupType")
-                ' Here c is this group's type and b is the type of the group it would join. A
-                ' universal group may only join groups of type -2147483644, 8 or 4. A group of
-                ' type 2 or -2147483646 may not join a global security group. A domain local group
-                ' may only join type 4. Types not listed here are not checked, so asd stays True.
-                If c = -2147483640 Or c = 8 Then
+                tipoDestino = groupClass.GetGroupProperty(Objeto, "groupType")
+                tipoGrupo = groupClass.GetGroupProperty(Grupo, "groupType")
+                ' Here tipoGrupo is this group's type and tipoDestino is the type of the group it
+                ' would join. A universal group may only join groups of type -2147483644, 8 or 4. A
+                ' group of type 2 or -2147483646 may not join a global security group. A domain
+                ' local group may only join type 4. Types not listed here are not checked, so
+                ' admitido stays True.
+                If tipoGrupo = -2147483640 Or tipoGrupo = 8 Then
 
-                    If b = -2147483644 Or b = 8 Or b = 4 Then
-                        asd = True
+                    If tipoDestino = -2147483644 Or tipoDestino = 8 Or tipoDestino = 4 Then
+                        admitido = True
                     Else
-                        asd = False
+                        admitido = False
                         MsgBox(Objeto + " no puede ser miembro de " + Grupo)
                     End If
-                ElseIf c = 2 Then
-                    If b = -2147483646 Then
-                        asd = False
+                ElseIf tipoGrupo = 2 Then
+                    If tipoDestino = -2147483646 Then
+                        admitido = False
                         MsgBox(Objeto + " no puede ser miembro de " + Grupo)
                     End If
-                ElseIf c = -2147483646 Then
-                    If b = -2147483646 Then
-                        asd = False
+                ElseIf tipoGrupo = -2147483646 Then
+                    If tipoDestino = -2147483646 Then
+                        admitido = False
                         MsgBox(Objeto + " no puede ser miembro de " + Grupo)
                     End If
-                ElseIf c = 4 Or c = -2147483644 Then
+                ElseIf tipoGrupo = 4 Or tipoGrupo = -2147483644 Then
 
-                    If b <> 4 Then
-                        asd = False
+                    If tipoDestino <> 4 Then
+                        admitido = False
                         MsgBox(Objeto + " no puede ser miembro de " + Grupo)
                     End If
                 End If
-                If asd = True Then
-                    namex = False
-                    Dim usermembers As New List(Of String)
-                    usermembers = groupClass.GetGroupGroups(Grupo)
-                    namex = False
-                    If usermembers.Count > 0 Then
-                        For a = 0 To usermembers.Count - 1
-                            If usermembers(a) = Objeto Then
-                                namex = True
+                If admitido = True Then
+                    yaEsMiembro = False
+                    Dim gruposDelGrupo As New List(Of String)
+                    gruposDelGrupo = groupClass.GetGroupGroups(Grupo)
+                    yaEsMiembro = False
+                    If gruposDelGrupo.Count > 0 Then
+                        For a = 0 To gruposDelGrupo.Count - 1
+                            If gruposDelGrupo(a) = Objeto Then
+                                yaEsMiembro = True
                             End If
                         Next
                     End If
                     If Objeto = "" Then
                         MsgBox("faltan datos")
-                    ElseIf namex = True Then
+                    ElseIf yaEsMiembro = True Then
                         MsgBox("El usuario ya pertenece a ese grupo")
                     Else
                         If Objeto <> "" Then
-                            Dim name2 As String = groupClass.getGroupadress(Objeto)
+                            Dim direccion As String = groupClass.getGroupadress(Objeto)
                             ' The path returned ends in "/" plus the group name, and removing it
                             ' leaves the container path. For example, "dom/Groups/G1" becomes
                             ' "dom/Groups".
-                            Dim name3 As String = If(name2.EndsWith("/" + Objeto, StringComparison.Ordinal), name2.Substring(0, name2.Length - Objeto.Length - 1), name2)
-                            Dim SubItems() As String = New String() {Objeto, name3}
+                            Dim contenedor As String = If(direccion.EndsWith("/" + Objeto, StringComparison.Ordinal), direccion.Substring(0, direccion.Length - Objeto.Length - 1), direccion)
+                            Dim SubItems() As String = New String() {Objeto, contenedor}
                             Dim newitem2 As ListViewItem = New ListViewItem(SubItems)
                             GroupsListView.Items.Add(newitem2)
 
@@ -350,13 +351,13 @@ Partial Public Class PropiedadesGrupo
         Añadir.Solo("userGroupExch")
         Añadir.ShowDialog()
         If Objeto <> "" Then
-            Dim trau As Boolean = True
+            Dim noEstaEnLista As Boolean = True
             For a = 0 To UsersListView.Items.Count - 1
                 If UsersListView.Items.Item(a).Text = Objeto Then
-                    trau = False
+                    noEstaEnLista = False
                 End If
             Next
-            If trau = True Then
+            If noEstaEnLista = True Then
                 item = New ListViewItem(Objeto)
                 UsersListView.Items.Add(item)
                 exchgeneralres = True
@@ -451,8 +452,7 @@ Partial Public Class PropiedadesGrupo
                 Dim g As String = NType + ":" + Nmail
                 b = {NType + ":", Nmail}
                 ' Only the address is shown, and the type prefix is not kept in the list item.
-                Dim add11 As ListViewItem = New ListViewItem((b(1)))
-                emailListView.Items.Add(add11)
+                emailListView.Items.Add(New ListViewItem(b(1)))
                 emailListView.Refresh()
                 emaillistchange = True
 

@@ -8,7 +8,7 @@ Partial Public Class GenericClass
     ''' duplicates. When one of the listed exceptions is caught, the message is shown and the
     ''' function returns its default False. Exceptions not listed reach the caller.
     ''' </summary>
-    Public Shared Function ComputerExists(ByVal UserName As String) As Boolean
+    Public Shared Function ComputerExists(ByVal CName As String) As Boolean
         Try
 
 
@@ -20,7 +20,7 @@ Partial Public Class GenericClass
             deServer.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
             Dim searcher As New System.DirectoryServices.DirectorySearcher()
             searcher.SearchRoot = deServer
-            searcher.Filter = "(&(objectClass=computer) (cn=" & EscaparFiltroLdap(UserName) & "))"
+            searcher.Filter = "(&(objectClass=computer) (cn=" & EscaparFiltroLdap(CName) & "))"
             Dim results As System.DirectoryServices.SearchResultCollection
             results = searcher.FindAll()
             Dim count As Integer
@@ -139,40 +139,40 @@ Partial Public Class GenericClass
             ' Rebuilds the 8-4-4-4-12 form in parentheses, which the Guid constructor accepts. For
             ' example, "00112233445566778899aabbccddeeff" becomes
             ' "(00112233-4455-6677-8899-aabbccddeeff)".
-            Dim variable As String = "("
+            Dim guidTexto As String = "("
             Dim contador As Integer = 0
             ' The loop bounds only set how many characters each group takes: 8, 4, 4, 4 and 12.
             ' contador carries the read position from one group to the next.
             For i As Integer = 0 To 7
-                variable += Datos(contador)
+                guidTexto += Datos(contador)
                 contador += 1
             Next
-            variable += "-"
+            guidTexto += "-"
             For i As Integer = 8 To 11
-                variable += Datos(contador)
+                guidTexto += Datos(contador)
                 contador += 1
             Next
-            variable += "-"
+            guidTexto += "-"
             For i As Integer = 12 To 15
-                variable += Datos(contador)
+                guidTexto += Datos(contador)
                 contador += 1
             Next
-            variable += "-"
+            guidTexto += "-"
             For i As Integer = 16 To 19
-                variable += Datos(contador)
+                guidTexto += Datos(contador)
                 contador += 1
             Next
-            variable += "-"
+            guidTexto += "-"
             'Hexadecimal sin guiones
             For i As Integer = 20 To 31
-                variable += Datos(contador)
+                guidTexto += Datos(contador)
                 contador += 1
             Next
-            variable += ")"
+            guidTexto += ")"
             ' ToByteArray stores the first three groups little-endian. The example above is
             ' written as 33 22 11 00 55 44 77 66 88 99 AA BB CC DD EE FF, not in the order of the
             ' text.
-            Dim elGuid As New Guid(variable)
+            Dim elGuid As New Guid(guidTexto)
             Dim deEntry As New DirectoryEntry(results(0).Path)
             deEntry.Username = Settings.adminLogon
             deEntry.Password = Settings.adminPassword
@@ -309,14 +309,14 @@ Partial Public Class GenericClass
     ''' Returns "" when no computer matches or the attribute is empty. When one of the listed
     ''' exceptions is caught, the return value is Nothing.
     ''' </summary>
-    Public Shared Function GetComputerPropertyOIdentifier(ByVal GName As String, ByVal GProperty As String) As String
+    Public Shared Function GetComputerPropertyOIdentifier(ByVal CName As String, ByVal CProperty As String) As String
         'Funciona para los campos MHS-O/OU-Identifier con valores de más de 1 caracter, con un campo residual
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
         dirEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(dirEntry)
-        adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(GName) & "))"
+        adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(CName) & "))"
         adSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = adSearcher.FindAll()
         If results.Count = 0 Then
@@ -324,12 +324,12 @@ Partial Public Class GenericClass
         Else
             Try
                 Dim DeEntry As DirectoryEntry = New DirectoryEntry(results(0).Path)
-                If DeEntry.Properties(GProperty).Value IsNot Nothing Then
+                If DeEntry.Properties(CProperty).Value IsNot Nothing Then
                     ' Value is an Object array only when the attribute holds several values, and
                     ' the last element is the one returned. A single value comes back as a plain
                     ' object, so this cast throws InvalidCastException, which none of the Catch
                     ' blocks handle.
-                    Dim arreglo() As Object = CType(DeEntry.Properties(GProperty).Value, Object())
+                    Dim arreglo() As Object = CType(DeEntry.Properties(CProperty).Value, Object())
                     GetComputerPropertyOIdentifier = arreglo(arreglo.Length - 1).ToString
                 Else
                     GetComputerPropertyOIdentifier = ""
@@ -384,14 +384,14 @@ Partial Public Class GenericClass
     ''' <summary>
     ''' Returns the 64-bit attribute value as decimal text, or "" when no computer matches.
     ''' </summary>
-    Public Shared Function GetComputerPropertyLargeInterval(ByVal GName As String, ByVal GProperty As String) As String
+    Public Shared Function GetComputerPropertyLargeInterval(ByVal CName As String, ByVal CProperty As String) As String
         'Funciona adecuadamente para un campo que requiere valores de más de 32 bits de longitud
         Dim dirEntry As New DirectoryEntry()
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
         dirEntry.AuthenticationType = AuthenticationTypes.Delegation Or AuthenticationTypes.Secure
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(dirEntry)
-        adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(GName) & "))"
+        adSearcher.Filter = "(&(objectClass=computer) (sAMAccountName=" & EscaparFiltroLdap(CName) & "))"
         adSearcher.SearchScope = SearchScope.Subtree
         Dim results As SearchResultCollection = adSearcher.FindAll()
         If results.Count = 0 Then
@@ -401,7 +401,7 @@ Partial Public Class GenericClass
             Dim bytes As Byte() = New Byte(7) {}
             ' The value is read and used here, before the Try and before the Nothing check below,
             ' so exceptions from this step reach the caller.
-            Dim lgInt As ActiveDs.IADsLargeInteger = CType(UserEntry.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
+            Dim lgInt As ActiveDs.IADsLargeInteger = CType(UserEntry.Properties(CProperty).Value, ActiveDs.IADsLargeInteger)
             Dim Lowpart As Integer = lgInt.LowPart
             Dim HighPart As Integer = lgInt.HighPart
             ' LowPart is a signed Integer, so adding it to HighPart * 2^32 would sign-extend it.
@@ -414,7 +414,7 @@ Partial Public Class GenericClass
             ' little-endian machine, the byte order BitConverter uses here.
             Dim vres As Int64 = BitConverter.ToInt64(bytes, 0)
             Try
-                If UserEntry.Properties(GProperty).Value IsNot Nothing Then
+                If UserEntry.Properties(CProperty).Value IsNot Nothing Then
                     GetComputerPropertyLargeInterval = CStr(vres)
                 Else
                     GetComputerPropertyLargeInterval = ""

@@ -290,9 +290,9 @@ Partial Public Class GenericClass
 
         Dim resultados2 As SearchResultCollection = ADSearch2.FindAll()
 
-        Dim bujal As New DirectoryEntry(resultados2(0).Path)
+        Dim entradaUsuario As New DirectoryEntry(resultados2(0).Path)
 
-        Dim userToRemove As String = bujal.Properties("distinguishedName").Value.ToString
+        Dim userToRemove As String = entradaUsuario.Properties("distinguishedName").Value.ToString
 
         ' Every group whose cn matches is processed, each with its own commit.
         ADSearch.Filter = "(&(objectClass=group) (cn=" + EscapeLdapFilterValue(Group) & "))"

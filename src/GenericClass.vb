@@ -150,7 +150,7 @@ Partial Public Class GenericClass
 
         End If
     End Function
-    Public Shared Function GetComputerProperty(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetComputerProperty(ByVal CName As String, ByVal CProperty As String) As String
         ' Creates the enterprise root
         Dim ent As New DirectoryEntry
         ent.Username = Settings.adminLogon
@@ -158,9 +158,9 @@ Partial Public Class GenericClass
         ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
-        ' UserName must be the sAMAccountName, including any trailing "$" that computer accounts
+        ' CName must be the sAMAccountName, including any trailing "$" that computer accounts
         ' carry.
-        root1.Filter = "(&(objectClass=computer) (sAMAccountName=" + EscapeLdapValue(UserName) + "))"
+        root1.Filter = "(&(objectClass=computer) (sAMAccountName=" + EscapeLdapValue(CName) + "))"
         root1.SearchScope = SearchScope.Subtree
 
         Dim results As SearchResultCollection
@@ -176,11 +176,11 @@ Partial Public Class GenericClass
             Dim computer As DirectoryEntry = Nothing
             Try
                 result = results.Item(0)
-                ' UserProperty is the LDAP attribute name. An attribute the entry lacks gives a
+                ' CProperty is the LDAP attribute name. An attribute the entry lacks gives a
                 ' Nothing value here, which yields "".
                 computer = result.GetDirectoryEntry
-                If computer.Properties.Item(UserProperty).Value Is Nothing = False Then
-                    Return computer.Properties.Item(UserProperty).Value.ToString()
+                If computer.Properties.Item(CProperty).Value Is Nothing = False Then
+                    Return computer.Properties.Item(CProperty).Value.ToString()
                 Else
                     Return ""
                 End If
@@ -206,7 +206,7 @@ Partial Public Class GenericClass
             End Try
         End If
     End Function
-    Public Shared Function GetComputerPropertyRefresh(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetComputerPropertyRefresh(ByVal CName As String, ByVal CProperty As String) As String
         'Need to get the latest info from the database
         ' Creates the enterprise root
         Dim ent As New DirectoryEntry
@@ -215,7 +215,7 @@ Partial Public Class GenericClass
         ent.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim root1 As New DirectorySearcher(ent)
 
-        root1.Filter = "(&(objectClass=computer) (sAMAccountName=" + EscapeLdapValue(UserName) + "))"
+        root1.Filter = "(&(objectClass=computer) (sAMAccountName=" + EscapeLdapValue(CName) + "))"
         root1.SearchScope = SearchScope.Subtree
 
         Dim results As SearchResultCollection
@@ -232,12 +232,12 @@ Partial Public Class GenericClass
             Try
                 ' Loading only this one attribute from the server makes the value current instead
                 ' of the copy cached by the search.
-                result.RefreshCache(New String() {UserProperty})
+                result.RefreshCache(New String() {CProperty})
                 ' "Value Is Nothing = False" reads as (Value Is Nothing) = False, i.e. the
                 ' attribute has a value. Multi-valued attributes come back as an array, so
                 ' ToString gives only the type name.
-                If result.Properties.Item(UserProperty).Value Is Nothing = False Then
-                    Return result.Properties.Item(UserProperty).Value.ToString()
+                If result.Properties.Item(CProperty).Value Is Nothing = False Then
+                    Return result.Properties.Item(CProperty).Value.ToString()
                 Else
                     Return ""
                 End If

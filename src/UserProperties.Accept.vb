@@ -2167,7 +2167,7 @@ Partial Public Class UserProperties
                 Dim AddSeguretat As Boolean
 
                 ' These DACL names are read once, before any ACE is added in this block.
-                Dim Frei = MailClass.GetDaclNamesNT(Usuario) 'No se está utilizando el SAMName del usuario
+                Dim nombresDacl = MailClass.GetDaclNamesNT(Usuario) 'No se está utilizando el SAMName del usuario
 
 
                 ' A user listed in UsersGroupsListView whose name is already in the mailbox DACL
@@ -2175,11 +2175,11 @@ Partial Public Class UserProperties
                 For w = 0 To UsersGroupsListView.Items.Count - 1
                     AddSeguretat = False
 
-                    For m = 0 To Frei.Count - 1
+                    For m = 0 To nombresDacl.Count - 1
 
                         ' Here a name counts as present only when it equals a DACL name exactly.
                         ' The removal block further down matches with Contains instead.
-                        If Frei(m) = UsersGroupsListView.Items.Item(w).Text Then
+                        If nombresDacl(m) = UsersGroupsListView.Items.Item(w).Text Then
                             AddSeguretat = True
 
                         End If
@@ -2262,7 +2262,7 @@ Partial Public Class UserProperties
 
                 ' The DACL names are read again here, so they include any ACEs added by the block
                 ' above.
-                Dim Frei = MailClass.GetDaclNamesNT(Usuario)
+                Dim nombresDacl = MailClass.GetDaclNamesNT(Usuario)
 
                 Dim UserHaMP As Boolean = False
                 Dim USerIndex As Integer
@@ -2273,8 +2273,8 @@ Partial Public Class UserProperties
                     USerIndex = 0
                     UserHaMP = False
 
-                    For m = 0 To Frei.Count - 1
-                        If TodosPermisos(l).usuario = Frei(m) Then 'Asigning index for the user if there exist
+                    For m = 0 To nombresDacl.Count - 1
+                        If TodosPermisos(l).usuario = nombresDacl(m) Then 'Asigning index for the user if there exist
                             UserHaMP = True
                             USerIndex = l
                             Exit For
@@ -2415,18 +2415,18 @@ Partial Public Class UserProperties
             'Si se ha quitado a un usuario de permisos sobre un buzón. No se quitan sólo los permisos que tiene añadidos en la dialog box
             If usersremove = True Then
                 ' The DACL names read here include the changes made by the two blocks above.
-                Dim Frei = MailClass.GetDaclNamesNT(Usuario)
+                Dim nombresDacl = MailClass.GetDaclNamesNT(Usuario)
 
                 Dim existe As Boolean
                 Dim posicion As Integer
 
                 For l = 0 To UsersToRemove.Count - 1
                     existe = False
-                    For m = 0 To Frei.Count - 1
+                    For m = 0 To nombresDacl.Count - 1
 
                         ' A name counts as present when the DACL name contains it as a substring,
                         ' not only when the two are equal.
-                        If Frei(m).Contains(UsersToRemove(l)) Then
+                        If nombresDacl(m).Contains(UsersToRemove(l)) Then
                             existe = True
 
                         End If

@@ -26,7 +26,7 @@ Partial Public Class UserProperties
                 ' written nor cleared, and the cache keeps its old value.
                 If FirstNameTextBox.Text() <> "" Then
                     ' Every error handler in this method follows the same pattern. It shows a
-                    ' message, appends an "Error:" line to Cambios, sets haycambio to True, and
+                    ' message, appends an "Error:" line to Cambios, sets hayError to True, and
                     ' shows only the page that holds the field, docked to fill. The method then
                     ' carries on with the next step, so one failure never stops the rest, and the
                     ' page left visible belongs to the last failure. A Catch ... When filter is
@@ -35,7 +35,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "givenName", FirstNameTextBox.Text())
                     Catch excep As Exception When FirstNameTextBox.Text() = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El nombre debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -50,7 +50,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el nombre al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -75,7 +75,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "sn", LastNameTextBox.Text())
                     Catch excep As Exception When LastNameTextBox.Text() = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("Los apellidos deben tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Los apellidos deben tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -90,7 +90,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar los apellidos al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar los apellidos al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -119,7 +119,7 @@ Partial Public Class UserProperties
                         GenericClass.Rename(Usuario, FullNameTextBox.Text, "User")
                         NameLabel.Text = UserClass.GetUserProperty(Usuario, "cn")
                     Catch excep As Exception When FullNameTextBox.Text = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El nuevo nombre completo debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nuevo nombre completo debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -134,7 +134,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al renombrar al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al renombrar al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -169,7 +169,7 @@ Partial Public Class UserProperties
                         UserClass.SetUserProperty(Usuario, "DisplayName", DisplayNameTextBox.Text())
 
                     Catch excep As Exception When DisplayNameTextBox.Text() = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El nombre de display debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre de display debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -184,7 +184,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el nombre de display al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de display al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -213,7 +213,7 @@ Partial Public Class UserProperties
                         ' succeeded, so a failed address is tried again on the next Apply.
                         emailG = emailTextBox.Text
                     Catch excep As Exception When emailTextBox.Text() = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El campo email debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El campo email debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -228,7 +228,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el email al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el email al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -259,7 +259,7 @@ Partial Public Class UserProperties
                         Usuario = LogonNameTextBox.Text
                         UserClass.SetUserProperty(Usuario, "userPrincipalName", LogonNameTextBox.Text + "@" + Settings.userDNSDomain)
                     Catch excep As Exception When LogonNameTextBox.Text() = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El nombre de login debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre de login debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -274,7 +274,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el nombre de Login al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de Login al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -303,7 +303,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "physicalDeliveryOfficeName", OfficeTextBox.Text())
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el nombre de oficina al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de oficina al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -335,7 +335,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "description", DescriptionTextBox.Text())
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar la descripción al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar la descripción al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -365,7 +365,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "telephoneNumber", TelephoneTextBox.Text())
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar el teléfono al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el teléfono al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -395,7 +395,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "wWWHomePage", WebTextBox.Text())
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al intentar asignar la web al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar la web al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -435,7 +435,7 @@ Partial Public Class UserProperties
                             MsgBox("La fecha en la que la cuenta puede expirar debe ser por lo menos mañana")
                         End If
                     Catch excep As Exception When ExDateTimePicker.Value < Today
-                        haycambio = True
+                        hayError = True
                         MsgBox("La fecha debe ser posterior a la fecha de hoy " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: La fecha debe ser posterior a la fecha de hoy " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -450,7 +450,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al establecer la fecha de expiración de la cuenta del usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer la fecha de expiración de la cuenta del usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -477,7 +477,7 @@ Partial Public Class UserProperties
                         ' removed rather than set to a date.
                         UserClass.RemoveExpirationTime(Usuario)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al eliminar la fecha en la que expira la cuenta " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al eliminar la fecha en la que expira la cuenta " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -507,7 +507,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.DisableAccount(Usuario)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al deshabilitar el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al deshabilitar el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -528,7 +528,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.EnableAccount(Usuario)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al habilitar el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al habilitar el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -557,7 +557,7 @@ Partial Public Class UserProperties
                         ' change earlier in this run is already taken into account.
                         UserClass.DontExpirePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al establecer que el password de la cuenta no expire " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer que el password de la cuenta no expire " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -579,7 +579,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.PasswordExpires(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al establecer que el password de la cuente expire " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error al establecer que el password de la cuente expire " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -603,7 +603,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.DenyChangePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Se ha producido un error al denegar el cambio de password al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Se ha producido un error al denegar el cambio de password al usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -624,7 +624,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.AllowPasswordDenied(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Se ha producido un error al permitir el cambio de password al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Se ha producido un error al permitir el cambio de password al usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -655,7 +655,7 @@ Partial Public Class UserProperties
                         ' password at the next logon.
                         UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", zero)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -680,7 +680,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", one)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -707,7 +707,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.UnlockUser(Usuario)
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al desbloquear el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al desbloquear el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -736,7 +736,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "profilePath", DirpefilTextBox.Text)
                         Catch excep As Exception When DirpefilTextBox.Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("La dirección del perfíl no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del perfíl no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -751,7 +751,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -787,7 +787,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "scriptPath", scriptdirTextBox.Text)
                         Catch excep As Exception When scriptdirTextBox.Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("La dirección del script no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del script no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -802,7 +802,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -847,7 +847,7 @@ Partial Public Class UserProperties
                             ' homeDrive is cleared because a local home path has no mapped drive.
                             UserClass.ClearUserProperty(Usuario, "homeDrive")
                         Catch excep As Exception When HlocPathTextBox.Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("La dirección del script no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del script no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -863,7 +863,7 @@ Partial Public Class UserProperties
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
 
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -898,7 +898,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", TextBox3.Text)
                         Catch excep As Exception When TextBox3.Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("La dirección de la home no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección de la home no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -915,7 +915,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception
                             MsgBox("Error al asignar la dirección de la home " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la home " + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -929,11 +929,11 @@ Partial Public Class UserProperties
                             Me.SecurityPanel.Visible = False
                         End Try
                         Try
-                            ' An empty drive box only shows a message and sets haycambio.
+                            ' An empty drive box only shows a message and sets hayError.
                             ' homeDirectory has already been written at this point.
                             If HConnComboBox1.Text = "" Then
                                 MsgBox("Elija la unidad que conectar")
-                                haycambio = True
+                                hayError = True
                             Else
                                 UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.Text)
                                 ' The folder is checked with WMIClass.isDirectory only after the
@@ -945,7 +945,7 @@ Partial Public Class UserProperties
                                 End If
                             End If
                         Catch excep As Exception When HConnComboBox1.Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("La unidad de la home no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La unidad de la home no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -960,7 +960,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al asignar la unidad de la home " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la unidad de la home " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -997,7 +997,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al asignar la dirección de la home " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la home " + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.ProfilePanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1027,7 +1027,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "mailNickName", AliasTextBox.Text)
                     Catch excep As Exception When AliasTextBox.Text = ""
-                        haycambio = True
+                        hayError = True
                         MsgBox("El nick del mail no puede ser un campo vacío " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nick del mail no puede ser un campo vacío " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -1042,7 +1042,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        haycambio = True
+                        hayError = True
                         MsgBox("Error al asignar el nick del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar el nick del mail " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -1073,7 +1073,7 @@ Partial Public Class UserProperties
                     UserClass.ClearUserProperty(Usuario, "proxyAddresses")
                 Catch excep As Exception
 
-                    haycambio = True
+                    hayError = True
                     MsgBox("Error al eliminar las cuentas de correo del usuario para agregar las nuevas " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar las cuentas de correo del usuario para agregar las nuevas " + excep.Message
                     Me.GeneralPanel.Visible = False
@@ -1103,7 +1103,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", proxyaddrsUsr(i), j0)
                         Catch excep As Exception When proxyaddrsUsr(i) = ""
-                            haycambio = True
+                            hayError = True
                             ' CStr(i) in these messages is the zero-based position in the stored
                             ' proxyAddresses list, not in the list view.
                             MsgBox("Error, El mail no smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
@@ -1120,7 +1120,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al insertar el mail no smtp de la posición " + CStr(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al insertar el mail no smtp de la posición " + CStr(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1151,7 +1151,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "SMTP:" + Me.emailListView.Items(i).Text, CInt(j0))
                         Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error, El mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: El mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1166,7 +1166,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al insertar el mail smtp primario de la posición " + CStr(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp primario de la posición " + CStr(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1187,7 +1187,7 @@ Partial Public Class UserProperties
                             ' matches the "SMTP:" entry just inserted.
                             UserClass.SetUserProperty(Usuario, "mail", emailTextBox.Text())
                         Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1202,7 +1202,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1228,7 +1228,7 @@ Partial Public Class UserProperties
                             Try
                                 UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, CInt(j0))
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                                haycambio = True
+                                hayError = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1243,7 +1243,7 @@ Partial Public Class UserProperties
                                 Me.MemberOfPanel.Visible = False
                                 Me.SecurityPanel.Visible = False
                             Catch excep As Exception
-                                haycambio = True
+                                hayError = True
                                 MsgBox("Error al insertar el mail smtp de la posición " + CStr(i) + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp de la posición " + CStr(i) + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1265,7 +1265,7 @@ Partial Public Class UserProperties
                             Try
                                 UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, CInt(j0))
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                                haycambio = True
+                                hayError = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1280,7 +1280,7 @@ Partial Public Class UserProperties
                                 Me.MemberOfPanel.Visible = False
                                 Me.SecurityPanel.Visible = False
                             Catch excep As Exception
-                                haycambio = True
+                                hayError = True
                                 MsgBox("Error al insertar el mail smtp de la posición " + CStr(i) + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp de la posición " + CStr(i) + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1335,7 +1335,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1355,7 +1355,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1375,7 +1375,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1395,7 +1395,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1415,7 +1415,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1435,7 +1435,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1455,7 +1455,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1475,7 +1475,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1498,7 +1498,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1513,7 +1513,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al eliminar los protocolos del usuario para asignar los nuevos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar los protocolos del usuario para asignar los nuevos " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1544,7 +1544,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1559,7 +1559,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1583,7 +1583,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1598,7 +1598,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1621,7 +1621,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1636,7 +1636,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1666,7 +1666,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception When SimpleDisplayNameTextBox.Text = ""
                         MsgBox("El simple display no puede ser un campo vacio " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El simple display no puede ser un campo vacio " + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1681,7 +1681,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al asignar el simple display al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar el simple display al usuario " + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1713,7 +1713,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al extablecer que la dirección de correo se esconda entre los destinatarios del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al extablecer que la dirección de correo se esconda entre los destinatarios del mail " + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1734,7 +1734,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " + excep.Message
-                        haycambio = True
+                        hayError = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1761,7 +1761,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al establecer la prioridad de X400 " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al establecer la prioridad de X400 " + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1804,7 +1804,7 @@ Partial Public Class UserProperties
                     ' from MemberAccessException, must stay above MemberAccessException.
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1819,7 +1819,7 @@ Partial Public Class UserProperties
                 Catch excep As System.FieldAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1834,7 +1834,7 @@ Partial Public Class UserProperties
                 Catch excep As System.MemberAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1849,7 +1849,7 @@ Partial Public Class UserProperties
                 Catch excep As System.UnauthorizedAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1864,7 +1864,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    haycambio = True
+                    hayError = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1902,7 +1902,7 @@ Partial Public Class UserProperties
                             ' not stop the others from being joined.
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1917,7 +1917,7 @@ Partial Public Class UserProperties
                         Catch excep As System.FieldAccessException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1932,7 +1932,7 @@ Partial Public Class UserProperties
                         Catch excep As System.MemberAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1947,7 +1947,7 @@ Partial Public Class UserProperties
                         Catch excep As System.UnauthorizedAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1962,7 +1962,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception When dngr = ""
                             MsgBox("Error el Grupo al que se quiere añadir el usuario no pude ser vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: el Grupo al que se quiere añadir el usuario no pude ser vacío " + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1977,7 +1977,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception
                             MsgBox("Error al añadir el usuario al grupo " + group1)
                             Cambios = Cambios + vbCrLf + "Error: al añadir el usuario al grupo " + GroupsListView.Items(i).SubItems(0).Text + excep.Message
-                            haycambio = True
+                            hayError = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -2034,7 +2034,7 @@ Partial Public Class UserProperties
                                             ' is named by the text of row g of PermisListView.
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                         Catch excep As Exception
-                                            haycambio = True
+                                            hayError = True
                                             MsgBox("Error al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message)
                                             Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message
                                             Me.GeneralPanel.Visible = False
@@ -2053,7 +2053,7 @@ Partial Public Class UserProperties
                                         Try
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                         Catch excep As Exception
-                                            haycambio = True
+                                            hayError = True
                                             MsgBox("Error al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message)
                                             Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message
                                             Me.GeneralPanel.Visible = False
@@ -2121,7 +2121,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.AddAceToDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                     Catch excep As Exception
-                                        haycambio = True
+                                        hayError = True
                                         MsgBox("Error al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2144,7 +2144,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.RemoveAceFromDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                     Catch excep As Exception
-                                        haycambio = True
+                                        hayError = True
                                         MsgBox("Error al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2170,7 +2170,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.AddAceToDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                     Catch excep As Exception
-                                        haycambio = True
+                                        hayError = True
                                         MsgBox("Error al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2196,7 +2196,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.RemoveAceFromDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                     Catch excep As Exception
-                                        haycambio = True
+                                        hayError = True
                                         MsgBox("Error al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2258,7 +2258,7 @@ Partial Public Class UserProperties
                             ' Lo aplicamos al objeto
                             MailClass.RemoveAces(UsersToRemove(i), Usuario)
                         Catch excep As Exception
-                            haycambio = True
+                            hayError = True
                             MsgBox("Error al quitar todos los permisos para el usuario a " + UsersToRemove(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al quitar todos los permisos para el usuario a " + UsersToRemove(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -2285,7 +2285,7 @@ Partial Public Class UserProperties
             ' gathered in Cambios are not written, only the exception message.
             GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", Cambios, False, MessageBoxIcon.Information)
             ' Apply is disabled after every run, including runs where single steps failed. Those
-            ' failures are reported only through the message boxes, the log lines and haycambio.
+            ' failures are reported only through the message boxes, the log lines and hayError.
             Me.ApplyButton.Enabled = False
             Me.Cursor = Cursors.Default
             ' Arbol is told the properties dialog has finished only on this path. The outer Catch

@@ -347,7 +347,7 @@ Public Class PermisosBuzon
             ' Si es que hay un elemento seleccionado
             For Each selItem As ListViewItem In selectedItems
 
-                Dim tPe As Integer = 0
+                Dim indice As Integer = 0
                 seleccionado = selItem.Index
                 Me.UGNameLabel.Text = selItem.Text
                 Dim creado As Boolean = False
@@ -358,7 +358,7 @@ Public Class PermisosBuzon
                     'Si ya existe entonces actualizamos el listview con los permisos
                     If TodosPermisos(i).usuario = selItem.Text Then
                         creado = True
-                        tPe = i
+                        indice = i
                         Exit For
 
                     End If
@@ -402,16 +402,16 @@ Public Class PermisosBuzon
                     tPermiso.modificado = False
 
                     'Indica la posicion del permiso del usuario
-                    tPe = TodosPermisos.Count - 1
+                    indice = TodosPermisos.Count - 1
 
                     'Mostramos el nombre del usuario seleccionado
-                    Me.UGNameLabel.Text = TodosPermisos(tPe).usuario
+                    Me.UGNameLabel.Text = TodosPermisos(indice).usuario
 
                     ' Cambiamos las marcas de allow o deny
                     For i As Integer = 0 To 4
-                        If TodosPermisos(tPe).perms(i).allow Then
+                        If TodosPermisos(indice).perms(i).allow Then
                             UsersView.Items(i).SubItems(1).Text = Chr(254)
-                            If TodosPermisos(tPe).perms(i).fijoA Then
+                            If TodosPermisos(indice).perms(i).fijoA Then
                                 UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
                             Else
                                 UsersView.Items(i).SubItems(1).ForeColor = Color.Black
@@ -421,9 +421,9 @@ Public Class PermisosBuzon
                             UsersView.Items(i).SubItems(1).ForeColor = Color.Black
                         End If
 
-                        If TodosPermisos(tPe).perms(i).deny Then
+                        If TodosPermisos(indice).perms(i).deny Then
                             UsersView.Items(i).SubItems(2).Text = Chr(254)
-                            If TodosPermisos(tPe).perms(i).fijoD Then
+                            If TodosPermisos(indice).perms(i).fijoD Then
                                 UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                             Else
                                 UsersView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -436,9 +436,9 @@ Public Class PermisosBuzon
                 Else
                     ' Cambiamos las marcas de allow o deny
                     For i As Integer = 0 To 4
-                        If TodosPermisos(tPe).perms(i).allow Then
+                        If TodosPermisos(indice).perms(i).allow Then
                             UsersView.Items(i).SubItems(1).Text = Chr(254)
-                            If TodosPermisos(tPe).perms(i).fijoA Then
+                            If TodosPermisos(indice).perms(i).fijoA Then
                                 UsersView.Items(i).SubItems(1).ForeColor = Color.DarkGray
                             Else
                                 UsersView.Items(i).SubItems(1).ForeColor = Color.Black
@@ -448,9 +448,9 @@ Public Class PermisosBuzon
                             UsersView.Items(i).SubItems(1).ForeColor = Color.Black
                         End If
 
-                        If TodosPermisos(tPe).perms(i).deny Then
+                        If TodosPermisos(indice).perms(i).deny Then
                             UsersView.Items(i).SubItems(2).Text = Chr(254)
-                            If TodosPermisos(tPe).perms(i).fijoD Then
+                            If TodosPermisos(indice).perms(i).fijoD Then
                                 UsersView.Items(i).SubItems(2).ForeColor = Color.DarkGray
                             Else
                                 UsersView.Items(i).SubItems(2).ForeColor = Color.Black
@@ -592,7 +592,7 @@ Public Class PermisosBuzon
 
             Cursor = Cursors.WaitCursor
 
-            Dim DAD As String = ""
+            Dim ultimoEscrito As String = ""
             Dim Log As String = "---------Permisos Buzón---------" + vbNewLine + "Cambios al hacer click en el botón aplicar (Propiedades Usuario)"
 
             Log = Log + vbNewLine + "Dueño del buzón:" + Usuario
@@ -636,9 +636,9 @@ Public Class PermisosBuzon
                                         End Try
                                     End If
                                 Next
-                                ' DAD ends up holding only the last principal written in this
-                                ' pass, and the modify pass skips that name.
-                                DAD = TodosPermisos(n).usuario
+                                ' ultimoEscrito ends up holding only the last principal written in
+                                ' this pass, and the modify pass skips that name.
+                                ultimoEscrito = TodosPermisos(n).usuario
                             End If
                         Next
 
@@ -650,7 +650,7 @@ Public Class PermisosBuzon
             If permisChange Then
                 Log = Log + vbNewLine + "Modificar permisos:"
                 ' The ACL is read again after the add pass. Principals just added now count as
-                ' present and reach the modify pass, except the one named in DAD.
+                ' present and reach the modify pass, except the one named in ultimoEscrito.
                 Dim _dacl As IList(Of String) = MailClass.GetDaclNames(Usuario)
                 ' Para cada contacto
                 For p As Integer = 0 To UsersListView.Items.Count - 1
@@ -663,7 +663,7 @@ Public Class PermisosBuzon
                     'Si tiene permisos
                     If found Then
                         For s As Integer = 0 To TodosPermisos.Count - 1
-                            If Not DAD = UsersListView.Items(p).Text Then
+                            If Not ultimoEscrito = UsersListView.Items(p).Text Then
                                 ' Only entries marked modificado are compared, so principals that
                                 ' were merely viewed cause no writes.
                                 If TodosPermisos(s).usuario = UsersListView.Items(p).Text And TodosPermisos(s).modificado Then
@@ -787,7 +787,7 @@ Public Class PermisosBuzon
 
             Cursor = Cursors.WaitCursor
 
-            Dim DAD As String = ""
+            Dim ultimoEscrito As String = ""
             Dim err As Boolean = False
             Dim Log As String = "---------Permisos Buzón---------" + vbNewLine + "Cambios al hacer click en el botón aplicar (Propiedades Usuario)"
 
@@ -830,7 +830,7 @@ Public Class PermisosBuzon
                                         End Try
                                     End If
                                 Next
-                                DAD = TodosPermisos(n).usuario
+                                ultimoEscrito = TodosPermisos(n).usuario
                             End If
                         Next
                     End If
@@ -852,7 +852,7 @@ Public Class PermisosBuzon
                     If found Then
                         For s As Integer = 0 To TodosPermisos.Count - 1
                             ' As in Apply, the principal last written by the add pass is skipped.
-                            If Not DAD = UsersListView.Items(p).Text Then
+                            If Not ultimoEscrito = UsersListView.Items(p).Text Then
                                 If TodosPermisos(s).usuario = UsersListView.Items(p).Text And TodosPermisos(s).modificado Then
                                     ' For each permission, we will check if the permission was turned on or off.
                                     For k As Integer = 0 To 4

@@ -24,18 +24,18 @@ Public Class IExplorer
         ' loaded.
         ComputerTextBox.Text = ComputerTextBox.Text.Replace(" ", "")
 
-        Dim La As List(Of String) = New List(Of String)
+        Dim datosProxy As List(Of String) = New List(Of String)
         Me.Cursor = Cursors.WaitCursor
         'recoger datos de IExplorer 
-        La = WMIClass.IExplorerDatos(ComputerTextBox.Text)
+        datosProxy = WMIClass.IExplorerDatos(ComputerTextBox.Text)
 
         EquipoAceptado = False
-        If (La IsNot Nothing) Then
+        If (datosProxy IsNot Nothing) Then
             EnabledRadioButton.Enabled = True
             DisabledRadioButton.Enabled = True
             ' The list is read by position: 0 is the enabled state, 1 is proxy and port, 2 is the
             ' exception list. At least three entries are expected.
-            If La(0) = 1 Then
+            If datosProxy(0) = 1 Then
                 EnabledRadioButton.Checked = True
                 DisabledRadioButton.Checked = False
             Else
@@ -48,7 +48,7 @@ Public Class IExplorer
             Dim proxy As String
             Dim separador() As String
             Dim separadores As Char() = New Char() {":"c}
-            proxy = La(1)
+            proxy = datosProxy(1)
             separador = proxy.Split(separadores)
             ' "host:8080" splits into host and port. With no colon, or more than one, the whole
             ' string goes into ProxyTextBox and PortTextBox is cleared.
@@ -56,13 +56,13 @@ Public Class IExplorer
                 ProxyTextBox.Text = separador(0)
                 PortTextBox.Text = separador(1)
             Else
-                ProxyTextBox.Text = La(1)
+                ProxyTextBox.Text = datosProxy(1)
                 PortTextBox.Text = ""
             End If
             Dim excepciones As String
             local = False
-            excepciones = La(2)
-            If La(2).Contains(";<local>") Then
+            excepciones = datosProxy(2)
+            If datosProxy(2).Contains(";<local>") Then
                 local = True
                 ' This takes ";<local>" out of the list before
                 ' showing it. For example, "*.corp;<local>" is shown as "*.corp". The marker is

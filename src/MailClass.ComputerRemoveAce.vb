@@ -128,7 +128,7 @@ Partial Public Class MailClass
         ' Trustees are matched by plain string equality, so GetTrustee must return the same form
         ' that Ace.trustee reports.
         trusteeq = GetTrustee(User)
-        Dim tipoJ, typM As Boolean
+        Dim mascaraCoincide, tipoCoincide As Boolean
         Dim aceSnapshot As New List(Of Object)
         For Each Ace In dacl
             aceSnapshot.Add(Ace)
@@ -139,10 +139,10 @@ Partial Public Class MailClass
                 ' Full control needs the masks to be exactly equal. An ACE that grants only part
                 ' of it, or more than it, is left alone.
                 If accessMask = 983551 Then
-                    tipoJ = Ace.accessMask = accessMask
-                    If tipoJ Then
-                        typM = Ace.AceType = typeQ
-                        If typM Then
+                    mascaraCoincide = Ace.accessMask = accessMask
+                    If mascaraCoincide Then
+                        tipoCoincide = Ace.AceType = typeQ
+                        If tipoCoincide Then
                             dacl.RemoveAce(Ace)
                         End If
                     End If
@@ -153,10 +153,10 @@ Partial Public Class MailClass
                     ' Any shared bit counts as a match, and the whole ACE is removed. For example,
                     ' "Escritura" (40) And an ACE mask of 8 gives 8, which is True, so the ACE
                     ' goes away with all of its other bits.
-                    typM = Ace.accessMask And accessMask
-                    If typM Then
-                        tipoJ = Ace.AceType = typeQ
-                        If tipoJ Then
+                    mascaraCoincide = Ace.accessMask And accessMask
+                    If mascaraCoincide Then
+                        tipoCoincide = Ace.AceType = typeQ
+                        If tipoCoincide Then
 
                             If GuidFound <> "vacio" Then
                                 ' The objectType text must match this GUID string exactly,

@@ -10,12 +10,12 @@ Public Class RCompartidos
     End Sub
 
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
-        Dim prueba As New List(Of String)
-        prueba = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString())
+        Dim recursos As New List(Of String)
+        recursos = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString())
         ' Clearing first keeps only the shares of the newly selected server in the list.
         SharedElementsComboBox.Items.Clear()
-        For i = 0 To prueba.Count - 1
-            SharedElementsComboBox.Items.Add(prueba(i))
+        For i = 0 To recursos.Count - 1
+            SharedElementsComboBox.Items.Add(recursos(i))
         Next
     End Sub
 

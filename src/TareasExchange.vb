@@ -491,9 +491,6 @@ Public Class TareasExchange
 
     Private Sub TareasListView_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TareasListView.SelectedIndexChanged
 
-        Dim selectedStudent As ListView.SelectedListViewItemCollection = TareasListView.SelectedItems
-
-
         ' More than one item means the user-with-mailbox list. Otherwise the list holds exactly
         ' one item, because the Load handler always adds at least one, so Items(0) exists.
         If TareasListView.Items.Count > 1 Then

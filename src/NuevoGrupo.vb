@@ -358,10 +358,8 @@ Public Class NuevoGrupo
     ''' </summary>
     Private Sub ResumePanel_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResumePanel.VisibleChanged
         If ResumePanel.Visible = True Then
-            'Get info and create a String with the info 
-            Dim Resumptiosting As String = "Full name: " & GroupNameTextBox.Text
             'Show the info 
-            ResumeTextBox.Text = Resumptiosting
+            ResumeTextBox.Text = "Full name: " & GroupNameTextBox.Text
         End If
     End Sub
 

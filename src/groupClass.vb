@@ -484,47 +484,47 @@ Public Class groupClass
         ' create instance of the DirectoryEntry for the search object
         mySearcher.Filter = "(&(objectClass=group) (cn=" + EscapeLdapFilterValue(GroupName) + "))"
         Dim resultCol As SearchResultCollection = mySearcher.FindAll()
-        Dim agregar As Boolean = False
+        Dim yaEsMiembro As Boolean = False
 
         If resultCol.Count > 0 Then
-            ' "user" holds the group entry found by cn.
-            Dim user As New DirectoryEntry(resultCol(0).Path)
-            user.Username = Settings.adminLogon
-            user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            ' "grupo" holds the group entry found by cn.
+            Dim grupo As New DirectoryEntry(resultCol(0).Path)
+            grupo.Username = Settings.adminLogon
+            grupo.Password = Settings.adminPassword
+            grupo.AuthenticationType = AuthenticationTypes.Delegation
 
-            Dim members As Object = user.Invoke("Members", Nothing)
+            Dim members As Object = grupo.Invoke("Members", Nothing)
 
             ' Members returns native ADSI objects, and each one is wrapped in a DirectoryEntry so
             ' that its Name can be read.
             For Each member As Object In CType(members, IEnumerable)
-                Dim adPath As New DirectoryEntry(member)
-                adPath.Username = Settings.adminLogon
-                adPath.Password = Settings.adminPassword
-                adPath.AuthenticationType = AuthenticationTypes.Delegation
+                Dim entradaMiembro As New DirectoryEntry(member)
+                entradaMiembro.Username = Settings.adminLogon
+                entradaMiembro.Password = Settings.adminPassword
+                entradaMiembro.AuthenticationType = AuthenticationTypes.Delegation
 
-                Dim nombre As String = adPath.Name
+                Dim nombre As String = entradaMiembro.Name
 
                 ' The match is made on Name, the relative name such as "CN=Ana", and not on the
                 ' full DN. A member with the same CN in any OU counts as already present.
                 If nombre <> de1.Name Then
-                    agregar = False
+                    yaEsMiembro = False
                 Else
-                    agregar = True
+                    yaEsMiembro = True
                     Exit For
                 End If
             Next
-            ' agregar is True only when a match was found, and then Add is skipped. Add takes the
-            ' ADsPath of the user.
-            If Not agregar Then user.Invoke("Add", de1.Path.ToString())
+            ' yaEsMiembro is True only when a match was found, and then Add is skipped. Add takes
+            ' the ADsPath of the user.
+            If Not yaEsMiembro Then grupo.Invoke("Add", de1.Path.ToString())
             Try
-                user.CommitChanges()
+                grupo.CommitChanges()
             Catch e As System.AccessViolationException
                 MsgBox("No se tienen permisos para añadir al usuario al grupo " & GroupName & e.Message)
             Catch e As System.ArgumentNullException
                 MsgBox("Ni grupo ni usuario puede ser nulo al añadir al usuario al grupo " & GroupName & e.Message)
             End Try
-            user.Close()
+            grupo.Close()
 
         Else
             ' A missing group is only written to the console, with no MsgBox.
@@ -557,38 +557,38 @@ Public Class groupClass
 
             ' Find all matches, this should only be 0 (not there) or 1 (there)
             Dim userCol As SearchResultCollection = mySearcher.FindAll()
-            Dim user1 As New DirectoryEntry(userCol(0).Path)
+            Dim miembro As New DirectoryEntry(userCol(0).Path)
             ' create instance of the DirectorySearcher for the search object
             mySearcher.Filter = "(&(objectClass=group) (cn=" + EscapeLdapFilterValue(GroupName) + "))"
             Dim resultCol As SearchResultCollection = mySearcher.FindAll()
             Dim agregar As Boolean = False
             If resultCol.Count > 0 Then
-                Dim user As New DirectoryEntry(resultCol(0).Path)
+                Dim grupo As New DirectoryEntry(resultCol(0).Path)
 
-                If user.Properties("member").Value.GetType() <> GetType(String) Then
+                If grupo.Properties("member").Value.GetType() <> GetType(String) Then
 
                     ' The Contains check runs against the values loaded when the entry was first
                     ' read, and the RefreshCache below reloads member just before the Insert.
-                    If Not user.Properties("member").Contains(user1.Properties("distinguishedName").Value.ToString()) Then
+                    If Not grupo.Properties("member").Contains(miembro.Properties("distinguishedName").Value.ToString()) Then
 
-                        user.RefreshCache(New String() {"member"})
+                        grupo.RefreshCache(New String() {"member"})
                         ' Inserting at Count puts the new DN after the last existing one. This
                         ' CommitChanges is outside any Try, so its errors reach the caller.
-                        user.Properties("member").Insert(user.Properties("member").Count, user1.Properties("distinguishedName").Value.ToString())
-                        user.CommitChanges()
+                        grupo.Properties("member").Insert(grupo.Properties("member").Count, miembro.Properties("distinguishedName").Value.ToString())
+                        grupo.CommitChanges()
 
                     End If
                 Else
 
                     ' Here Value is a String, so Contains is a substring test against the one
                     ' existing DN.
-                    If Not user.Properties("member").Value.Contains(user1.Properties("distinguishedName").Value.ToString()) Then
-                        user.RefreshCache(New String() {"member"})
+                    If Not grupo.Properties("member").Value.Contains(miembro.Properties("distinguishedName").Value.ToString()) Then
+                        grupo.RefreshCache(New String() {"member"})
 
                         ' Index 1 places the new DN after the only existing value.
-                        user.Properties("member").Insert(1, user1.Properties("distinguishedName").Value.ToString())
+                        grupo.Properties("member").Insert(1, miembro.Properties("distinguishedName").Value.ToString())
                         Try
-                            user.CommitChanges()
+                            grupo.CommitChanges()
                         Catch e As System.AccessViolationException
                             MsgBox("No se tienen permisos para añadir un miembro al grupo " & GroupName & e.Message)
                         Catch e As System.ArgumentNullException
@@ -634,23 +634,23 @@ Public Class groupClass
 
             For Each objResult As SearchResult In resultColR
 
-                Dim userT As New DirectoryEntry(objResult.Path)
-                userT.Username = Settings.adminLogon
-                userT.Password = Settings.adminPassword
-                userT.AuthenticationType = AuthenticationTypes.Delegation
+                Dim grupo As New DirectoryEntry(objResult.Path)
+                grupo.Username = Settings.adminLogon
+                grupo.Password = Settings.adminPassword
+                grupo.AuthenticationType = AuthenticationTypes.Delegation
 
                 ' Loads the current member list right before it is rebuilt. Values that other
                 ' clients add between this read and CommitChanges are not in the list that gets
                 ' written.
-                userT.RefreshCache(New String() {"member"})
-                If userT.Properties("member").Value.GetType() <> GetType(String) Then
-                    Dim Objetos() As Object = DirectCast(userT.Properties("member").Value, Object())
+                grupo.RefreshCache(New String() {"member"})
+                If grupo.Properties("member").Value.GetType() <> GetType(String) Then
+                    Dim Objetos() As Object = DirectCast(grupo.Properties("member").Value, Object())
                     Dim ObjetosNeo(Objetos.Length - 1) As String
 
 
                     If Objetos IsNot Nothing Then
 
-                        userT.Properties("member").Clear()
+                        grupo.Properties("member").Clear()
 
                         Dim j As Integer = 0
                         For i As Integer = 0 To Objetos.Length - 1
@@ -659,7 +659,7 @@ Public Class groupClass
                             ' distinguishedName read from the account.
                             If Objetos(i).ToString <> oUserDN Then
 
-                                userT.Properties("member").Add(Objetos(i))
+                                grupo.Properties("member").Add(Objetos(i))
 
                             End If
 
@@ -671,13 +671,13 @@ Public Class groupClass
                 Else
                     ' With a single member, the attribute is cleared only when that member is the
                     ' user. Otherwise the commit changes nothing.
-                    If userT.Properties("member").Value.ToString = oUserDN Then
-                        userT.Properties("member").Clear()
+                    If grupo.Properties("member").Value.ToString = oUserDN Then
+                        grupo.Properties("member").Clear()
                     End If
 
                 End If
                 Try
-                    userT.CommitChanges()
+                    grupo.CommitChanges()
                 Catch e As System.AccessViolationException
                     MsgBox("No se tienen permisos para eliminar el usuario como miembro del grupo " & Group & e.Message)
                 Catch e As System.ArgumentException
@@ -729,16 +729,16 @@ Public Class groupClass
 
             For Each objResult As SearchResult In resultColR
 
-                Dim userT As New DirectoryEntry(objResult.Path)
+                Dim grupo As New DirectoryEntry(objResult.Path)
 
-                userT.Username = Settings.adminLogon
-                userT.Password = Settings.adminPassword
-                userT.AuthenticationType = AuthenticationTypes.Delegation
+                grupo.Username = Settings.adminLogon
+                grupo.Password = Settings.adminPassword
+                grupo.AuthenticationType = AuthenticationTypes.Delegation
 
-                userT.RefreshCache(New String() {"member"})
-                If userT.Properties("member").Value.GetType() <> GetType(String) Then
+                grupo.RefreshCache(New String() {"member"})
+                If grupo.Properties("member").Value.GetType() <> GetType(String) Then
 
-                    Objetos = DirectCast(userT.Properties("member").Value, Object())
+                    Objetos = DirectCast(grupo.Properties("member").Value, Object())
 
 
                     Dim ObjetosNeo(Objetos.Length - 1) As String
@@ -746,14 +746,14 @@ Public Class groupClass
 
                     If Objetos IsNot Nothing Then
 
-                        userT.Properties("member").Clear()
+                        grupo.Properties("member").Clear()
 
                         Dim j As Integer = 0
                         For i As Integer = 0 To Objetos.Length - 1
 
                             If Objetos(i).ToString <> oUserDN Then
 
-                                userT.Properties("member").Add(Objetos(i))
+                                grupo.Properties("member").Add(Objetos(i))
 
                             End If
 
@@ -763,13 +763,13 @@ Public Class groupClass
 
 
                 Else
-                    If userT.Properties("member").Value.ToString = oUserDN Then
-                        userT.Properties("member").Clear()
+                    If grupo.Properties("member").Value.ToString = oUserDN Then
+                        grupo.Properties("member").Clear()
                     End If
 
                 End If
                 Try
-                    userT.CommitChanges()
+                    grupo.CommitChanges()
                 Catch e As System.AccessViolationException
                     MsgBox("No se tienen permisos para eliminar el usuario como miembro del grupo " & Group & e.Message)
                 Catch e As System.ArgumentException
@@ -873,11 +873,11 @@ Public Class groupClass
     ''' <summary>
     ''' Obtiene una propiedad como string de un grupo de directorio activo
     ''' </summary>
-    ''' <param name="UserName">Nombre de login del grupo</param>
-    ''' <param name="UserProperty">Propiedad del objeto buscado</param>
+    ''' <param name="GName">Nombre de login del grupo</param>
+    ''' <param name="GProperty">Propiedad del objeto buscado</param>
     ''' <returns>Valor de la propiedad pedido</returns>
     ''' <remarks>Para el funcionamiento correcto el equipo activo donde se corra el programa ha de estar en el dominio</remarks>
-    Public Shared Function GetGroupProperty(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetGroupProperty(ByVal GName As String, ByVal GProperty As String) As String
 
         ' create instance of the DirectoryEntry for the search root
         Dim myDirectoryEntry As New DirectoryEntry()
@@ -890,7 +890,7 @@ Public Class groupClass
         myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
-        mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
+        mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
         mySearcher.SearchScope = SearchScope.Subtree
 
         ' Find all matches, this should only be 0 (not there) or 1 (there)
@@ -905,28 +905,28 @@ Public Class groupClass
             Try
                 ' SearchResult.GetDirectoryEntry binds with the credentials of the search root, so
                 ' these reads use the admin credentials set above.
-                If result.GetDirectoryEntry.Properties(UserProperty).Value IsNot Nothing Then
-                    GetGroupProperty = result.GetDirectoryEntry.Properties(UserProperty).Value.ToString
+                If result.GetDirectoryEntry.Properties(GProperty).Value IsNot Nothing Then
+                    GetGroupProperty = result.GetDirectoryEntry.Properties(GProperty).Value.ToString
                 Else
                     GetGroupProperty = ""
                 End If
 
             Catch E As FormatException
-                MsgBox("Error al acceder a un atributo del grupo, Error de formato del dato a obtener en  " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo, Error de formato del dato a obtener en  " & GProperty & e.Message)
             Catch E As System.AccessViolationException
-                MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & GProperty & e.Message)
             Catch E As System.ArgumentOutOfRangeException
-                MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & GProperty & e.Message)
             Catch E As System.OperationCanceledException
-                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & GProperty & e.Message)
             Catch E As System.Data.OperationAbortedException
-                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & GProperty & e.Message)
             Catch E As System.OutOfMemoryException
-                MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & GProperty & e.Message)
             Catch E As System.FieldAccessException
-                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & GProperty & e.Message)
             Catch E As System.MissingFieldException
-                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & GProperty & e.Message)
             End Try
 
         End If
@@ -935,11 +935,11 @@ Public Class groupClass
     ''' <summary>
     ''' Obtiene una propiedad como string de un grupo para su actualización.
     ''' </summary>
-    ''' <param name="UserName">Nombre de login del grupo</param>
-    ''' <param name="UserProperty">Propiedad del objeto buscado</param>
+    ''' <param name="GName">Nombre de login del grupo</param>
+    ''' <param name="GProperty">Propiedad del objeto buscado</param>
     ''' <returns>Valor de la propiedad pedido</returns>
     ''' <remarks>Para el funcionamiento correcto el equipo activo donde se corra el programa ha de estar en el dominio</remarks>
-    Public Shared Function GetGroupPropertyRefresh(ByVal UserName As String, ByVal UserProperty As String) As String
+    Public Shared Function GetGroupPropertyRefresh(ByVal GName As String, ByVal GProperty As String) As String
 
         ' create instance of the DirectoryEntry for the search root
         Dim myDirectoryEntry As New DirectoryEntry()
@@ -951,7 +951,7 @@ Public Class groupClass
         myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
-        mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
+        mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
         mySearcher.SearchScope = SearchScope.Subtree
 
         ' Find all matches, this should only be 0 (not there) or 1 (there)
@@ -963,28 +963,28 @@ Public Class groupClass
         Else
             Dim de As New DirectoryEntry(resultCol(0).Path)
             Try
-                de.RefreshCache(New String() {UserProperty})
-                If de.Properties(UserProperty).Value IsNot Nothing Then
-                    GetGroupPropertyRefresh = de.Properties(UserProperty).Value.ToString
+                de.RefreshCache(New String() {GProperty})
+                If de.Properties(GProperty).Value IsNot Nothing Then
+                    GetGroupPropertyRefresh = de.Properties(GProperty).Value.ToString
                 Else
                     GetGroupPropertyRefresh = ""
                 End If
             Catch E As FormatException
-                MsgBox("Error al acceder a un atributo del grupo,Error de formato del dato a obtener en  " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Error de formato del dato a obtener en  " & GProperty & e.Message)
             Catch E As System.AccessViolationException
-                MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,No tienes permisos para acceder a este dato de " & GProperty & e.Message)
             Catch E As System.ArgumentOutOfRangeException
-                MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se ha intentado obtener un dato con un índice fuera de rango " & GProperty & e.Message)
             Catch E As System.OperationCanceledException
-                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación cancelada " & GProperty & e.Message)
             Catch E As System.Data.OperationAbortedException
-                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Se está intentando obtener un dato involucrado en una operación abortada " & GProperty & e.Message)
             Catch E As System.OutOfMemoryException
-                MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,La memoria está totalmente ocupada " & GProperty & e.Message)
             Catch E As System.FieldAccessException
-                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato " & GProperty & e.Message)
             Catch E As System.MissingFieldException
-                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & UserProperty & e.Message)
+                MsgBox("Error al acceder a un atributo del grupo,Error al acceder a al ubicación física del dato, no existe " & GProperty & e.Message)
             End Try
         End If
 

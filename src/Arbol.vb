@@ -117,7 +117,7 @@ Public Class Arbol
     End Sub
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Arbol_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim servers As List(Of String)
         servers = GenericClass.CargarServidoresExch()
         ' ConExchange decides whether "Tareas Exchange" is enabled in the context menu.
@@ -162,7 +162,7 @@ Public Class Arbol
     End Sub
 
 
-    Private Sub ActualizarToolStripMenuItem_ClickByVal(ByVal sender As Object, ByVal e As System.EventArgs) Handles ActualizarToolStripMenuItem.Click
+    Private Sub ActualizarToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ActualizarToolStripMenuItem.Click
         Dim node As New TreeNode
         Dim nombre_ou As String
         node = TreeView1.SelectedNode

@@ -23,7 +23,7 @@ Public Class recursosCompartidosArbol
         TreeView1.Nodes.Clear()
         Label2.Text = ""
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub recursosCompartidosArbol_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ServerComboBox.Text = ""
         ServerComboBox.Items.Clear()
     End Sub

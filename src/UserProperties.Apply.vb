@@ -647,13 +647,11 @@ Partial Public Class UserProperties
             If chpassnextlog <> OptionsCheckedListBox.GetItemChecked(0) Then
                 If OptionsCheckedListBox.GetItemChecked(0) = True Then
 
-                    Dim zero As Int64
-                    zero = 0
                     Cambios = Cambios + vbCrLf + "El usuario tiene que cambiar el password en el siguiente acceso"
                     Try
                         ' In Active Directory, a pwdLastSet of 0 makes the user change the
                         ' password at the next logon.
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", zero)
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", 0)
                     Catch excep As Exception
                         hayError = True
                         MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
@@ -672,13 +670,11 @@ Partial Public Class UserProperties
                     End Try
                     chpassnextlog = True
                 Else
-                    Dim one As Int64
-                    ' Writing -1 to pwdLastSet makes the directory store the current time. This
-                    ' lifts the forced change without changing the password.
-                    one = -1
                     Cambios = Cambios + vbCrLf + "El usuario no tiene que cambiar el password en el siguiente acceso"
                     Try
-                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", one)
+                        ' Writing -1 to pwdLastSet makes the directory store the current time. This
+                        ' lifts the forced change without changing the password.
+                        UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", -1)
                     Catch excep As Exception
                         hayError = True
                         MsgBox("Error al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
@@ -1149,7 +1145,7 @@ Partial Public Class UserProperties
                     ' so both match the primary proxy address after Apply.
                     If Me.emailListView.Items(i).ForeColor = System.Drawing.Color.MediumTurquoise Then
                         Try
-                            UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "SMTP:" + Me.emailListView.Items(i).Text, CInt(j0))
+                            UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "SMTP:" + Me.emailListView.Items(i).Text, j0)
                         Catch excep As Exception When Me.emailListView.Items(i).Text = ""
                             hayError = True
                             MsgBox("Error, El mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
@@ -1226,7 +1222,7 @@ Partial Public Class UserProperties
                         ' "smtp:" prefix.
                         If Me.emailListView.Items(i).ForeColor = System.Drawing.Color.Black Then
                             Try
-                                UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, CInt(j0))
+                                UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, j0)
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
                                 hayError = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
@@ -1263,7 +1259,7 @@ Partial Public Class UserProperties
                             ' Rows of any colour other than MediumTurquoise or Black are also
                             ' written as secondary "smtp:" addresses, exactly like Black rows.
                             Try
-                                UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, CInt(j0))
+                                UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, j0)
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
                                 hayError = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)

@@ -94,7 +94,7 @@ Partial Public Class UserProperties
             Try
                 Dim Nombres As Collections.Generic.IList(Of String) = MailClass.GetDaclNamesNT(Usuario)
                 For i = 0 To Nombres.Count - 1
-                    Dim item As New ListViewItem(Nombres(i).ToString)
+                    Dim item As New ListViewItem(Nombres(i))
                     UsersGroupsListView.Items.Add(item)
                 Next
             Catch ex As Exception

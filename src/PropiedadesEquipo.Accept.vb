@@ -238,8 +238,7 @@ Partial Public Class PropiedadesEquipo
                 For i As Integer = 0 To GroupsListView.Items.Count - 1
                     If GroupsListView.Items(i).Text <> primaryGroup Then
                         Dim group As String = GroupsListView.Items(i).SubItems(0).Text
-                        Dim groupmembers As New List(Of String)
-                        groupmembers = groupClass.GetGroupMembers(group)
+                        Dim groupmembers As List(Of String) = groupClass.GetGroupMembers(group)
                         Try
                             ' GetDN is called again here so that, after a rename in this same
                             ' click, the new DN is the one added to each group. The fourth

@@ -183,8 +183,7 @@ Partial Public Class PropiedadesEquipo
                 ' so the computer always stays in it.
                 Dim pgID As String = GenericClass.GetComputerPropertyRefresh(Equipo, "primaryGroupID") 'obtiene el ID de grupo principal
                 Dim primaryGroup As String = UserClass.GetPrimaryGroup(pgID, Equipo) ' obtenemos el nombre del grupo midiante pg y dn
-                Dim groups As New List(Of String)
-                groups = GenericClass.GetComputerGroups(Equipo) 'Obtenemos la lista de los grupos de los que el equipo es miembro
+                Dim groups As List(Of String) = GenericClass.GetComputerGroups(Equipo) 'Obtenemos la lista de los grupos de los que el equipo es miembro
 
                 'borramos el equipo de todos los grupos, no se borra del principal
                 Try
@@ -261,8 +260,7 @@ Partial Public Class PropiedadesEquipo
                         ' SubItems(0) of a ListViewItem is the item's own text, so this is the
                         ' same name compared above.
                         Dim grupo As String = GroupsListView.Items(i).SubItems(0).Text 'obtenemos el nombre del grupo nuevo
-                        Dim miembros As New List(Of String)
-                        miembros = groupClass.GetGroupMembers(grupo) 'ontenemos los miembros del grupo para ponerlos en el atributo Member del grupo
+                        Dim miembros As List(Of String) = groupClass.GetGroupMembers(grupo) 'ontenemos los miembros del grupo para ponerlos en el atributo Member del grupo
                         Try
                             ' GetDN is called with the current Equipo, so a rename earlier in this
                             ' click is reflected here.

@@ -175,8 +175,7 @@ Partial Public Class PropiedadesEquipo
             ' The primary group is resolved from primaryGroupID and added as a row of its own
             ' after the loop.
             PrimaryGroupString = UserClass.GetPrimaryGroup(PrimaryGroupID, Equipo)
-            Dim Groups As List(Of String) = New List(Of String)
-            Groups = GenericClass.GetComputerGroups(Equipo)
+            Dim Groups As List(Of String) = GenericClass.GetComputerGroups(Equipo)
             Dim LviStr() As String
             If Groups.Count > 0 Then
                 For i As Integer = 0 To Groups.Count - 1

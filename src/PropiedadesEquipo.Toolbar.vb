@@ -96,9 +96,9 @@ Partial Public Class PropiedadesEquipo
     Private Sub SecurityStripButton_Click(sender As Object, e As EventArgs) Handles SecurityStripButton.Click
         Dim log As String
         Dim hayError As Boolean = False
-        ' sinsec holds the text "True" or "False", read through CBool. It is set to False below,
-        ' so the directory is queried only on the first visit; later clicks just show the panel.
-        If CBool(sinsec) Then
+        ' sinsec is set to False below, so the directory is queried only on the first visit;
+        ' later clicks just show the panel.
+        If sinsec Then
             If Me.PrimeraSeguridad Then
                 Cursor = Cursors.WaitCursor
                 Dim dn As String = GenericClass.GetDN(Me.Equipo)
@@ -112,7 +112,7 @@ Partial Public Class PropiedadesEquipo
                 Try
                     users = MailClass.GetDaclNamesNT(Equipo)
                     For i = 0 To users.Count - 1
-                        Dim lvi As ListViewItem = New ListViewItem(users.Item(i).ToString)
+                        Dim lvi As ListViewItem = New ListViewItem(users.Item(i))
                         UsersGroupsListView.Items.Add(lvi)
                     Next
                 Catch Ex As Exception
@@ -240,7 +240,7 @@ Partial Public Class PropiedadesEquipo
                 Me.PrimeraSeguridad = False
                 Cursor = Cursors.Default
             End If
-            sinsec = CStr(False)
+            sinsec = False
         End If
         If hayError Then
             ' The log is written once, only when some step above failed, with all messages joined
@@ -294,8 +294,7 @@ Partial Public Class PropiedadesEquipo
         If Not Me.Objeto = "" Then
             Me.groupslviewchanged = True
             Dim isMember As Boolean = False
-            Dim grupos As New List(Of String)
-            grupos = GenericClass.GetComputerGroups(Me.Equipo)
+            Dim grupos As List(Of String) = GenericClass.GetComputerGroups(Me.Equipo)
             'saber si el equipo ya es miembro primario del grupo que se quiere añadir
             isMember = False
             ' The check is against the groups read from the directory, not against rows already

@@ -18,7 +18,7 @@ Partial Public Class PropiedadesEquipo
     ''' </summary>
     Dim Equipo As String
     Dim primera As Boolean
-    Dim sinsec As String = True
+    Dim sinsec As Boolean = True
     ''' <summary>
     ''' bOWCheck is Nothing until it is dimensioned with ReDim, and indexing it before then throws.
     ''' </summary>

@@ -409,10 +409,9 @@ Partial Public Class PropiedadesGrupo
                 For Counterits = 0 To GroupsListView.Items.Count - 1
 
                     Dim group As String = GroupsListView.Items(Counterits).SubItems(0).Text
-                    Dim groupmember As List(Of String) = New List(Of String)
                     ' The member list is fetched only for its count, which becomes the insert
                     ' position below.
-                    groupmember = groupClass.GetGroupMembers(group)
+                    Dim groupmember As List(Of String) = groupClass.GetGroupMembers(group)
 
                     Try
 

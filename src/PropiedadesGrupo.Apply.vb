@@ -322,9 +322,7 @@ Partial Public Class PropiedadesGrupo
                 For indexaddlist = 0 To GroupsListView.Items.Count - 1
                     Dim groupname As String = GroupsListView.Items.Item(indexaddlist).SubItems(0).Text
 
-                    Dim listamiembrosgroupname As New List(Of String)
-
-                    listamiembrosgroupname = groupClass.GetGroupMembers(groupname)
+                    Dim listamiembrosgroupname As List(Of String) = groupClass.GetGroupMembers(groupname)
 
                     Try
                         ' The group's DN is read again from the directory on each pass, so a

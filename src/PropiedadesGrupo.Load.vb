@@ -415,8 +415,7 @@ Partial Public Class PropiedadesGrupo
         GroupsListView.Items.Clear()
 
         Try
-            Dim confgroups As New List(Of String)
-            confgroups = groupClass.GetGroupGroups(Grupo)
+            Dim confgroups As List(Of String) = groupClass.GetGroupGroups(Grupo)
             Dim adress As String
             ' An empty list skips the loop, and the Member Of tab shows only its headers.
             If confgroups.Count > 0 Then
@@ -699,8 +698,7 @@ Partial Public Class PropiedadesGrupo
                 End Try
 
                 Try
-                    Dim arrayServers As New List(Of String)
-                    arrayServers = GenericClass.CargarServidoresGeneral()
+                    Dim arrayServers As List(Of String) = GenericClass.CargarServidoresGeneral()
                     ' Index 0 is always this "all servers" entry, added before the real servers.
                     ' The lookup below relies on that when msExchExpansionServerName is empty.
                     ServerComboBox.Items.Add("Todos los servidores del sistema")
@@ -1071,7 +1069,7 @@ Partial Public Class PropiedadesGrupo
             ' permission loop below depends on.
             dacl = MailClass.GetDaclNamesNT(Grupo)
             For i As Integer = 0 To dacl.Count - 1
-                TempNode = New ListViewItem(dacl(i).ToString)
+                TempNode = New ListViewItem(dacl(i))
 
                 UsersGroupsListView.Items.Add(TempNode)
             Next

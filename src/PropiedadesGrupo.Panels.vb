@@ -249,8 +249,7 @@ Partial Public Class PropiedadesGrupo
                 End If
                 If admitido = True Then
                     yaEsMiembro = False
-                    Dim gruposDelGrupo As New List(Of String)
-                    gruposDelGrupo = groupClass.GetGroupGroups(Grupo)
+                    Dim gruposDelGrupo As List(Of String) = groupClass.GetGroupGroups(Grupo)
                     yaEsMiembro = False
                     If gruposDelGrupo.Count > 0 Then
                         For a = 0 To gruposDelGrupo.Count - 1

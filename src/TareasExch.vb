@@ -432,8 +432,7 @@ Public Class TareasExch
         If NuevoBuzónPanel.Visible Then
 
             Me.Cursor = Cursors.WaitCursor
-            Dim Servers As New List(Of String)
-            Servers = GenericClass.CargarServidoresExch()
+            Dim Servers As List(Of String) = GenericClass.CargarServidoresExch()
             ServerComboBox.Items.Clear()
 
             For i As Integer = 0 To Servers.Count - 1
@@ -454,9 +453,8 @@ Public Class TareasExch
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
 
         Me.Cursor = Cursors.WaitCursor
-        Dim Mailboxes As New List(Of String)
+        Dim Mailboxes As List(Of String) = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString())
 
-        Mailboxes = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString())
         MailboxStoreComboBox.Items.Clear()
 
         For i As Integer = 0 To Mailboxes.Count - 1
@@ -512,8 +510,7 @@ Public Class TareasExch
 
                 Dim adminGroup As String = partes2(2).Replace("ou=", "")
 
-                Dim Servers As New List(Of String)
-                Servers = GenericClass.CargarServidoresExchMove(adminGroup)
+                Dim Servers As List(Of String) = GenericClass.CargarServidoresExchMove(adminGroup)
                 ServerMComboBox.Items.Clear()
 
                 ' Every other server is offered. The current server is offered only if it holds
@@ -558,8 +555,7 @@ Public Class TareasExch
     Private Sub ServerMComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerMComboBox.SelectedIndexChanged
 
         Me.Cursor = Cursors.WaitCursor
-        Dim Mailboxes As New List(Of String)
-        Mailboxes = GenericClass.CargarMailBoxes(ServerMComboBox.SelectedItem.ToString())
+        Dim Mailboxes As List(Of String) = GenericClass.CargarMailBoxes(ServerMComboBox.SelectedItem.ToString())
         Dim BuzonExchange As String
         BuzonExchange = UserClass.GetUserProperty(Usuario, "homeMDB")
 
@@ -709,8 +705,7 @@ Public Class TareasExch
 
     Private Sub CargarServidores()
 
-        Dim groups As New List(Of String)
-        groups = GenericClass.CargarGruposAdmin()
+        Dim groups As List(Of String) = GenericClass.CargarGruposAdmin()
 
         For i As Integer = 0 To groups.Count - 1
 

@@ -306,8 +306,7 @@ Public Class TareasExchange
     Private Sub NuevoBuzónPanel_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NuevoBuzónPanel.VisibleChanged
         If NuevoBuzónPanel.Visible Then
             Me.Cursor = Cursors.WaitCursor
-            Dim ListaServidores As New List(Of String)
-            ListaServidores = GenericClass.CargarServidoresExch()
+            Dim ListaServidores As List(Of String) = GenericClass.CargarServidoresExch()
             ServerComboBox.Items.Clear()
             For i As Integer = 0 To ListaServidores.Count - 1
                 ServerComboBox.Items.Add(ListaServidores(i))
@@ -321,8 +320,7 @@ Public Class TareasExchange
     ''' </summary>
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
         Me.Cursor = Cursors.WaitCursor
-        Dim ListaStores As New List(Of String)
-        ListaStores = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString)
+        Dim ListaStores As List(Of String) = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString)
         MailboxStoreComboBox.Items.Clear()
 
         For i As Integer = 0 To ListaStores.Count - 1
@@ -404,9 +402,7 @@ Public Class TareasExchange
         Me.Cursor = Cursors.WaitCursor
 
         'Listamos los MailBoxes y mostramos los que no estan
-        Dim ListaMailboxes As New List(Of String)
-
-        ListaMailboxes = GenericClass.CargarMailBoxes(ServerMComboBox.SelectedItem.ToString)
+        Dim ListaMailboxes As List(Of String) = GenericClass.CargarMailBoxes(ServerMComboBox.SelectedItem.ToString)
 
         'Recogemos los datos del usuario quitando el servidor seleccionado 
         Dim home As String = UserClass.GetUserProperty(Usuario, "homeMDB")
@@ -553,8 +549,7 @@ Public Class TareasExchange
     Private Sub CargarServidores()
 
         'Listamos los grupos administrativos
-        Dim gruposList As New List(Of String)
-        gruposList = GenericClass.CargarGruposAdmin()
+        Dim gruposList As List(Of String) = GenericClass.CargarGruposAdmin()
 
         For i As Integer = 0 To gruposList.Count - 1
             AdminGroupComboBox.Items.Add(gruposList(i))

@@ -392,9 +392,8 @@ Public Class NuevoGrupo
     Private Sub CargarServidores()
         Cursor = Cursors.WaitCursor
 
-        Dim strServers As New List(Of String)
+        Dim strServers As List(Of String) = GenericClass.CargarGruposAdmin()
 
-        strServers = GenericClass.CargarGruposAdmin()
         For i = 0 To (strServers.Count - 1)
             AdminGroupComboBox.Items.Add(strServers(i))
         Next

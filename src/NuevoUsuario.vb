@@ -297,8 +297,7 @@ Public Class NuevoUsuario
     Private Sub CargarServidores()
         ' --- Carga la lista desenegable de servidores de exchange
         Me.Cursor = Cursors.WaitCursor
-        Dim ListaServidoresExch As New List(Of String)
-        ListaServidoresExch = GenericClass.CargarServidoresExch
+        Dim ListaServidoresExch As List(Of String) = GenericClass.CargarServidoresExch
         For i = 0 To ListaServidoresExch.Count - 1
             ServerComboBox.Items.Add(ListaServidoresExch(i))
         Next
@@ -313,10 +312,9 @@ Public Class NuevoUsuario
 
     Private Sub CargarMailboxStores()
         ' --- FunciOn que captura el evento de selección de un servidor, y muestra los mailbox stores asociados
-        Dim listaMailboxStores As New List(Of String)
         ' Replaces the store list with the stores of the selected server, so switching servers
         ' never mixes their lists.
-        listaMailboxStores = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString)
+        Dim listaMailboxStores As List(Of String) = GenericClass.CargarMailBoxes(ServerComboBox.SelectedItem.ToString)
         MailboxStoreComboBox.Items.Clear()
         For i = 0 To listaMailboxStores.Count - 1
             MailboxStoreComboBox.Items.Add(listaMailboxStores(i))

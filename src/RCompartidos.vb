@@ -10,8 +10,7 @@ Public Class RCompartidos
     End Sub
 
     Private Sub ServerComboBox_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerComboBox.SelectedIndexChanged
-        Dim recursos As New List(Of String)
-        recursos = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString())
+        Dim recursos As List(Of String) = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString())
         ' Clearing first keeps only the shares of the newly selected server in the list.
         SharedElementsComboBox.Items.Clear()
         For i = 0 To recursos.Count - 1

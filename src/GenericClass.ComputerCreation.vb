@@ -131,8 +131,7 @@ Partial Public Class GenericClass
 
                             ''' ERROR AL AÑADIR el usuario al grupo ''
                             group = groupList(i)
-                            Dim objectList As New List(Of String)
-                            objectList = groupClass.GetGroupMembers(group)
+                            Dim objectList As List(Of String) = groupClass.GetGroupMembers(group)
                             ' Each group has its own Try, so a failure on one group is shown and
                             ' logged and the loop goes on with the rest.
                             Try

@@ -174,9 +174,8 @@ Partial Public Class UserClass
                     ' A multi-valued attribute comes back as an Object array, and the cast
                     ' requires that. The method returns only the last element. For example, values
                     ' {"A", "B", "C"} give "C".
-                    Dim aADObjectIdentifier As Object() = CType(CObj(deUser.Properties(UserProperty).Value), Object())
-                    Dim strADObjectIdentifier As String = aADObjectIdentifier(aADObjectIdentifier.Length - 1).ToString
-                    Return strADObjectIdentifier
+                    Dim aADObjectIdentifier As Object() = CType(deUser.Properties(UserProperty).Value, Object())
+                    Return aADObjectIdentifier(aADObjectIdentifier.Length - 1).ToString
                 Else
                     Return ""
                 End If

@@ -19,8 +19,8 @@ Partial Public Class UserClass
         ' caller.
         Dim li As ActiveDs.IADsLargeInteger = CType(largeInteger, ActiveDs.IADsLargeInteger)
 
-        Dim Low As Integer = CInt(li.LowPart)
-        Dim High As Integer = CInt(li.HighPart)
+        Dim Low As Integer = li.LowPart
+        Dim High As Integer = li.HighPart
 
         Try
             ' BitConverter uses machine byte order. On little-endian hardware, the low half in

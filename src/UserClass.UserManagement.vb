@@ -309,8 +309,7 @@ Partial Public Class UserClass
                                 Dim cadena As String = GenericClass.GetDN(saAux(i))
                                 Dim grupo As String
                                 grupo = saAux(i)
-                                Dim mimembers As New List(Of String)
-                                mimembers = groupClass.GetGroupMembers(grupo)
+                                Dim mimembers As List(Of String) = groupClass.GetGroupMembers(grupo)
 
 
                                 ' The filtered Catch for an empty group DN must stay before the

@@ -386,11 +386,10 @@ Public Class groupClass
                             Dim GruporAusar As String = groupTMP.Item(i)
 
                             ' Añadimos la copia del grupo al grupo
-                            Dim otmpMember As List(Of String) = New List(Of String)
-
                             ' Only the Count of this list is used, and only as the index argument
                             ' above.
-                            otmpMember = GetGroupMembers(GruporAusar)
+                            Dim otmpMember As List(Of String) = GetGroupMembers(GruporAusar)
+
 
                             Try
                                 ' Adds the DN of the copy to each direct parent of the source, so
@@ -516,7 +515,7 @@ Public Class groupClass
             Next
             ' yaEsMiembro is True only when a match was found, and then Add is skipped. Add takes
             ' the ADsPath of the user.
-            If Not yaEsMiembro Then grupo.Invoke("Add", de1.Path.ToString())
+            If Not yaEsMiembro Then grupo.Invoke("Add", de1.Path)
             Try
                 grupo.CommitChanges()
             Catch e As System.AccessViolationException

@@ -82,8 +82,7 @@ Public Class recursosCompartidosArbol
     ''' </summary>
     Private Sub crearArbolR(ByVal dn As String, ByRef NodoPadre As TreeNode)
         Dim aux As String
-        Dim nodos As New List(Of String)
-        nodos = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString)
+        Dim nodos As List(Of String) = WMIClass.getSharedElements(ServerComboBox.SelectedItem.ToString)
         If nodos.Count <> 0 Then
             Dim j As Integer
             For j = 0 To nodos.Count - 1 Step 1
@@ -133,7 +132,7 @@ Public Class recursosCompartidosArbol
     End Function
 
     Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
-        Dim carpeta As String = TreeView1.SelectedNode.FullPath.ToString
+        Dim carpeta As String = TreeView1.SelectedNode.FullPath
         Dim subcarpeta() As String
         ' Children are fetched only while the node has none, so a folder with no subfolders is
         ' queried again on every select.
@@ -176,7 +175,7 @@ Public Class recursosCompartidosArbol
         Dim selectedNode As String = e.Node.Name
         ' The copy menu item copies this text, so Label2 must hold the UNC path of the current
         ' selection.
-        Label2.Text = "\\" & TreeView1.SelectedNode.FullPath.ToString
+        Label2.Text = "\\" & TreeView1.SelectedNode.FullPath
     End Sub
 
     Private Sub AddButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddButton.Click
@@ -186,23 +185,23 @@ Public Class recursosCompartidosArbol
                 Me.Cursor = Cursors.Default
                 MsgBox("Se debe de seleccionar una carpeta dentro de los recursos compartidos del servidor")
                 sLog = sLog + ControlChars.NewLine + "No se ha seleccionado una carpeta dentro de los recursos compartidos del servidor"
-            ElseIf (TreeView1.SelectedNode.FullPath.ToString.Contains(".LOG") Or TreeView1.SelectedNode.FullPath.ToString.Contains("REMOVE")) Then
+            ElseIf (TreeView1.SelectedNode.FullPath.Contains(".LOG") Or TreeView1.SelectedNode.FullPath.Contains("REMOVE")) Then
                 Me.Cursor = Cursors.Default
                 MsgBox("No se pueden modificar las carpertas de sistema")
             Else
                 If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
-                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
+                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder crear otra dentro de ella")
                         sLog = sLog + ControlChars.NewLine + "Error: al crear la carpeta, se ha intentado crear la carpeta en un archivo"
                     Else
                         nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre de nueva carpeta:" & nombre
-                        sLog = sLog + ControlChars.NewLine + "dirección de nueva carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
+                        sLog = sLog + ControlChars.NewLine + "dirección de nueva carpeta:" & "\\" & TreeView1.SelectedNode.FullPath
                         sLog = sLog + ControlChars.NewLine + "Creando carpeta..."
                         Try
                             Me.Cursor = Cursors.WaitCursor
-                            WMIClass.createFolderArbol("\\" & TreeView1.SelectedNode.FullPath.ToString, nombre)
+                            WMIClass.createFolderArbol("\\" & TreeView1.SelectedNode.FullPath, nombre)
                             Me.Cursor = Cursors.Default
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al crear la carpeta, el nombre de la nueva carpeta no puede ser vacío " & ex.Message)
@@ -240,7 +239,7 @@ Public Class recursosCompartidosArbol
             Dim sLog As String = "-------Renombrar carpeta en recurso compartido-------"
             If Not TreeView1.SelectedNode Is Nothing Then
                 If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
-                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
+                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
 
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para renombrarla"
@@ -248,12 +247,12 @@ Public Class recursosCompartidosArbol
                         nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre nuevo para la carpeta:" & nombre
-                        sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
+                        sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath
                         sLog = sLog + ControlChars.NewLine + "Renombrando carpeta..."
                         Try
                             ' Unlike create and delete, this call passes the path without the
                             ' leading "\\", for example "FS01\Datos\Obra".
-                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString, nombre)
+                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath, nombre)
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " & ex.Message)
                             sLog = sLog + ControlChars.NewLine + "Error: al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " & ex.Message
@@ -284,24 +283,24 @@ Public Class recursosCompartidosArbol
             If Not TreeView1.SelectedNode Is Nothing Then
                 Me.Cursor = Cursors.WaitCursor
                 If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
-                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
+                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath)) Then
                         Me.Cursor = Cursors.Default
                         MsgBox("Se debe seleccionar una carpeta para poder eliminarla")
 
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para eliminarla"
                     Else
                         Dim subcarpeta() As String
-                        subcarpeta = TreeView1.SelectedNode.FullPath.ToString.Split("\"c)
+                        subcarpeta = TreeView1.SelectedNode.FullPath.Split("\"c)
                         ' This is the same share-root test as in the select handler, so shares
                         ' themselves can never be deleted from here.
                         If (WMIClass.isDirectory("\\" & subcarpeta(0) & "\" & subcarpeta(subcarpeta.Length - 1))) Then
                             Me.Cursor = Cursors.Default
                             MsgBox("No se puede eliminar un Recurso Compartido")
                         Else
-                            sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
+                            sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath
                             sLog = sLog + ControlChars.NewLine + "Eliminando carpeta..."
                             Try
-                                WMIClass.deleteFolderArbol("\\" & TreeView1.SelectedNode.FullPath.ToString)
+                                WMIClass.deleteFolderArbol("\\" & TreeView1.SelectedNode.FullPath)
                                 Me.Cursor = Cursors.Default
                             Catch ex As Exception
                                 Me.Cursor = Cursors.Default
@@ -335,17 +334,17 @@ Public Class recursosCompartidosArbol
             Dim sLog As String = "-------Renombrar carpeta en recurso compartido-------"
             If Not TreeView1.SelectedNode Is Nothing Then
                 If Not TreeView1.SelectedNode.Equals(TreeView1.Nodes("server")) Then
-                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
+                    If (Not WMIClass.isDirectory("\\" & TreeView1.SelectedNode.FullPath)) Then
                         MsgBox("Se debe seleccionar una carpeta para poder renombrarla")
                         sLog = sLog + ControlChars.NewLine + "Error: no se ha seleccionado una carpeta para renombrarla"
                     Else
                         nombre = ""
                         NombreNuevaCarpeta.ShowDialog()
                         sLog = sLog + ControlChars.NewLine + "Nombre nuevo para la carpeta:" & nombre
-                        sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath.ToString
+                        sLog = sLog + ControlChars.NewLine + "dirección de la carpeta:" & "\\" & TreeView1.SelectedNode.FullPath
                         sLog = sLog + ControlChars.NewLine + "Renombrando carpeta..."
                         Try
-                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath.ToString, nombre)
+                            WMIClass.renameFolder(TreeView1.SelectedNode.FullPath, nombre)
                         Catch ex As Exception When nombre = ""
                             MsgBox("Error al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " & ex.Message)
                             sLog = sLog + ControlChars.NewLine + "Error: al renombrar la carpeta, el nombre a asignar a la carpeta no puede ser vacío " & ex.Message
@@ -371,14 +370,14 @@ Public Class recursosCompartidosArbol
 
     Private Sub SeguridadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SeguridadToolStripMenuItem.Click
         Dim subcarpeta() As String
-        subcarpeta = TreeView1.SelectedNode.FullPath.ToString.Split("\"c)
+        subcarpeta = TreeView1.SelectedNode.FullPath.Split("\"c)
         ' This only warns about losing inherited permissions on a share root. Editing still
         ' proceeds if editableFolder allows it.
         If (WMIClass.isDirectory("\\" & subcarpeta(0) & "\" & subcarpeta(subcarpeta.Length - 1))) Then
             MsgBox("Al establecer permisos de forma remota en la carpeta raíz de un recurso compartido quitará todos los permisos heredados de dicha carpeta raíz y de todas sus subcarpetas. Para establecer permisos sin quitar los permisos heredados, cambie los permisos en las carpetas secundarias.")
         End If
-        If (WMIClass.editableFolder("\\" & TreeView1.SelectedNode.FullPath.ToString)) Then
-            SeguridadCarpeta.LoadCarpeta("\\" & TreeView1.SelectedNode.FullPath.ToString)
+        If (WMIClass.editableFolder("\\" & TreeView1.SelectedNode.FullPath)) Then
+            SeguridadCarpeta.LoadCarpeta("\\" & TreeView1.SelectedNode.FullPath)
             SeguridadCarpeta.ShowDialog()
         Else
             MsgBox("Para esa carpeta no se pueden cambiar los permisos")

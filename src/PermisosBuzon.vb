@@ -100,7 +100,7 @@ Public Class PermisosBuzon
         End Try
 
         For i As Integer = 0 To toReturn.Count - 1
-            Dim lvitem As New ListViewItem(toReturn.Item(i).ToString)
+            Dim lvitem As New ListViewItem(toReturn.Item(i))
             UsersListView.Items.Add(lvitem)
         Next
 

@@ -655,8 +655,7 @@ Partial Public Class MailClass
             Dim origs As New List(Of String)()
             ' When authOrig is empty the loop does not run, so only the new sender is written.
             For Each elem In mailRecipient.Properties("authOrig")
-                Dim original = CType(elem, String)
-                origs.Add(original)
+                origs.Add(CType(elem, String))
             Next
             ' authOrig holds distinguished names, so the sender's DN is stored rather than its
             ' account name.

@@ -121,8 +121,6 @@ Partial Public Class MailClass
         Dim monoActiveDsAccessControlList As ActiveDs.AccessControlList
 
         monoActiveDsAccessControlList = CType(monoActiveADsSecurityDescriptor.DiscretionaryAcl, ActiveDs.AccessControlList)
-
-        monoActiveDsAccessControlList = CType(monoActiveADsSecurityDescriptor.DiscretionaryAcl, ActiveDs.AccessControlList)
         ace = CreateObject("AccessControlEntry", "")
         Dim trustee As String
         trustee = GetTrustee(User)

@@ -126,12 +126,12 @@ Partial Public Class MailClass
                 If Ace4compara.trustee = USER4compara Then
                     ' An entry with the full 983551 mask counts whatever Permission was asked for.
                     If Ace4compara.AccessMask = 983551 Then
-                        If Ace4compara.AceType = 0 Then
+                        If Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                             HAVEACE(0) = True
                             If Ace4compara.AceFlags = 18 Then
                                 HAVEACE(2) = True
                             End If
-                        ElseIf Ace4compara.AceType = 1 Then
+                        ElseIf Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                             HAVEACE(1) = True
                             If Ace4compara.AceFlags = 18 Then
                                 HAVEACE(3) = True
@@ -146,12 +146,12 @@ Partial Public Class MailClass
                                 ' entries whose mask equals 983551 exactly, handled above, set the
                                 ' flags.
                                 If Not PermisoMask = 983551 Then
-                                    If Ace4compara.AceType = 0 Then
+                                    If Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                         HAVEACE(0) = True
                                         If Ace4compara.AceFlags = 18 Then
                                             HAVEACE(2) = True
                                         End If
-                                    ElseIf Ace4compara.AceType = 1 Then
+                                    ElseIf Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                         HAVEACE(1) = True
                                         If Ace4compara.AceFlags = 18 Then
                                             HAVEACE(3) = True
@@ -162,22 +162,22 @@ Partial Public Class MailClass
                                 ' With a GUID requested, plain type 0 and 1 entries match on the
                                 ' mask alone, while type 5 and 6 entries must also carry the same
                                 ' objectType GUID.
-                                If Ace4compara.AceType = 0 Then
+                                If Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                     HAVEACE(0) = True
                                     If Ace4compara.AceFlags = 18 Then
                                         HAVEACE(2) = True
                                     End If
-                                ElseIf Ace4compara.AceType = 1 Then
+                                ElseIf Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                     HAVEACE(1) = True
                                     If Ace4compara.AceFlags = 18 Then
                                         HAVEACE(3) = True
                                     End If
-                                ElseIf Ace4compara.AceType = 5 And Ace4compara.objectType = guidobject Then
+                                ElseIf Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT And Ace4compara.objectType = guidobject Then
                                     HAVEACE(0) = True
                                     If Ace4compara.AceFlags = 18 Then
                                         HAVEACE(2) = True
                                     End If
-                                ElseIf Ace4compara.AceType = 6 And Ace4compara.objectType = guidobject Then
+                                ElseIf Ace4compara.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT And Ace4compara.objectType = guidobject Then
                                     HAVEACE(1) = True
                                     If Ace4compara.AceFlags = 18 Then
                                         HAVEACE(3) = True
@@ -237,12 +237,12 @@ Partial Public Class MailClass
         ACE.accessMask = Permi
         ' The comparison is case-sensitive, and any value other than "Allow" writes a deny entry.
         If tipo = "Allow" Then
-            ACE.AceType = 0
+            ACE.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED
         Else
-            ACE.AceType = 1
+            ACE.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED
         End If
-        ACE.AceFlags = 2
-        ACE.Flags = 1
+        ACE.AceFlags = ActiveDs.ADS_ACEFLAG_ENUM.ADS_ACEFLAG_INHERIT_ACE
+        ACE.Flags = ActiveDs.ADS_FLAGTYPE_ENUM.ADS_FLAG_OBJECT_TYPE_PRESENT
         ACE.Trustee = User4Compara
         ' Existing entries are not checked, so repeating a call adds another identical entry.
         dacl.AddAce(ACE)

@@ -102,18 +102,18 @@ Partial Public Class MailClass
         ' denies. With a GUID, the object types 5 (allow) and 6 (deny) are used.
         If soG = "vacio" Then
             If tipo = "Allow" Then
-                newAce.AceType = 0
+                newAce.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED
             Else
-                newAce.AceType = 1
+                newAce.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED
             End If
 
         Else
 
             newAce.objectType = soG
             If tipo = "Allow" Then
-                newAce.AceType = 5
+                newAce.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                newAce.AceType = 6
+                newAce.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         End If
 
@@ -198,10 +198,10 @@ Partial Public Class MailClass
             If ace.trustee = trus Then
                 If Allow Then
                     ace.AccessMask = permisoA
-                    ace.AceType = 0
+                    ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED
                 Else
                     ace.AccessMask = permisoA
-                    ace.AceType = 1
+                    ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED
                 End If
 
             End If

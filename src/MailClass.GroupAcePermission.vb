@@ -87,14 +87,14 @@ Partial Public Class MailClass
                     ' An entry with the full mask counts for any requested permission, whatever
                     ' its object type.
                     If Ace.AccessMask = 983551 Then
-                        If Ace.AceType = 0 Then
+                        If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                             result(0) = True
                             ' Only AceFlags exactly 18 sets the inherited flags; any other flags
                             ' count as direct.
                             If Ace.AceFlags = 18 Then
                                 result(2) = True
                             End If
-                        ElseIf Ace.AceType = 1 Then
+                        ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                             result(1) = True
                             If Ace.AceFlags = 18 Then
                                 result(3) = True
@@ -109,12 +109,12 @@ Partial Public Class MailClass
                                 ' Full control is found only by the full-mask branch above, never
                                 ' by a partial mask.
                                 If Not PermissionEnum = 983551 Then
-                                    If Ace.AceType = 0 Then
+                                    If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                         result(0) = True
                                         If Ace.AceFlags = 18 Then
                                             result(2) = True
                                         End If
-                                    ElseIf Ace.AceType = 1 Then
+                                    ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                         result(1) = True
                                         If Ace.AceFlags = 18 Then
                                             result(3) = True
@@ -124,22 +124,22 @@ Partial Public Class MailClass
                             Else
                                 ' Types 0 and 1 match here whatever their object type; types 5 and
                                 ' 6 must also carry the requested object type.
-                                If Ace.AceType = 0 Then
+                                If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                     result(0) = True
                                     If Ace.AceFlags = 18 Then
                                         result(2) = True
                                     End If
-                                ElseIf Ace.AceType = 1 Then
+                                ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                     result(1) = True
                                     If Ace.AceFlags = 18 Then
                                         result(3) = True
                                     End If
-                                ElseIf (Ace.AceType = 5 And Ace.objectType = objecttype) Then
+                                ElseIf (Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT And Ace.objectType = objecttype) Then
                                     result(0) = True
                                     If Ace.AceFlags = 18 Then
                                         result(2) = True
                                     End If
-                                ElseIf (Ace.AceType = 6 And Ace.objectType = objecttype) Then
+                                ElseIf (Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT And Ace.objectType = objecttype) Then
                                     result(1) = True
                                     If Ace.AceFlags = 18 Then
                                         result(3) = True

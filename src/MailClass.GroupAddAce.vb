@@ -83,9 +83,9 @@ Partial Public Class MailClass
         If tipo = "Allow" Then
             ' These are the plain allow and deny types. The blocks below replace them when a
             ' single right or property set is targeted.
-            ace.AceType = &H0
+            ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED
         Else
-            ace.AceType = &H1
+            ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED
         End If
 
         If WellKnownGUID = "send as" Then
@@ -94,9 +94,9 @@ Partial Public Class MailClass
             ace.objectType = "{AB721A54-1E2F-11D0-9819-00AA0040529B}"
 
             If tipo = "Allow" Then
-                ace.AceType = &H5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = &H6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
 
         End If
@@ -105,9 +105,9 @@ Partial Public Class MailClass
             ace.objectType = "{AB721A55-1E2F-11D0-9819-00AA0040529B}"
 
             If tipo = "Allow" Then
-                ace.AceType = &H5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = &H6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
 
         End If
@@ -116,9 +116,9 @@ Partial Public Class MailClass
             ace.objectType = "{E45795B2-9455-11D1-AEBD-0000F80367C1}"
 
             If tipo = "Allow" Then
-                ace.AceType = &H5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = &H6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
 
 
@@ -128,17 +128,17 @@ Partial Public Class MailClass
             ace.objectType = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}"
 
             If tipo = "Allow" Then
-                ace.AceType = &H5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = &H6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
 
         End If
 
 
-        ace.AceFlags = &H2
+        ace.AceFlags = ActiveDs.ADS_ACEFLAG_ENUM.ADS_ACEFLAG_INHERIT_ACE
         'Flags=1 objectype=vacio para ACCESOS GENERALES
-        ace.Flags = &H1
+        ace.Flags = ActiveDs.ADS_FLAGTYPE_ENUM.ADS_FLAG_OBJECT_TYPE_PRESENT
         ace.Trustee = trustee
 
         acl.AddAce(ace)

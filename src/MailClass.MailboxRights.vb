@@ -181,7 +181,7 @@ Partial Public Class MailClass
                 If ace.trustee = trustee Then
                     ' Types 0 and 5 are access-allowed and object-allowed. Types 1 and 6 are
                     ' access-denied and object-denied.
-                    If ace.AceType = 0 Then
+                    If ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                         ' Any shared bit counts. For example, AccessMask 983040 (0xF0000) And
                         ' 131072 is nonzero, so the right is reported.
                         If ace.AccessMask And maskGetkey Then
@@ -190,17 +190,17 @@ Partial Public Class MailClass
                             ' Slots 2 and 3 mark that the allow or deny came through inheritance.
                             If ace.AceFlags = 18 Then obtenerPermiso(2) = True
                         End If
-                    ElseIf ace.AceType = 1 Then
+                    ElseIf ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                         If ace.AccessMask And maskGetkey Then
                             obtenerPermiso(1) = True
                             If ace.AceFlags = 18 Then obtenerPermiso(3) = True
                         End If
-                    ElseIf ace.AceType = 5 Then
+                    ElseIf ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT Then
                         If ace.AccessMask And maskGetkey Then
                             obtenerPermiso(0) = True
                             If ace.AceFlags = 18 Then obtenerPermiso(2) = True
                         End If
-                    ElseIf ace.AceType = 6 Then
+                    ElseIf ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT Then
                         If ace.AccessMask And maskGetkey Then
                             obtenerPermiso(1) = True
                             If ace.AceFlags = 18 Then obtenerPermiso(3) = True

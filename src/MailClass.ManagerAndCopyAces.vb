@@ -54,8 +54,8 @@ Partial Public Class MailClass
                 Dim toRemove As New List(Of Object)
                 For Each Ace In DACL
                     If Ace.trustee = DistinguishedName Then
-                        If Ace.accessMask And 32 Then
-                            If Ace.AceType = 5 Then
+                        If Ace.accessMask And ActiveDs.ADS_RIGHTS_ENUM.ADS_RIGHT_DS_WRITE_PROP Then
+                            If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT Then
                                 If Ace.objectType = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}" Then
                                     toRemove.Add(Ace)
                                 End If
@@ -68,10 +68,10 @@ Partial Public Class MailClass
                 Next
             ElseIf tipo = True Then
                 Ace.trustee = DistinguishedName
-                Ace.accessMask = 32
-                Ace.AceType = 5
+                Ace.accessMask = ActiveDs.ADS_RIGHTS_ENUM.ADS_RIGHT_DS_WRITE_PROP
+                Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
                 Ace.objectType = "{BF9679C0-0DE6-11D0-A285-00AA003049E2}"
-                Ace.Flags = 1
+                Ace.Flags = ActiveDs.ADS_FLAGTYPE_ENUM.ADS_FLAG_OBJECT_TYPE_PRESENT
                 DACL.AddAce(Ace)
             End If
 

@@ -165,13 +165,13 @@ Partial Public Class MailClass
                     'si hay control total
                     If Ace.AccessMask = &HF01FF Then
                         'Validar si hay ACE de tipo ALLOW
-                        If Ace.AceType = 0 Then
+                        If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                             'VAlidar si el access mask es de tipo THIS OBJECT ONLY
                             AcePermission(0) = True
                             ' The comparison is to the exact value &H12, so an ACE with any extra
                             ' flag bit sets only the plain allow flag.
                             If Ace.AceFlags = &H12 Then AcePermission(2) = True
-                        ElseIf Ace.AceType = 1 Then
+                        ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                             AcePermission(1) = True
                             If Ace.AceFlags = &H12 Then AcePermission(3) = True
                         End If
@@ -186,12 +186,12 @@ Partial Public Class MailClass
                                 ' merely overlaps it is ignored here.
                                 If Not (Permision = &HF01FF) Then
                                     ' El Permiso no es control total, Validar si hay ACE de tipo ALLOW
-                                    If Ace.AceType = 0 Then
+                                    If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                         'Es una ACE Allow con THIS OBJECT ONLY 
                                         AcePermission(0) = True
                                         'es una ACE Allow con This objectandcontainer (se sabe que son contenedores cuando el permiso es diferente de control total
                                         If Ace.AceFlags = &H12 Then AcePermission(2) = True
-                                    ElseIf Ace.AceType = 1 Then
+                                    ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                         AcePermission(1) = True
                                         If Ace.AceFlags = &H12 Then AcePermission(3) = True
                                     End If
@@ -200,20 +200,20 @@ Partial Public Class MailClass
                                 ' For a request with a GUID, a plain allow or deny ACE counts
                                 ' whenever its mask overlaps the requested bits, whatever the
                                 ' GUID.
-                                If Ace.AceType = 0 Then
+                                If Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED Then
                                     AcePermission(0) = True
                                     If Ace.AceFlags = &H12 Then AcePermission(2) = True
-                                ElseIf Ace.AceType = 1 Then
+                                ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED Then
                                     AcePermission(1) = True
                                     If Ace.AceFlags = &H12 Then AcePermission(3) = True
                                     'Ver si es una ACE con permisos extendidos
-                                ElseIf Ace.AceType = 5 And Ace.objectType = Accion Then
+                                ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT And Ace.objectType = Accion Then
                                     'el permiso es hecho para este objeto
                                     AcePermission(0) = True
                                     ' Object ACEs of type 5 or 6 count only when objectType equals
                                     ' Accion as a string, so braces and letter case must match.
                                     If Ace.AceFlags = &H12 Then AcePermission(2) = True
-                                ElseIf Ace.AceType = 6 And Ace.objectType = Accion Then
+                                ElseIf Ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT And Ace.objectType = Accion Then
                                     AcePermission(1) = True
                                     If Ace.AceFlags = &H12 Then AcePermission(3) = True
                                 End If

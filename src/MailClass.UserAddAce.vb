@@ -128,9 +128,9 @@ Partial Public Class MailClass
         ' Only the exact, case-sensitive text "Allow" grants. Any other value, including empty,
         ' adds a deny entry. Types 0 and 1 are the plain allowed and denied ACE types.
         If (tipo = "Allow") Then
-            ace.AceType = 0
+            ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED
         Else
-            ace.AceType = 1
+            ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED
         End If
         ' Each named right turns the ACE into an object ACE: type 5 allows and 6 denies, and
         ' objectType limits the ACE to the GUID given. Without this branch the right would apply
@@ -138,110 +138,110 @@ Partial Public Class MailClass
         If (tipoAccess = "auth") Then
             ace.objectType = "{68B1D179-0D15-4D4F-AB71-46152E79A7BC}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "cPass") Then
             ace.objectType = "{AB721A53-1E2F-11D0-9819-00AA0040529B}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "recAs") Then
             ace.objectType = "{AB721A56-1E2F-11D0-9819-00AA0040529B}"
 
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "Rpass") Then
             ace.objectType = "{00299570-246D-11D0-A768-00AA006E0529}"
 
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "sendAs") Then
             ace.objectType = "{AB721A54-1E2F-11D0-9819-00AA0040529B}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "rest") Then
             ace.objectType = "{4C164200-20C0-11D0-A768-00AA006E0529}"
 
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "geninfo") Then
             ace.objectType = "{59BA2F42-79A2-11D0-9020-00C04FC2D3CF}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "membership") Then
             ace.objectType = "{BC0AC240-79A9-11D0-9020-00C04FC2D4CF}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "logon") Then
             ace.objectType = "{5F202010-79A5-11D0-9020-00C04FC2D4CF}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "pers") Then
             ace.objectType = "{77B5B886-944A-11D1-AEBD-0000F80367C1}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "phone") Then
             ace.objectType = "{E45795B2-9455-11D1-AEBD-0000F80367C1}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "public") Then
             ace.objectType = "{E48D0154-BCF8-11D1-8702-00C04FB96050}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "remote") Then
             ace.objectType = "{037088F8-0AE1-11D2-B422-00A0C968F939}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         ElseIf (tipoAccess = "web") Then
             ace.objectType = "{E45795B3-9455-11D1-AEBD-0000F80367C1}"
             If (tipo = "Allow") Then
-                ace.AceType = 5
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_ALLOWED_OBJECT
             Else
-                ace.AceType = 6
+                ace.AceType = ActiveDs.ADS_ACETYPE_ENUM.ADS_ACETYPE_ACCESS_DENIED_OBJECT
             End If
         End If
 
         ' &H2 is container inherit, so child objects inherit this entry.
-        ace.AceFlags = &H2
+        ace.AceFlags = ActiveDs.ADS_ACEFLAG_ENUM.ADS_ACEFLAG_INHERIT_ACE
         ' &H1 marks objectType as present, which the object ACE types 5 and 6 need.
-        ace.Flags = &H1
+        ace.Flags = ActiveDs.ADS_FLAGTYPE_ENUM.ADS_FLAG_OBJECT_TYPE_PRESENT
         ace.Trustee = trustee
         ' The steps run in this order: the ACL gets the ACE, then goes back into the descriptor,
         ' then the descriptor is assigned to the property. Only then does CommitChanges send the

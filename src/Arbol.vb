@@ -89,9 +89,8 @@ Public Class Arbol
     End Sub
 
     Private Sub Arbol_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' 116 is Keys.F5. KeyPreview is True in the designer, so the form sees the key before the
-        ' tree or grid does.
-        If e.KeyValue = 116 Then
+        ' KeyPreview is True in the designer, so the form sees F5 before the tree or grid does.
+        If e.KeyCode = Keys.F5 Then
             Dim node As New TreeNode
             Dim nombre_ou As String
             node = TreeView1.SelectedNode

@@ -31,7 +31,7 @@ Public Class Mover
             Next
         End If
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Mover_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TreeView1.Nodes.Clear()
         ' The root is keyed by Settings.ADRoot so the next line can find it by that key.
         TreeView1.Nodes.Add(Settings.ADRoot, Settings.userDNSDomain)

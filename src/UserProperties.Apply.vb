@@ -26,7 +26,7 @@ Partial Public Class UserProperties
                 ' written nor cleared, and the cache keeps its old value.
                 If FirstNameTextBox.Text() <> "" Then
                     ' Every error handler in this method follows the same pattern. It shows a
-                    ' message, appends an "Error:" line to Cambios, sets hayError to True, and
+                    ' message, appends an "Error:" line to Cambios, sets falloAlAplicar to True, and
                     ' shows only the page that holds the field, docked to fill. The method then
                     ' carries on with the next step, so one failure never stops the rest, and the
                     ' page left visible belongs to the last failure. A Catch ... When filter is
@@ -35,7 +35,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "givenName", FirstNameTextBox.Text())
                     Catch excep As Exception When FirstNameTextBox.Text() = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El nombre debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -50,7 +50,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el nombre al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -75,7 +75,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "sn", LastNameTextBox.Text())
                     Catch excep As Exception When LastNameTextBox.Text() = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Los apellidos deben tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Los apellidos deben tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -90,7 +90,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar los apellidos al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar los apellidos al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -119,7 +119,7 @@ Partial Public Class UserProperties
                         GenericClass.Rename(Usuario, FullNameTextBox.Text, "User")
                         NameLabel.Text = UserClass.GetUserProperty(Usuario, "cn")
                     Catch excep As Exception When FullNameTextBox.Text = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El nuevo nombre completo debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nuevo nombre completo debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -134,7 +134,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al renombrar al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al renombrar al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -169,7 +169,7 @@ Partial Public Class UserProperties
                         UserClass.SetUserProperty(Usuario, "DisplayName", DisplayNameTextBox.Text())
 
                     Catch excep As Exception When DisplayNameTextBox.Text() = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El nombre de display debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre de display debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -184,7 +184,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el nombre de display al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de display al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -213,7 +213,7 @@ Partial Public Class UserProperties
                         ' succeeded, so a failed address is tried again on the next Apply.
                         emailG = emailTextBox.Text
                     Catch excep As Exception When emailTextBox.Text() = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El campo email debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El campo email debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -228,7 +228,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el email al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el email al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -259,7 +259,7 @@ Partial Public Class UserProperties
                         Usuario = LogonNameTextBox.Text
                         UserClass.SetUserProperty(Usuario, "userPrincipalName", LogonNameTextBox.Text + "@" + Settings.userDNSDomain)
                     Catch excep As Exception When LogonNameTextBox.Text() = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El nombre de login debe tener algún valor " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nombre de login debe tener algún valor " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -274,7 +274,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el nombre de Login al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de Login al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -303,7 +303,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "physicalDeliveryOfficeName", OfficeTextBox.Text())
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el nombre de oficina al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el nombre de oficina al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -335,7 +335,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "description", DescriptionTextBox.Text())
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar la descripción al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar la descripción al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -365,7 +365,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "telephoneNumber", TelephoneTextBox.Text())
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar el teléfono al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar el teléfono al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -395,7 +395,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "wWWHomePage", WebTextBox.Text())
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al intentar asignar la web al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al intentar asignar la web al usuario " + excep.Message
                         Me.GeneralPanel.Visible = True
@@ -435,7 +435,7 @@ Partial Public Class UserProperties
                             MsgBox("La fecha en la que la cuenta puede expirar debe ser por lo menos mañana")
                         End If
                     Catch excep As Exception When ExDateTimePicker.Value < Today
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("La fecha debe ser posterior a la fecha de hoy " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: La fecha debe ser posterior a la fecha de hoy " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -450,7 +450,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al establecer la fecha de expiración de la cuenta del usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer la fecha de expiración de la cuenta del usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -477,7 +477,7 @@ Partial Public Class UserProperties
                         ' removed rather than set to a date.
                         UserClass.RemoveExpirationTime(Usuario)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al eliminar la fecha en la que expira la cuenta " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al eliminar la fecha en la que expira la cuenta " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -507,7 +507,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.DisableAccount(Usuario)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al deshabilitar el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al deshabilitar el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -528,7 +528,7 @@ Partial Public Class UserProperties
                     Try
                         GenericClass.EnableAccount(Usuario)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al habilitar el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al habilitar el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -557,7 +557,7 @@ Partial Public Class UserProperties
                         ' change earlier in this run is already taken into account.
                         UserClass.DontExpirePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al establecer que el password de la cuenta no expire " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer que el password de la cuenta no expire " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -579,7 +579,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.PasswordExpires(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al establecer que el password de la cuente expire " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error al establecer que el password de la cuente expire " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -603,7 +603,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.DenyChangePassword(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Se ha producido un error al denegar el cambio de password al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Se ha producido un error al denegar el cambio de password al usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -624,7 +624,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.AllowPasswordDenied(UserClass.getUserDirectoryEntry(Usuario))
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Se ha producido un error al permitir el cambio de password al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: Se ha producido un error al permitir el cambio de password al usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -653,7 +653,7 @@ Partial Public Class UserProperties
                         ' password at the next logon.
                         UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", 0)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -676,7 +676,7 @@ Partial Public Class UserProperties
                         ' lifts the forced change without changing the password.
                         UserClass.SetUserPropertyInt(Usuario, "pwdLastSet", -1)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al eliminar que el usuario tenga que cambiar el password en el siguiente acceso " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -703,7 +703,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.UnlockUser(Usuario)
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al desbloquear el usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al desbloquear el usuario " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -732,7 +732,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "profilePath", DirpefilTextBox.Text)
                         Catch excep As Exception When DirpefilTextBox.Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("La dirección del perfíl no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del perfíl no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -747,7 +747,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -783,7 +783,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "scriptPath", scriptdirTextBox.Text)
                         Catch excep As Exception When scriptdirTextBox.Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("La dirección del script no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del script no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -798,7 +798,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -843,7 +843,7 @@ Partial Public Class UserProperties
                             ' homeDrive is cleared because a local home path has no mapped drive.
                             UserClass.ClearUserProperty(Usuario, "homeDrive")
                         Catch excep As Exception When HlocPathTextBox.Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("La dirección del script no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección del script no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -859,7 +859,7 @@ Partial Public Class UserProperties
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
 
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al asignar la dirección del perfíl " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección del perfíl " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -894,7 +894,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserProperty(Usuario, "homeDirectory", TextBox3.Text)
                         Catch excep As Exception When TextBox3.Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("La dirección de la home no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La dirección de la home no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -911,7 +911,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception
                             MsgBox("Error al asignar la dirección de la home " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la home " + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.ProfilePanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -925,11 +925,11 @@ Partial Public Class UserProperties
                             Me.SecurityPanel.Visible = False
                         End Try
                         Try
-                            ' An empty drive box only shows a message and sets hayError.
+                            ' An empty drive box only shows a message and sets falloAlAplicar.
                             ' homeDirectory has already been written at this point.
                             If HConnComboBox1.Text = "" Then
                                 MsgBox("Elija la unidad que conectar")
-                                hayError = True
+                                falloAlAplicar = True
                             Else
                                 UserClass.SetUserProperty(Usuario, "homeDrive", HConnComboBox1.Text)
                                 ' The folder is checked with WMIClass.isDirectory only after the
@@ -941,7 +941,7 @@ Partial Public Class UserProperties
                                 End If
                             End If
                         Catch excep As Exception When HConnComboBox1.Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("La unidad de la home no puede ser un campo vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: La unidad de la home no puede ser un campo vacío " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -956,7 +956,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al asignar la unidad de la home " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al asignar la unidad de la home " + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -993,7 +993,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al asignar la dirección de la home " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la home " + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.ProfilePanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1023,7 +1023,7 @@ Partial Public Class UserProperties
                     Try
                         UserClass.SetUserProperty(Usuario, "mailNickName", AliasTextBox.Text)
                     Catch excep As Exception When AliasTextBox.Text = ""
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("El nick del mail no puede ser un campo vacío " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El nick del mail no puede ser un campo vacío " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -1038,7 +1038,7 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     Catch excep As Exception
-                        hayError = True
+                        falloAlAplicar = True
                         MsgBox("Error al asignar el nick del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar el nick del mail " + excep.Message
                         Me.GeneralPanel.Visible = False
@@ -1069,7 +1069,7 @@ Partial Public Class UserProperties
                     UserClass.ClearUserProperty(Usuario, "proxyAddresses")
                 Catch excep As Exception
 
-                    hayError = True
+                    falloAlAplicar = True
                     MsgBox("Error al eliminar las cuentas de correo del usuario para agregar las nuevas " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar las cuentas de correo del usuario para agregar las nuevas " + excep.Message
                     Me.GeneralPanel.Visible = False
@@ -1099,7 +1099,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", proxyaddrsUsr(i), j0)
                         Catch excep As Exception When proxyaddrsUsr(i) = ""
-                            hayError = True
+                            falloAlAplicar = True
                             ' CStr(i) in these messages is the zero-based position in the stored
                             ' proxyAddresses list, not in the list view.
                             MsgBox("Error, El mail no smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
@@ -1116,7 +1116,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al insertar el mail no smtp de la posición " + CStr(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al insertar el mail no smtp de la posición " + CStr(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1147,7 +1147,7 @@ Partial Public Class UserProperties
                         Try
                             UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "SMTP:" + Me.emailListView.Items(i).Text, j0)
                         Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error, El mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: El mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1162,7 +1162,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al insertar el mail smtp primario de la posición " + CStr(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp primario de la posición " + CStr(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1183,7 +1183,7 @@ Partial Public Class UserProperties
                             ' matches the "SMTP:" entry just inserted.
                             UserClass.SetUserProperty(Usuario, "mail", emailTextBox.Text())
                         Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1198,7 +1198,7 @@ Partial Public Class UserProperties
                             Me.MemberOfPanel.Visible = False
                             Me.SecurityPanel.Visible = False
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error, al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al actualizar el mail primario en el atributo mail con el mail smtp primario de la posición " + CStr(i) + "es un string vacio" + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -1224,7 +1224,7 @@ Partial Public Class UserProperties
                             Try
                                 UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, j0)
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                                hayError = True
+                                falloAlAplicar = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1239,7 +1239,7 @@ Partial Public Class UserProperties
                                 Me.MemberOfPanel.Visible = False
                                 Me.SecurityPanel.Visible = False
                             Catch excep As Exception
-                                hayError = True
+                                falloAlAplicar = True
                                 MsgBox("Error al insertar el mail smtp de la posición " + CStr(i) + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp de la posición " + CStr(i) + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1261,7 +1261,7 @@ Partial Public Class UserProperties
                             Try
                                 UserClass.SetUserPropertyInsert(Usuario, "proxyAddresses", "smtp:" + Me.emailListView.Items(i).Text, j0)
                             Catch excep As Exception When Me.emailListView.Items(i).Text = ""
-                                hayError = True
+                                falloAlAplicar = True
                                 MsgBox("Error, El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: El mail smtp de la posición " + CStr(i) + "es un string vacio" + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1276,7 +1276,7 @@ Partial Public Class UserProperties
                                 Me.MemberOfPanel.Visible = False
                                 Me.SecurityPanel.Visible = False
                             Catch excep As Exception
-                                hayError = True
+                                falloAlAplicar = True
                                 MsgBox("Error al insertar el mail smtp de la posición " + CStr(i) + excep.Message)
                                 Cambios = Cambios + vbCrLf + "Error: al insertar el mail smtp de la posición " + CStr(i) + excep.Message
                                 Me.GeneralPanel.Visible = False
@@ -1331,7 +1331,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1351,7 +1351,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1371,7 +1371,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1391,7 +1391,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1411,7 +1411,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1431,7 +1431,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1451,7 +1451,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1471,7 +1471,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al establecer los servicios móviles" + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al establecer los servicios móviles" + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1494,7 +1494,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que eliminar los protocolos para asignarle nuevos " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1509,7 +1509,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al eliminar los protocolos del usuario para asignar los nuevos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar los protocolos del usuario para asignar los nuevos " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1540,7 +1540,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1555,7 +1555,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1579,7 +1579,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1594,7 +1594,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1617,7 +1617,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception When Usuario = ""
                     MsgBox("No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: No se sabe cual es el usuario al que se le van a asignar los protocolos " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1632,7 +1632,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al asignar los protocolos al usuario " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al asignar los protocolos al usuario " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.EchGenFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1662,7 +1662,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception When SimpleDisplayNameTextBox.Text = ""
                         MsgBox("El simple display no puede ser un campo vacio " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: El simple display no puede ser un campo vacio " + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1677,7 +1677,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al asignar el simple display al usuario " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al asignar el simple display al usuario " + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1709,7 +1709,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al extablecer que la dirección de correo se esconda entre los destinatarios del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al extablecer que la dirección de correo se esconda entre los destinatarios del mail " + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1730,7 +1730,7 @@ Partial Public Class UserProperties
                     Catch excep As Exception
                         MsgBox("Error al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " + excep.Message)
                         Cambios = Cambios + vbCrLf + "Error: al extablecer que la dirección de correo no se esconda entre los destinatarios del mail " + excep.Message
-                        hayError = True
+                        falloAlAplicar = True
                         Me.GeneralPanel.Visible = False
                         Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                         Me.AccountPanel.Visible = False
@@ -1757,7 +1757,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al establecer la prioridad de X400 " + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al establecer la prioridad de X400 " + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.ExchAdvFeaturesPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1800,7 +1800,7 @@ Partial Public Class UserProperties
                     ' from MemberAccessException, must stay above MemberAccessException.
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1815,7 +1815,7 @@ Partial Public Class UserProperties
                 Catch excep As System.FieldAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1830,7 +1830,7 @@ Partial Public Class UserProperties
                 Catch excep As System.MemberAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1845,7 +1845,7 @@ Partial Public Class UserProperties
                 Catch excep As System.UnauthorizedAccessException
                     MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1860,7 +1860,7 @@ Partial Public Class UserProperties
                 Catch excep As Exception
                     MsgBox("Error al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                     Cambios = Cambios + vbCrLf + "Error: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                    hayError = True
+                    falloAlAplicar = True
                     Me.GeneralPanel.Visible = False
                     Me.MemberOfPanel.Dock = DockStyle.Fill
                     Me.AccountPanel.Visible = False
@@ -1898,7 +1898,7 @@ Partial Public Class UserProperties
                             ' not stop the others from being joined.
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1913,7 +1913,7 @@ Partial Public Class UserProperties
                         Catch excep As System.FieldAccessException
                             MsgBox("Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error, por falta de permisos, al añadir el usuario al grupo " + group1 + " " + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1928,7 +1928,7 @@ Partial Public Class UserProperties
                         Catch excep As System.MemberAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1943,7 +1943,7 @@ Partial Public Class UserProperties
                         Catch excep As System.UnauthorizedAccessException
                             MsgBox("Error, por falta de permisos, al eliminar los grupos de los que es miembro el usuario para posteriormente insertar los nuevos" + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error por falta de permisos: al eliminar los grupos de los que es miembro el equipo para posteriormente insertar los nuevos" + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1958,7 +1958,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception When dngr = ""
                             MsgBox("Error el Grupo al que se quiere añadir el usuario no pude ser vacío " + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: el Grupo al que se quiere añadir el usuario no pude ser vacío " + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -1973,7 +1973,7 @@ Partial Public Class UserProperties
                         Catch excep As Exception
                             MsgBox("Error al añadir el usuario al grupo " + group1)
                             Cambios = Cambios + vbCrLf + "Error: al añadir el usuario al grupo " + GroupsListView.Items(i).SubItems(0).Text + excep.Message
-                            hayError = True
+                            falloAlAplicar = True
                             Me.GeneralPanel.Visible = False
                             Me.MemberOfPanel.Dock = DockStyle.Fill
                             Me.AccountPanel.Visible = False
@@ -2030,7 +2030,7 @@ Partial Public Class UserProperties
                                             ' is named by the text of row g of PermisListView.
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                         Catch excep As Exception
-                                            hayError = True
+                                            falloAlAplicar = True
                                             MsgBox("Error al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message)
                                             Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message
                                             Me.GeneralPanel.Visible = False
@@ -2049,7 +2049,7 @@ Partial Public Class UserProperties
                                         Try
                                             MailClass.AddAceToDaclUserNT(UsersGroupsListView.Items(i).Text, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                         Catch excep As Exception
-                                            hayError = True
+                                            falloAlAplicar = True
                                             MsgBox("Error al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message)
                                             Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + UsersGroupsListView.Items(i).Text + excep.Message
                                             Me.GeneralPanel.Visible = False
@@ -2117,7 +2117,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.AddAceToDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                     Catch excep As Exception
-                                        hayError = True
+                                        falloAlAplicar = True
                                         MsgBox("Error al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2140,7 +2140,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.RemoveAceFromDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "Allow")
                                     Catch excep As Exception
-                                        hayError = True
+                                        falloAlAplicar = True
                                         MsgBox("Error al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2166,7 +2166,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.AddAceToDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                     Catch excep As Exception
-                                        hayError = True
+                                        falloAlAplicar = True
                                         MsgBox("Error al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al asignar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2192,7 +2192,7 @@ Partial Public Class UserProperties
                                     Try
                                         MailClass.RemoveAceFromDaclUserNT(TodosPermisos(k).usuario, DN, PermisListView.Items(g).SubItems(0).Text, "deny")
                                     Catch excep As Exception
-                                        hayError = True
+                                        falloAlAplicar = True
                                         MsgBox("Error al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message)
                                         Cambios = Cambios + vbCrLf + "Error: al quitar permisos para el usuario a " + TodosPermisos(k).usuario + excep.Message
                                         Me.GeneralPanel.Visible = False
@@ -2254,7 +2254,7 @@ Partial Public Class UserProperties
                             ' Lo aplicamos al objeto
                             MailClass.RemoveAces(UsersToRemove(i), Usuario)
                         Catch excep As Exception
-                            hayError = True
+                            falloAlAplicar = True
                             MsgBox("Error al quitar todos los permisos para el usuario a " + UsersToRemove(i) + excep.Message)
                             Cambios = Cambios + vbCrLf + "Error: al quitar todos los permisos para el usuario a " + UsersToRemove(i) + excep.Message
                             Me.GeneralPanel.Visible = False
@@ -2281,7 +2281,7 @@ Partial Public Class UserProperties
             ' gathered in Cambios are not written, only the exception message.
             GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", Cambios, False, MessageBoxIcon.Information)
             ' Apply is disabled after every run, including runs where single steps failed. Those
-            ' failures are reported only through the message boxes, the log lines and hayError.
+            ' failures are reported only through the message boxes, the log lines and falloAlAplicar.
             Me.ApplyButton.Enabled = False
             Me.Cursor = Cursors.Default
             ' Arbol is told the properties dialog has finished only on this path. The outer Catch

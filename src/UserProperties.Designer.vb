@@ -53,7 +53,7 @@ Partial Class UserProperties
     Private usersadd As Boolean = False
     Private permisChange As Boolean = False
     Private PrimeraSeguridad As Boolean = False
-    Private hayError As Boolean = False
+    Private falloAlAplicar As Boolean = False
     Public UserDname As String
 
     Public Sub New()

@@ -384,11 +384,9 @@ Public Class Arbol
     End Sub
 
     ' Mono's DataGridView never raises CellContextMenuStripNeeded: there a right click on a row
-    ' shows the menu that handler builds. Mono leaves moved items drawn by their last strip, so
-    ' that strip lets them go first.
+    ' shows the menu that handler builds.
     Private Sub DataGridView1_CellMouseClick(sender As Object, e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseClick
         If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
-            If strip IsNot Nothing Then strip.Items.Clear()
             Dim args As New DataGridViewCellContextMenuStripNeededEventArgs(e.ColumnIndex, e.RowIndex)
             DataGridView1_CellContextMenuStripNeeded(DataGridView1, args)
             If args.ContextMenuStrip IsNot Nothing Then args.ContextMenuStrip.Show(Cursor.Position)

@@ -64,9 +64,8 @@ Public Class IExplorer
             excepciones = datosProxy(2)
             If datosProxy(2).Contains(";<local>") Then
                 local = True
-                ' This takes ";<local>" out of the list before
-                ' showing it. For example, "*.corp;<local>" is shown as "*.corp". The marker is
-                ' added back on save when local is True.
+                ' This takes ";<local>" out of the list before showing it. For example, "*.corp;<local>"
+                ' is shown as "*.corp". The marker is added back on save when local is True.
                 excepciones = excepciones.Replace(";<local>", "")
             End If
 

@@ -390,7 +390,6 @@ Public Class groupClass
                             ' above.
                             Dim otmpMember As List(Of String) = GetGroupMembers(GruporAusar)
 
-
                             Try
                                 ' Adds the DN of the copy to each direct parent of the source, so
                                 ' the copy ends up with the same direct memberships. The Count

@@ -1,4 +1,4 @@
-/* Stand-in for the Windows sign-in calls (advapi32 LogonUserA, DuplicateToken; kernel32 CloseHandle; user32 DestroyIcon): signs nobody in. */
+/* Stand-in for the Windows API calls the program makes (advapi32 LogonUserA, DuplicateToken; kernel32 CloseHandle; user32 DestroyIcon): signs nobody in, frees nothing. */
 #include <unistd.h>
 #include <stdint.h>
 

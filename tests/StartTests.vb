@@ -23,7 +23,7 @@ Public Class StartTests
         Dim conf = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Conf", "Conf.txt")
         Dim text = File.ReadAllBytes(conf), server = WindowsApplication1.Settings.ldapServerName
         Try
-            File.WriteAllBytes(conf, {13, 10}.Select(Function(b) CByte(b)).Concat(text).ToArray())
+            File.WriteAllBytes(conf, New Byte() {13, 10}.Concat(text).ToArray())
             WindowsApplication1.Settings.ldapServerName = ""
             WindowsApplication1.My.MyProject.Forms.AdminTool.Show()
             Same("localhost", WindowsApplication1.Settings.ldapServerName, "server")

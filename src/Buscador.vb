@@ -21,7 +21,7 @@ Public Class Buscador
         Me.Cursor = Cursors.WaitCursor
         Try
             Dim Conexion As New DirectoryServices.DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & dn, Settings.adminLogon, Settings.adminPassword, DirectoryServices.AuthenticationTypes.Secure)
-            Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+            Conexion.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
             Dim buscador As New DirectoryServices.DirectorySearcher(Conexion)
             ' The typed text is escaped, so only the trailing "*" is a wildcard: a prefix match.
             Dim valor As String = NombreTextBox.Text.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")

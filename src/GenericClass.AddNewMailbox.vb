@@ -85,7 +85,7 @@ Partial Public Class GenericClass
         Dim rootdse As New DirectoryEntry("LDAP://RootDSE")
         rootdse.Username = Settings.adminLogon
         rootdse.Password = Settings.adminPassword
-        rootdse.AuthenticationType = AuthenticationTypes.Delegation
+        rootdse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim strConfigFldr As String = "LDAP://" + _
         rootdse.Properties("configurationNamingContext").Value
@@ -191,7 +191,7 @@ Partial Public Class GenericClass
         Dim rootdse As New DirectoryEntry("LDAP://RootDSE")
         rootdse.Username = Settings.adminLogon
         rootdse.Password = Settings.adminPassword
-        rootdse.AuthenticationType = AuthenticationTypes.Delegation
+        rootdse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim strConfigFldr As String = "LDAP://" + _
         rootdse.Properties("configurationNamingContext").Value
@@ -261,7 +261,7 @@ Partial Public Class GenericClass
         Dim rootdse As New DirectoryEntry("LDAP://RootDSE")
         rootdse.Username = Settings.adminLogon
         rootdse.Password = Settings.adminPassword
-        rootdse.AuthenticationType = AuthenticationTypes.Delegation
+        rootdse.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim strConfigFldr As String = "LDAP://" + _
         rootdse.Properties("configurationNamingContext").Value
@@ -287,7 +287,7 @@ Partial Public Class GenericClass
             ' legacyExchangeDN is read.
             server.Username = Settings.adminLogon
             server.Password = Settings.adminPassword
-            server.AuthenticationType = AuthenticationTypes.Delegation
+            server.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Return server.Properties("legacyExchangeDN").Value
             End Using
         Catch ex1 As FormatException

@@ -47,7 +47,7 @@ Partial Public Class GenericClass
 
             newOU.Username = adminLogon
             newOU.Password = adminPassword
-            newOU.AuthenticationType = AuthenticationTypes.Delegation
+            newOU.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The account is created as a direct child of the container found above. Nothing is
             ' written until CommitChanges.
@@ -93,6 +93,10 @@ Partial Public Class GenericClass
             MsgBox("El equipo " & NewComputerName & "ya existe")
         Else
             CreateComputer(NewComputerName, OU_AC)
+            If Not ComputerExists(NewComputerName) Then
+                MsgBox("Error al crear al equipo.")
+                Exit Sub
+            End If
 
             ' The copy is created and checked for existence without "$". Every later lookup goes
             ' by sAMAccountName, which does carry the "$".
@@ -202,7 +206,7 @@ Partial Public Class GenericClass
         Dim de As DirectoryEntry = New DirectoryEntry()
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ''Crear un objeto directorySearcher con el objeto Directory Entry
 
         Dim ds As DirectorySearcher = New DirectorySearcher(de)
@@ -257,7 +261,7 @@ Partial Public Class GenericClass
         Dim de As DirectoryEntry = New DirectoryEntry()
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ''Crear un objeto directorySearcher con el objeto Directory Entry
         Dim ds As DirectorySearcher = New DirectorySearcher(de)
         ''Filtrar los resultados obtenidos

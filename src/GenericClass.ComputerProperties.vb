@@ -399,11 +399,11 @@ Partial Public Class GenericClass
         Else
             Dim UserEntry As DirectoryEntry = New DirectoryEntry(results(0).Path)
             Dim bytes As Byte() = New Byte(7) {}
-            ' The value is read and used here, before the Try and before the Nothing check below,
-            ' so exceptions from this step reach the caller.
+            ' The value is read here, before the Try, so exceptions from this step reach the
+            ' caller. A missing value gives zeros here and "" from the Nothing check below.
             Dim lgInt As ActiveDs.IADsLargeInteger = CType(UserEntry.Properties(CProperty).Value, ActiveDs.IADsLargeInteger)
-            Dim Lowpart As Integer = lgInt.LowPart
-            Dim HighPart As Integer = lgInt.HighPart
+            Dim Lowpart As Integer = If(lgInt Is Nothing, 0, lgInt.LowPart)
+            Dim HighPart As Integer = If(lgInt Is Nothing, 0, lgInt.HighPart)
             ' LowPart is a signed Integer, so adding it to HighPart * 2^32 would sign-extend it.
             ' Copying the raw bytes makes it count as unsigned. For example, HighPart 1 with
             ' LowPart -1 gives bytes FF FF FF FF 01 00 00 00, which is 4294967296 + 4294967295 =

@@ -23,7 +23,7 @@ Partial Public Class GenericClass
         deSrv.Password = Settings.adminPassword
         ' The admin logon and password from Settings are used for every bind in this class,
         ' and delegation is enabled on each connection.
-        deSrv.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        deSrv.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Try
             'Crea un objeto buscador
             deSrch = New System.DirectoryServices.DirectorySearcher(deSrv)
@@ -75,7 +75,7 @@ Partial Public Class GenericClass
         deSrv = New System.DirectoryServices.DirectoryEntry("LDAP://RootDSE")
         deSrv.Username = Settings.adminLogon
         deSrv.Password = Settings.adminPassword
-        deSrv.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        deSrv.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         ' Exchange server objects live in the configuration partition and not in the domain
         ' partition, so the search starts from the configurationNamingContext read from
         ' RootDSE.
@@ -134,11 +134,12 @@ Partial Public Class GenericClass
         Dim deCR As New DirectoryEntry()
         deCR.Username = Settings.adminLogon
         deCR.Password = Settings.adminPassword
-        deCR.AuthenticationType = AuthenticationTypes.Delegation
+        deCR.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsCR As New DirectorySearcher(deCR)
-        ' The canonical name is escaped so that characters such as * or ( inside it cannot
-        ' change the structure of the filter.
-        dsCR.Filter = "(&(canonicalName=" & EscapeLdapFilter(Name) & "))"
+        ' canonicalName is constructed, so the directory cannot filter on it: the search is by the
+        ' last part of the canonical name, escaped so that characters such as * or ( inside it
+        ' cannot change the structure of the filter.
+        dsCR.Filter = "(&(name=" & EscapeLdapFilter(Name.Substring(Name.LastIndexOf("/"c) + 1)) & "))"
         dsCR.SearchScope = SearchScope.Subtree  'Busca en todos los subarboles
         Dim ResultCR As SearchResult
         Dim colResultsCR As SearchResultCollection = dsCR.FindAll()
@@ -149,12 +150,15 @@ Partial Public Class GenericClass
             Return ""
         Else
             Try
-                ' Only the first result is used. If several objects match, which one comes
-                ' first depends on the order the server returns them in.
-                ResultCR = colResultsCR(0)
-                If Not (ResultCR.GetDirectoryEntry().Properties("distinguishedName").Value Is Nothing) Then
-                    Return ResultCR.GetDirectoryEntry().Properties("distinguishedName").Value.ToString()
-                End If
+                ' Several objects may share that name; the one whose canonical name is the one
+                ' asked for is used.
+                For Each ResultCR In colResultsCR
+                    Dim entradaCR As DirectoryEntry = ResultCR.GetDirectoryEntry()
+                    entradaCR.RefreshCache(New String() {"canonicalName"})
+                    If CStr(entradaCR.Properties("canonicalName").Value) = Name AndAlso Not (entradaCR.Properties("distinguishedName").Value Is Nothing) Then
+                        Return entradaCR.Properties("distinguishedName").Value.ToString()
+                    End If
+                Next
                 Return ""
 
             Catch exformat As System.FormatException
@@ -184,7 +188,7 @@ Partial Public Class GenericClass
         Dim deCR As New DirectoryEntry()
         deCR.Username = Settings.adminLogon
         deCR.Password = Settings.adminPassword
-        deCR.AuthenticationType = AuthenticationTypes.Delegation
+        deCR.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsCR As New DirectorySearcher(deCR)
         ' The distinguished name is escaped before it goes into the filter, so a name with
         ' parentheses still matches as a literal.
@@ -234,7 +238,7 @@ Partial Public Class GenericClass
         Dim deCR As New DirectoryEntry()
         deCR.Username = Settings.adminLogon
         deCR.Password = Settings.adminPassword
-        deCR.AuthenticationType = AuthenticationTypes.Delegation
+        deCR.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsCR As New DirectorySearcher(deCR)
         ' The logon name is escaped, so a name containing * matches only that literal name and
         ' is not used as a wildcard.

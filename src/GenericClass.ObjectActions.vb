@@ -38,7 +38,7 @@ Partial Public Class GenericClass
         de.Password = Settings.adminPassword
         ' Binding is deferred until the first property read, so this setting replaces Secure from
         ' the constructor before any connection is made.
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Try
             ' Only the exception types listed below are handled here; any other error raised by
             ' the read reaches the caller.
@@ -84,7 +84,7 @@ Partial Public Class GenericClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim search As New System.DirectoryServices.DirectorySearcher()
         search.SearchRoot = entry
         ' A single-term AND matches the same objects as the bare term.
@@ -116,7 +116,7 @@ Partial Public Class GenericClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim search As New System.DirectoryServices.DirectorySearcher()
         search.SearchRoot = entry
         search.Filter = "(&(sAMAccountName=" & EscapeLdapFilterValue(Name) & "))"
@@ -129,7 +129,7 @@ Partial Public Class GenericClass
             Dim user As DirectoryEntry = New DirectoryEntry(results(0).Path)
             user.Username = Settings.adminLogon
             user.Password = Settings.adminPassword
-            user.AuthenticationType = AuthenticationTypes.Delegation
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim dn As String = user.Properties("distinguishedName").Value
             Dim path As String = user.Properties("distinguishedName").Value
@@ -170,7 +170,7 @@ Partial Public Class GenericClass
         Dim dirEntry As DirectoryEntry = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & OU)
         dirEntry.Username = Settings.adminLogon
         dirEntry.Password = Settings.adminPassword
-        dirEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim search As New DirectorySearcher
         Dim removeEntry As DirectoryEntry
 
@@ -221,7 +221,7 @@ Partial Public Class GenericClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ADSearch As New DirectorySearcher(entry)
 
@@ -235,7 +235,7 @@ Partial Public Class GenericClass
         Dim groupEntry As New DirectoryEntry(result.Path)
         groupEntry.Username = Settings.adminLogon
         groupEntry.Password = Settings.adminPassword
-        groupEntry.AuthenticationType = AuthenticationTypes.Delegation
+        groupEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' primaryGroupToken is computed by the directory and is not loaded by a plain property
         ' read, so it has to be requested by name before it is read.
@@ -253,7 +253,7 @@ Partial Public Class GenericClass
         Dim myUserEntry As New DirectoryEntry(resultado.Path)
         myUserEntry.Username = Settings.adminLogon
         myUserEntry.Password = Settings.adminPassword
-        myUserEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myUserEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' primaryGroupID takes the token read from the group, not the group's name or path.
         myUserEntry.Properties("primaryGroupID").Value = grupoToken
         Try
@@ -281,7 +281,7 @@ Partial Public Class GenericClass
         Dim entry As New DirectoryEntry
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim ADSearch As New DirectorySearcher(entry)
         Dim ADSearch2 As New DirectorySearcher(entry)
 
@@ -323,7 +323,7 @@ Partial Public Class GenericClass
                         Next
 
                     End If
-                Else
+                ElseIf myUserEntry.Properties("member").Value.ToString = userToRemove Then
                     myUserEntry.Properties("member").Clear()
                 End If
                 Try
@@ -346,7 +346,7 @@ Partial Public Class GenericClass
         Dim de As New DirectoryEntry
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim ADSearch As New DirectorySearcher(de)
         ADSearch.Filter = "(sAMAccountName=" & EscapeLdapFilterValue(UserName) & ")"
         ADSearch.SearchScope = DirectoryServices.SearchScope.Subtree
@@ -359,7 +359,7 @@ Partial Public Class GenericClass
             Dim myUserEntry As New DirectoryEntry(resultados(0).Path)
             myUserEntry.Username = Settings.adminLogon
             myUserEntry.Password = Settings.adminPassword
-            myUserEntry.AuthenticationType = AuthenticationTypes.Delegation
+            myUserEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' Clearing only marks the attribute for removal locally; nothing changes on the server
             ' until CommitChanges.
             myUserEntry.Properties(UserProperty).Clear()

@@ -139,7 +139,7 @@ Partial Public Class GenericClass
         Dim searchRoot As New DirectoryEntry("LDAP://RootDSE")
         searchRoot.Username = Settings.adminLogon
         searchRoot.Password = Settings.adminPassword
-        searchRoot.AuthenticationType = AuthenticationTypes.Delegation
+        searchRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim deDom As DirectoryEntry = Nothing
         Dim ruta As String
@@ -201,7 +201,7 @@ Partial Public Class GenericClass
         Dim searchRoot As New DirectoryEntry("LDAP://RootDSE")
         searchRoot.Username = Settings.adminLogon
         searchRoot.Password = Settings.adminPassword
-        searchRoot.AuthenticationType = AuthenticationTypes.Delegation
+        searchRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim deDom As DirectoryEntry = Nothing
         Dim ruta As String

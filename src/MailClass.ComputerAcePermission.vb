@@ -17,7 +17,7 @@ Partial Public Class MailClass
         e = New DirectoryEntry
         e.Username = WindowsApplication1.Settings.adminLogon
         e.Password = WindowsApplication1.Settings.adminPassword
-        e.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        e.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Dim HAVEACE(3) As Boolean
         HAVEACE(0) = False
         HAVEACE(1) = False
@@ -197,7 +197,7 @@ Partial Public Class MailClass
         Dim en1 As New DirectoryEntry
         en1.Username = WindowsApplication1.Settings.adminLogon
         en1.Password = WindowsApplication1.Settings.adminPassword
-        en1.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        en1.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Dim en2 As DirectoryEntry
         Dim search2 As New DirectorySearcher(en1)
         ' The backslash is escaped first so that the backslashes added by the later replacements
@@ -228,7 +228,7 @@ Partial Public Class MailClass
         en2 = New DirectoryEntry(src2(0).Path)
         en2.Username = WindowsApplication1.Settings.adminLogon
         en2.Password = WindowsApplication1.Settings.adminPassword
-        en2.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        en2.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Exchangemb = en2.NativeObject
         SD = Exchangemb.MailboxRights
         dacl = SD.DiscretionaryAcl

@@ -9,7 +9,7 @@ Partial Public Class MailClass
         Dim adminentry As New DirectoryEntry
         adminentry.Username = Settings.adminLogon
         adminentry.Password = Settings.adminPassword
-        adminentry.AuthenticationType = AuthenticationTypes.Delegation
+        adminentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim userentry As DirectoryEntry
         Dim grupos As New List(Of String)
@@ -80,7 +80,7 @@ Partial Public Class MailClass
         userentry = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
         userentry.Username = Settings.adminLogon
         userentry.Password = Settings.adminPassword
-        userentry.AuthenticationType = AuthenticationTypes.Delegation
+        userentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sd As ActiveDs.IADsSecurityDescriptor
         sd = userentry.Properties("ntSecurityDescriptor").Value()
@@ -142,7 +142,7 @@ Partial Public Class MailClass
         Dim adminentry As New DirectoryEntry
         adminentry.Username = Settings.adminLogon
         adminentry.Password = Settings.adminPassword
-        adminentry.AuthenticationType = AuthenticationTypes.Delegation
+        adminentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' An entry with no path binds to the default domain, and the subtree search covers the
         ' whole domain.
         Dim seaMBX As New DirectorySearcher(adminentry)
@@ -181,7 +181,7 @@ Partial Public Class MailClass
         adminentry.Dispose()
         mailUsers.Username = Settings.adminLogon
         mailUsers.Password = Settings.adminPassword
-        mailUsers.AuthenticationType = AuthenticationTypes.Delegation
+        mailUsers.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim MAPIMBX As CDOEXM.IExchangeMailbox
         ' Mailbox rights come from the Exchange mailbox interface, not from ntSecurityDescriptor.
         MAPIMBX = mailUsers.NativeObject
@@ -221,7 +221,7 @@ Partial Public Class MailClass
         Dim adminentry As New DirectoryEntry
         adminentry.Username = Settings.adminLogon
         adminentry.Password = Settings.adminPassword
-        adminentry.AuthenticationType = AuthenticationTypes.Delegation
+        adminentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sea As New DirectorySearcher(adminentry)
         ' Here logonU is a logon name and is looked up, unlike the path form used in the NT
@@ -262,7 +262,7 @@ Partial Public Class MailClass
         adminentry.Dispose()
         userentry.Username = Settings.adminLogon
         userentry.Password = Settings.adminPassword
-        userentry.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        userentry.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Dim MAPIMBX As CDOEXM.IExchangeMailbox
         MAPIMBX = userentry.NativeObject
         Dim sec As ActiveDs.SecurityDescriptor
@@ -307,7 +307,7 @@ Partial Public Class MailClass
         Dim adminentry As New DirectoryEntry
         adminentry.Username = Settings.adminLogon
         adminentry.Password = Settings.adminPassword
-        adminentry.AuthenticationType = AuthenticationTypes.Delegation
+        adminentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim userentry As DirectoryEntry
         Dim grupos As New List(Of String)
@@ -345,7 +345,7 @@ Partial Public Class MailClass
         userentry = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
         userentry.Username = Settings.adminLogon
         userentry.Password = Settings.adminPassword
-        userentry.AuthenticationType = AuthenticationTypes.Delegation
+        userentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sd As ActiveDs.IADsSecurityDescriptor
         sd = userentry.Properties("ntSecurityDescriptor").Value()

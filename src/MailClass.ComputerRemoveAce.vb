@@ -22,7 +22,7 @@ Partial Public Class MailClass
         Dim dsEntry As New DirectoryEntry
         dsEntry.Username = adminLogon
         dsEntry.Password = adminPassword
-        dsEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dsEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim newComputer As DirectoryEntry
         Dim GuidFound As String
         Dim accessMask As Object
@@ -101,7 +101,7 @@ Partial Public Class MailClass
 
         newComputer.Username = adminLogon
         newComputer.Password = adminPassword
-        newComputer.AuthenticationType = AuthenticationTypes.Delegation
+        newComputer.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' Edits to dacl only reach the directory after sd is assigned back to the property and
         ' CommitChanges succeeds.
         Dim sd As ActiveDs.IADsSecurityDescriptor = newComputer.Properties("ntSecurityDescriptor").Value
@@ -200,7 +200,7 @@ Partial Public Class MailClass
         Dim dsEntry As New DirectoryEntry
         dsEntry.Username = adminLogon
         dsEntry.Password = adminPassword
-        dsEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dsEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mbxpermissions_prop As ActiveDs.SecurityDescriptor
         Dim mbxacl_dacl As ActiveDs.AccessControlList
 
@@ -310,7 +310,7 @@ Partial Public Class MailClass
         Dim dsEntry As New DirectoryEntry
         dsEntry.Username = adminLogon
         dsEntry.Password = adminPassword
-        dsEntry.AuthenticationType = AuthenticationTypes.Delegation
+        dsEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim searcher As New DirectorySearcher(dsEntry)
         searcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(Group) & "))"
         searcher.SearchScope = DirectoryServices.SearchScope.Subtree

@@ -15,7 +15,7 @@ Partial Public Class MailClass
         Dim df As New DirectoryEntry()
         df.Username = Settings.adminLogon
         df.Password = Settings.adminPassword
-        df.AuthenticationType = AuthenticationTypes.Delegation
+        df.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim de As DirectoryServices.DirectoryEntry
         Try
 

@@ -77,7 +77,7 @@ Partial Public Class MailClass
 
             configEntry.Username = Settings.adminLogon
             configEntry.Password = Settings.adminPassword
-            configEntry.AuthenticationType = AuthenticationTypes.Delegation
+            configEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Exchange admin groups sit in the configuration partition, not the domain, so the
             ' search root is taken from RootDSE's configurationNamingContext.
@@ -121,7 +121,7 @@ Partial Public Class MailClass
 
             GroupEntry.Username = Settings.adminLogon
             GroupEntry.Password = Settings.adminPassword
-            GroupEntry.AuthenticationType = AuthenticationTypes.Delegation
+            GroupEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             sAMAccountname = CType(GroupEntry.Properties("sAMAccountname").Value, String)
 
@@ -129,7 +129,7 @@ Partial Public Class MailClass
 
             VariousGroup.Username = Settings.adminLogon
             VariousGroup.Password = Settings.adminPassword
-            VariousGroup.AuthenticationType = AuthenticationTypes.Delegation
+            VariousGroup.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             'set the properties
@@ -182,7 +182,7 @@ Partial Public Class MailClass
 
             searchEntry.Username = Settings.adminLogon
             searchEntry.Password = Settings.adminPassword
-            searchEntry.AuthenticationType = AuthenticationTypes.Delegation
+            searchEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             searcher = New DirectorySearcher
 
@@ -214,7 +214,7 @@ Partial Public Class MailClass
 
             VariousGroup.Username = Settings.adminLogon
             VariousGroup.Password = Settings.adminPassword
-            VariousGroup.AuthenticationType = AuthenticationTypes.Delegation
+            VariousGroup.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             VariousGroupName = CType(VariousGroup.Properties("sAMAccountname").Value, String)
 
@@ -257,7 +257,7 @@ Partial Public Class MailClass
 
         searchEntry.Username = Settings.adminLogon
         searchEntry.Password = Settings.adminPassword
-        searchEntry.AuthenticationType = AuthenticationTypes.Delegation
+        searchEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         searcher = New DirectorySearcher
 
@@ -321,7 +321,7 @@ Partial Public Class MailClass
 
             mailRecipient.Username = Settings.adminLogon
             mailRecipient.Password = Settings.adminPassword
-            mailRecipient.AuthenticationType = AuthenticationTypes.Delegation
+            mailRecipient.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' A size of -1 clears the attribute. Any other value, including 0 or a negative
             ' number, is stored exactly as given.
@@ -390,7 +390,7 @@ Partial Public Class MailClass
 
             mailRecipient.Username = Settings.adminLogon
             mailRecipient.Password = Settings.adminPassword
-            mailRecipient.AuthenticationType = AuthenticationTypes.Delegation
+            mailRecipient.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' As with the sending limit, -1 clears the attribute and every other value is stored
             ' as given.
@@ -456,7 +456,7 @@ Partial Public Class MailClass
 
             mailGroup.Username = Settings.adminLogon
             mailGroup.Password = Settings.adminPassword
-            mailGroup.AuthenticationType = AuthenticationTypes.Delegation
+            mailGroup.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             If (size = -1) Then
                 mailGroup.Properties("delivContLength").Value = Nothing
@@ -522,7 +522,7 @@ Partial Public Class MailClass
 
             mailRecipient.Username = Settings.adminLogon
             mailRecipient.Password = Settings.adminPassword
-            mailRecipient.AuthenticationType = AuthenticationTypes.Delegation
+            mailRecipient.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' False is stored as a value; it does not clear the attribute.
             mailRecipient.Properties("msExchRequireAuthToSendTo").Value = requireAuth
@@ -582,7 +582,7 @@ Partial Public Class MailClass
 
             mailRecipient.Username = Settings.adminLogon
             mailRecipient.Password = Settings.adminPassword
-            mailRecipient.AuthenticationType = AuthenticationTypes.Delegation
+            mailRecipient.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             mailRecipient.Properties("msExchRequireAuthToSendTo").Value = requireAuth
@@ -634,7 +634,7 @@ Partial Public Class MailClass
 
             mailRecipient.Username = Settings.adminLogon
             mailRecipient.Password = Settings.adminPassword
-            mailRecipient.AuthenticationType = AuthenticationTypes.Delegation
+            mailRecipient.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The same searcher is reused for the sender. This filter has no objectClass, so
             ' userDN2 may name a group or any other account. PropertiesToLoad still holds authOrig
@@ -650,7 +650,7 @@ Partial Public Class MailClass
 
             userEntry.Username = Settings.adminLogon
             userEntry.Password = Settings.adminPassword
-            userEntry.AuthenticationType = AuthenticationTypes.Delegation
+            userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim origs As New List(Of String)()
             ' When authOrig is empty the loop does not run, so only the new sender is written.

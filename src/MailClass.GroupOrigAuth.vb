@@ -102,7 +102,7 @@ Partial Public Class MailClass
             myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
             myLDAPConnection.Username = Settings.adminLogon
             myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             'Obtenemos el DN del usuario al que le queremos dar permisos de envio
@@ -120,7 +120,7 @@ Partial Public Class MailClass
             myLDAPConnection2 = mySearchResultColl.GetDirectoryEntry
             myLDAPConnection2.Username = Settings.adminLogon
             myLDAPConnection2.Password = Settings.adminPassword
-            myLDAPConnection2.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Añadimos al usuario a la propiedad de antiguos permisos de envio de mensajes
 
@@ -188,7 +188,7 @@ Partial Public Class MailClass
             myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
             myLDAPConnection.Username = Settings.adminLogon
             myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             'Obtenemos el DN del usuario al que le queremos dar permisos de envio
@@ -201,7 +201,7 @@ Partial Public Class MailClass
             myLDAPConnection2 = mySearchResultColl.GetDirectoryEntry
             myLDAPConnection2.Username = Settings.adminLogon
             myLDAPConnection2.Password = Settings.adminPassword
-            myLDAPConnection2.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Añadimos al usuario a la propiedad de antiguos permisos de envio de mensajes
             Dim lNewList As New List(Of String)
@@ -268,7 +268,7 @@ Partial Public Class MailClass
                 myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
                 myLDAPConnection.Username = Settings.adminLogon
                 myLDAPConnection.Password = Settings.adminPassword
-                myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+                myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 For Each strName As String In myLDAPConnection.Properties("unauthOrig")
                     ' UCase on both sides makes this a case-insensitive substring test. Any entry
                     ' containing the user's DN counts as a match, not only an exact one.
@@ -318,7 +318,7 @@ Partial Public Class MailClass
                 myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
                 myLDAPConnection.Username = Settings.adminLogon
                 myLDAPConnection.Password = Settings.adminPassword
-                myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+                myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                 For Each strName As String In myLDAPConnection.Properties("authOrig")
                     If UCase(strName).Contains(UCase(UserClass.GetUserDN(userDN2))) Then bInGroup = True
                 Next
@@ -366,7 +366,7 @@ Partial Public Class MailClass
             myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
             myLDAPConnection.Username = Settings.adminLogon
             myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'para evitar que se dupliquen en la lista
             Dim bInList As Boolean = False
@@ -430,7 +430,7 @@ Partial Public Class MailClass
             myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
             myLDAPConnection.Username = Settings.adminLogon
             myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim lFinalList As New List(Of String)
             Dim bInList As Boolean
@@ -501,7 +501,7 @@ Partial Public Class MailClass
             myLDAPConnection = mySearchResultColl.GetDirectoryEntry()
             myLDAPConnection.Username = Settings.adminLogon
             myLDAPConnection.Password = Settings.adminPassword
-            myLDAPConnection.AuthenticationType = AuthenticationTypes.Delegation
+            myLDAPConnection.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' In Visual Basic, Nothing = "" is True, so both Nothing and an empty string clear
             ' altRecipient instead of writing a value.

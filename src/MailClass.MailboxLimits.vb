@@ -92,7 +92,7 @@ Partial Public Class MailClass
             usrEntry = res.GetDirectoryEntry()
             usrEntry.Username = Settings.adminLogon
             usrEntry.Password = Settings.adminPassword
-            usrEntry.AuthenticationType = AuthenticationTypes.Delegation
+            usrEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Asigna el valor del indicador mDBUseDefaults, que define si el buzón asociado a ese usuario contiene los 
             'límites definidos en Configuración del sistema o almacena valores personalizados.
@@ -140,7 +140,7 @@ Partial Public Class MailClass
             usrEntry = res.GetDirectoryEntry()
             usrEntry.Username = Settings.adminLogon
             usrEntry.Password = Settings.adminPassword
-            usrEntry.AuthenticationType = AuthenticationTypes.Delegation
+            usrEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Asigna el valor del almacenamiento que, una vez sobrepasado, hace saltar un aviso en el buzón. Asimismo, 
             'impide el envío de mensajes desde este buzón sin limitar la recepción.
@@ -188,7 +188,7 @@ Partial Public Class MailClass
             usrEntry = res.GetDirectoryEntry()
             usrEntry.Username = Settings.adminLogon
             usrEntry.Password = Settings.adminPassword
-            usrEntry.AuthenticationType = AuthenticationTypes.Delegation
+            usrEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Asigna el valor del almacenamiento máximo (en KB), en el envío (el buzón impide el envío de mensajes).
             'Si su valor es NULL, este buzón utiliza los límites definidos en Configuración del sistema.
@@ -234,7 +234,7 @@ Partial Public Class MailClass
             usrEntry = res.GetDirectoryEntry()
             usrEntry.Username = Settings.adminLogon
             usrEntry.Password = Settings.adminPassword
-            usrEntry.AuthenticationType = AuthenticationTypes.Delegation
+            usrEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Asigna el valor de almacenamiento máximo (en KB), en el envío y la recepción 
             'El buzón impide enviar y recibir mensajes. Si su valor es NULL, este buzón utiliza los límites definidos en Configuración del sistema 
@@ -274,7 +274,7 @@ Partial Public Class MailClass
         Dim dirEntryObj As New DirectoryEntry()
         dirEntryObj.Username = Settings.adminLogon
         dirEntryObj.Password = Settings.adminPassword
-        dirEntryObj.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntryObj.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dirSearcherObj As New DirectorySearcher(dirEntryObj)
         ' User is escaped so that characters such as * or ( are matched literally and cannot
         ' change the filter.
@@ -376,7 +376,7 @@ Partial Public Class MailClass
         Dim dirEntryObj As New DirectoryEntry()
         dirEntryObj.Username = Settings.adminLogon
         dirEntryObj.Password = Settings.adminPassword
-        dirEntryObj.AuthenticationType = AuthenticationTypes.Delegation
+        dirEntryObj.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dirSearcherObj As New DirectorySearcher(dirEntryObj)
         ' No objectClass is given, so any object with this sAMAccountName can match, including
         ' groups and computers.

@@ -11,7 +11,7 @@ Partial Public Class MailClass
         Dim rootEntry As New DirectoryEntry()
         rootEntry.Username = Settings.adminLogon
         rootEntry.Password = Settings.adminPassword
-        rootEntry.AuthenticationType = AuthenticationTypes.Delegation
+        rootEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As New DirectorySearcher(rootEntry)
         ds.Filter = "(&(objectClass=user) (sAMAccountName=" + User + "))"
@@ -32,7 +32,7 @@ Partial Public Class MailClass
         resultsPath.Dispose()
         entryDir.Username = Settings.adminLogon
         entryDir.Password = Settings.adminPassword
-        entryDir.AuthenticationType = AuthenticationTypes.Delegation
+        entryDir.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim exMailbox As CDOEXM.IExchangeMailbox = entryDir.NativeObject
         adsSecurityDescriptor = exMailbox.MailboxRights
         adsDacl = adsSecurityDescriptor.DiscretionaryAcl
@@ -86,7 +86,7 @@ Partial Public Class MailClass
         Dim base As Object
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(entry)
         adSearcher.Filter = "(&(sAMAccountName=" + lgUser + "))"
         adSearcher.SearchScope = SearchScope.Subtree
@@ -115,7 +115,7 @@ Partial Public Class MailClass
         Dim base As Object
         entry.Username = Settings.adminLogon
         entry.Password = Settings.adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim adSearcher As DirectorySearcher = New DirectorySearcher(entry)
         adSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" + lgUser + "))"
         adSearcher.SearchScope = SearchScope.Subtree

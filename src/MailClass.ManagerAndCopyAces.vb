@@ -11,7 +11,7 @@ Partial Public Class MailClass
         Dim de As New DirectoryEntry
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim ds As DirectorySearcher = New DirectorySearcher(de)
 
@@ -23,7 +23,7 @@ Partial Public Class MailClass
         Dim GroupEntry As New DirectoryEntry(src_GroupName(0).Path)
         GroupEntry.Username = adminLogon
         GroupEntry.Password = adminPassword
-        GroupEntry.AuthenticationType = AuthenticationTypes.Delegation
+        GroupEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim Visited_DNs As List(Of String)
         Visited_DNs = New List(Of String)
 
@@ -34,7 +34,7 @@ Partial Public Class MailClass
         Dim managerEntry As New DirectoryEntry(src_Dn(0).Path)
         managerEntry.Username = adminLogon
         managerEntry.Password = adminPassword
-        managerEntry.AuthenticationType = AuthenticationTypes.Delegation
+        managerEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Try
             Dim sd As ActiveDs.IADsSecurityDescriptor = GroupEntry.Properties("ntSecurityDescriptor").Value
@@ -83,7 +83,7 @@ Partial Public Class MailClass
 
         Catch ex As FormatException
             MsgBox("Error de formato al añadir los permisos al administrador sobre " & Group & ex.Message)
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("Error al añadir los permisos al administrador, No tienes permisos para acceder a este dato " & ex.Message)
         Catch ex As ArgumentOutOfRangeException
             MsgBox("Error al añadir los permisos al administrador,Se ha intentado obtener un dato con un índice fuera de rango en el large integer " & ex.Message)
@@ -115,7 +115,7 @@ Partial Public Class MailClass
         Dim entry As DirectoryEntry = New DirectoryEntry
         entry.Username = adminLogon
         entry.Password = adminPassword
-        entry.AuthenticationType = AuthenticationTypes.Delegation
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher(entry)
         ' The filter has no objectClass, so any object type can match and the first result is
@@ -146,7 +146,7 @@ Partial Public Class MailClass
                 searchEntry = New DirectoryEntry(mysearchResultColl(0).Path)
                 searchEntry.Username = adminLogon
                 searchEntry.Password = adminPassword
-                searchEntry.AuthenticationType = AuthenticationTypes.Delegation
+                searchEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 Try
                     ' Contains is case-sensitive and matches "Builtin" anywhere in the DN.
@@ -193,7 +193,7 @@ Partial Public Class MailClass
         Dim DACL As ActiveDs.AccessControlList
         deGroup.Username = adminLogon
         deGroup.Password = adminPassword
-        deGroup.AuthenticationType = AuthenticationTypes.Delegation
+        deGroup.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Create Searcher object
         Dim mySearcher As New DirectorySearcher(deGroup)
@@ -208,7 +208,7 @@ Partial Public Class MailClass
         deUser = New DirectoryEntry(searchResultColl(0).Path)
         deUser.Username = adminLogon
         deUser.Password = adminPassword
-        deUser.AuthenticationType = AuthenticationTypes.Delegation
+        deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sdUser As ActiveDs.IADsSecurityDescriptor
         sdUser = deUser.Properties("ntSecurityDescriptor").Value
@@ -225,7 +225,7 @@ Partial Public Class MailClass
 
         de.Username = adminLogon
         de.Password = adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim sd As ActiveDs.IADsSecurityDescriptor
         sd = de.Properties("ntSecurityDescriptor").Value
@@ -235,7 +235,7 @@ Partial Public Class MailClass
         de.Properties("ntSecurityDescriptor").Value = sd
         Try
             de.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & User & ex.Message)
         Catch ex As ConstraintException
 

@@ -15,7 +15,7 @@ Partial Public Class MailClass
         ' the user running the tool.
         dsEntrySearch.Username = adminLogon
         dsEntrySearch.Password = adminPassword
-        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim searchobj As New DirectoryServices.DirectorySearcher(dsEntrySearch)
         searchobj.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(logonU) + "))"
         searchobj.SearchScope = DirectoryServices.SearchScope.Subtree
@@ -32,7 +32,7 @@ Partial Public Class MailClass
         ' here.
         dsEntryUser.Username = adminLogon
         dsEntryUser.Password = adminPassword
-        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
 
         Dim SDRS As ActiveDs.IADsSecurityDescriptor
@@ -67,7 +67,7 @@ Partial Public Class MailClass
         ' to the caller and the changes are not saved.
         Try
             dsEntryUser.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
 
             MsgBox("No se poseen permisos para quitar permisos al usuario " & User & ex.Message)
 
@@ -83,7 +83,7 @@ Partial Public Class MailClass
 
         dsEntrySearch.Username = adminLogon
         dsEntrySearch.Password = adminPassword
-        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
         Dim searchobj As New DirectoryServices.DirectorySearcher(dsEntrySearch)
         searchobj.Filter = "(&(sAMAccountName=" + EscapeLdapFilterValue(logonU) + "))"
         searchobj.SearchScope = DirectoryServices.SearchScope.Subtree
@@ -97,7 +97,7 @@ Partial Public Class MailClass
         dsEntryUser = New DirectoryServices.DirectoryEntry(userList.Item(0).Path)
         dsEntryUser.Username = adminLogon
         dsEntryUser.Password = adminPassword
-        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
 
         Dim SDRS As ActiveDs.SecurityDescriptor
@@ -129,7 +129,7 @@ Partial Public Class MailClass
 
         Try
             dsEntryUser.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
 
             MsgBox("No se poseen permisos para quitar permisos al usuario " & User & ex.Message)
 
@@ -155,7 +155,7 @@ Partial Public Class MailClass
 
         dsEntrySearch.Username = adminLogon
         dsEntrySearch.Password = adminPassword
-        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntrySearch.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         ' Contains, not equality, is used only here. The other labels must match exactly,
         ' including the double spaces in the Logon and personal entries.
@@ -252,7 +252,7 @@ Partial Public Class MailClass
         dsEntryUser = New DirectoryServices.DirectoryEntry("LDAP://" & ldapServerName & "/" & logonU)
         dsEntryUser.Username = adminLogon
         dsEntryUser.Password = adminPassword
-        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Delegation
+        dsEntryUser.AuthenticationType = DirectoryServices.AuthenticationTypes.Secure Or DirectoryServices.AuthenticationTypes.Delegation
 
         SDRS = dsEntryUser.Properties("ntSecurityDescriptor").Value
         ACL = SDRS.DiscretionaryAcl
@@ -501,7 +501,7 @@ Partial Public Class MailClass
 
         Try
             dsEntryUser.CommitChanges()
-        Catch ex As AccessViolationException
+        Catch ex As UnauthorizedAccessException
             MsgBox("No se poseen permisos para quitar permisos al usuario " & ex.Message)
 
         Catch ex As System.Data.ConstraintException

@@ -15,7 +15,7 @@ Partial Public Class MailClass
         Dim Permision As Object
         adLDAP.Username = Settings.adminLogon
         adLDAP.Password = Settings.adminPassword
-        adLDAP.AuthenticationType = AuthenticationTypes.Delegation
+        adLDAP.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim objObjectEntry As Object
         ' The array always has four elements. A flag is only ever set to True and never cleared,
         ' so one matching ACE is enough, and both allow and deny can come back True together.

@@ -14,7 +14,7 @@ Partial Public Class MailClass
         Dim adminonldap As New DirectoryEntry
         adminonldap.Username = Settings.adminLogon
         adminonldap.Password = Settings.adminPassword
-        adminonldap.AuthenticationType = AuthenticationTypes.Delegation
+        adminonldap.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim ldapUser As System.DirectoryServices.DirectoryEntry
         tipoAccess = "vacio"
         Dim FileMask
@@ -113,7 +113,7 @@ Partial Public Class MailClass
         ldapUser = New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & logonU)
         ldapUser.Username = Settings.adminLogon
         ldapUser.Password = Settings.adminPassword
-        ldapUser.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Delegation
+        ldapUser.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         Dim monoActiveADsSecurityDescriptor As ActiveDs.IADsSecurityDescriptor
         ' Reading the descriptor binds with the admin credentials. Bind or read errors raise here,
         ' outside the Try below.
@@ -253,7 +253,7 @@ Partial Public Class MailClass
         ' propagates to the caller.
         Try
             ldapUser.CommitChanges()
-        Catch ex As System.AccessViolationException
+        Catch ex As System.UnauthorizedAccessException
             MsgBox("No se poseen permisos para añadir permisos al usuario " + ex.Message)
         Catch ex As System.Data.ConstraintException
             MsgBox("Error, Al conceder el permiso al usuario se viola una restricción " + ex.Message)

@@ -248,9 +248,9 @@ Public Class NUsuario
                 End If
                 If ManagedByCheckBox.Checked Then
                     Try
-                        ' Runs only when the box is checked. The GUID text is written as typed,
-                        ' without the braces shown in the summary.
-                        GenericClass.SetComputerProperty(NameTextBox.Text + "$", "objectGUID", GUIDTextBox.Text)
+                        ' Runs only when the box is checked. The GUID goes to netbootGUID, as in
+                        ' NuevoEquipo; the directory makes objectGUID itself.
+                        GenericClass.SetComputerPropertyHex(NameTextBox.Text + "$", "netbootGUID", GUIDTextBox.Text)
                     Catch ex As Exception When (NameTextBox.Text = "")
                         MsgBox("Error al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message)
                         logmessage += vbCrLf & "Error: al asignar el GUID al equipo, el nombre del equipo no puede ser vacío " & ex.Message

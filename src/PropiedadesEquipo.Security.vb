@@ -2,14 +2,15 @@ Partial Public Class PropiedadesEquipo
     Inherits System.Windows.Forms.Form
 
     Private Sub PermisListView_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles PermisListView.MouseUp
-        Dim posi As Integer
-        ' There is no Exit For, so the last matching entry wins. When no entry matches the label,
-        ' posi stays 0 and the edits go to the first entry.
+        Dim posi As Integer = -1
+        ' There is no Exit For, so the last matching entry wins. When no entry matches the label
+        ' (none is listed, or its rights could not be read), the grid is not edited.
         For i = 0 To TodosPermisos.Count - 1
             If TodosPermisos(i).usuario = UGNameLabel.Text Then
                 posi = i
             End If
         Next
+        If posi = -1 Then Exit Sub
         Dim seleccion As MyCell = WhichCell(PermisListView, e.X, e.Y)
         Dim Row = seleccion.Row
         Dim Col = seleccion.Col

@@ -172,71 +172,73 @@ Partial Public Class PropiedadesEquipo
                         ReDim bOWCheck(i)
                     Next
                 End With
-                Dim posicion As Integer = 0
-                Dim Perm(19) As allowDeny
-                Dim permission() As Boolean
-                Dim Permisos As Permissions
-                For i = 0 To 19
-                    Try
-                        ' The permission is looked up by the row's visible label text, so editing
-                        ' any string in strItems changes what is asked of MailClass for that row.
-                        permission = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(posicion).Text, dn, PermisListView.Items(i).SubItems(0).Text)
-                        ' Indexes 0 and 1 of the returned array are allow and deny; indexes 2 and
-                        ' 3 go to fijoA and fijoD, which grey out the mark.
-                        Perm(i).fijoA = permission(2)
-                        Perm(i).fijoD = permission(3)
-                        If permission(0) Then
-                            Perm(i).allow = True
+                If UsersGroupsListView.Items.Count > 0 Then
+                    Dim posicion As Integer = 0
+                    Dim Perm(19) As allowDeny
+                    Dim permission() As Boolean
+                    Dim Permisos As Permissions
+                    For i = 0 To 19
+                        Try
+                            ' The permission is looked up by the row's visible label text, so editing
+                            ' any string in strItems changes what is asked of MailClass for that row.
+                            permission = MailClass.GetAcePermissionComputerNT(UsersGroupsListView.Items(posicion).Text, dn, PermisListView.Items(i).SubItems(0).Text)
+                            ' Indexes 0 and 1 of the returned array are allow and deny; indexes 2 and
+                            ' 3 go to fijoA and fijoD, which grey out the mark.
+                            Perm(i).fijoA = permission(2)
+                            Perm(i).fijoD = permission(3)
+                            If permission(0) Then
+                                Perm(i).allow = True
+                            Else
+                                Perm(i).allow = False
+                            End If
+                            If permission(1) Then
+                                Perm(i).deny = True
+                            Else
+                                Perm(i).deny = False
+                            End If
+                        Catch Ex As Exception
+                            MsgBox("Error al asignar el permiso" + PermisListView.Items(i).SubItems(0).Text + "para el equipo" + Equipo + " a " + UsersGroupsListView.Items(posicion).Text + Ex.Message)
+                            log = log + vbNewLine + "Error: al asignar permisos para el equipo a " + UsersGroupsListView.Items(posicion).Text + Ex.Message
+                            hayError = True
+                            SecurityPanel.Visible = True
+                            SecurityPanel.Dock = DockStyle.Fill
+                            ManagedByPanel.Visible = False
+                            OSPanel.Visible = False
+                            GeneralPanel.Visible = False
+                            MemberOfPanel.Visible = False
+                            ObjectPanel.Visible = False
+                        End Try
+                    Next
+                    Permisos.modificado = False
+                    Permisos.perms = Perm
+                    Permisos.usuario = UsersGroupsListView.Items(posicion).Text
+                    TodosPermisos.Add(Permisos)
+                    Me.UGNameLabel.Text = TodosPermisos(0).usuario
+                    For i = 0 To 19
+                        If TodosPermisos(0).perms(i).allow Then
+                            PermisListView.Items(i).SubItems(1).Text = Chr(254)
+                            If TodosPermisos(0).perms(i).fijoA Then
+                                PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
+                            Else
+                                PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
+                            End If
                         Else
-                            Perm(i).allow = False
-                        End If
-                        If permission(1) Then
-                            Perm(i).deny = True
-                        Else
-                            Perm(i).deny = False
-                        End If
-                    Catch Ex As Exception
-                        MsgBox("Error al asignar el permiso" + PermisListView.Items(i).SubItems(0).Text + "para el equipo" + Equipo + " a " + UsersGroupsListView.Items(posicion).Text + Ex.Message)
-                        log = log + vbNewLine + "Error: al asignar permisos para el equipo a " + UsersGroupsListView.Items(posicion).Text + Ex.Message
-                        hayError = True
-                        SecurityPanel.Visible = True
-                        SecurityPanel.Dock = DockStyle.Fill
-                        ManagedByPanel.Visible = False
-                        OSPanel.Visible = False
-                        GeneralPanel.Visible = False
-                        MemberOfPanel.Visible = False
-                        ObjectPanel.Visible = False
-                    End Try
-                Next
-                Permisos.modificado = False
-                Permisos.perms = Perm
-                Permisos.usuario = UsersGroupsListView.Items(posicion).Text
-                TodosPermisos.Add(Permisos)
-                Me.UGNameLabel.Text = TodosPermisos(0).usuario
-                For i = 0 To 19
-                    If TodosPermisos(0).perms(i).allow Then
-                        PermisListView.Items(i).SubItems(1).Text = Chr(254)
-                        If TodosPermisos(0).perms(i).fijoA Then
-                            PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.DarkGray
-                        Else
+                            PermisListView.Items(i).SubItems(1).Text = Chr(168)
                             PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
                         End If
-                    Else
-                        PermisListView.Items(i).SubItems(1).Text = Chr(168)
-                        PermisListView.Items(i).SubItems(1).ForeColor = System.Drawing.Color.Black
-                    End If
-                    If TodosPermisos(0).perms(i).deny Then
-                        PermisListView.Items(i).SubItems(2).Text = Chr(254)
-                        If TodosPermisos(0).perms(i).fijoD Then
-                            PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                        If TodosPermisos(0).perms(i).deny Then
+                            PermisListView.Items(i).SubItems(2).Text = Chr(254)
+                            If TodosPermisos(0).perms(i).fijoD Then
+                                PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.DarkGray
+                            Else
+                                PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
+                            End If
                         Else
+                            PermisListView.Items(i).SubItems(2).Text = Chr(168)
                             PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
                         End If
-                    Else
-                        PermisListView.Items(i).SubItems(2).Text = Chr(168)
-                        PermisListView.Items(i).SubItems(2).ForeColor = System.Drawing.Color.Black
-                    End If
-                Next
+                    Next
+                End If
                 Me.PrimeraSeguridad = False
                 Cursor = Cursors.Default
             End If

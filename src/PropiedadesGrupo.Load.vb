@@ -1127,82 +1127,83 @@ Partial Public Class PropiedadesGrupo
                 ReDim bOWCheck(j)
             Next
         End With
-        Dim primero As Integer = 0
-        ' perms holds ten allowDeny entries, one per grid row and in the same order.
-        Dim perms(9) As allowDeny
-        For j As Integer = 0 To 9
-            Try
-                Dim resultado() As Boolean
-                ' Only one principal's rights are read: primero stays 0, so every pass asks about
-                ' UsersGroupsListView.Items(0). Setting Sorting to Ascending above re-sorts the
-                ' list first, so this is the alphabetically first name, not the first DACL entry.
-                ' If that list is empty, Items(0) throws here, inside the Try, and again below
-                ' outside any Try.
-                resultado = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(primero).Text, GDN, PermisListView.Items(j).SubItems(0).Text)
-                ' resultado has a fixed layout: 0 allow, 1 deny, 2 fixed allow, 3 fixed deny. The
-                ' fixed flags only change the colour; the allow and deny flags choose the glyph.
-                perms(j).fijoA = resultado(2)
-                perms(j).fijoD = resultado(3)
-                If resultado(0) = True Then
-                    perms(j).allow = True
-                Else
-                    perms(j).allow = False
-                End If
-                If resultado(1) = True Then
-                    perms(j).deny = True
-                Else
-                    perms(j).deny = False
-                End If
-            Catch ex As Exception
+        If UsersGroupsListView.Items.Count > 0 Then
+            Dim primero As Integer = 0
+            ' perms holds ten allowDeny entries, one per grid row and in the same order.
+            Dim perms(9) As allowDeny
+            For j As Integer = 0 To 9
+                Try
+                    Dim resultado() As Boolean
+                    ' Only one principal's rights are read: primero stays 0, so every pass asks about
+                    ' UsersGroupsListView.Items(0). Setting Sorting to Ascending above re-sorts the
+                    ' list first, so this is the alphabetically first name, not the first DACL entry.
+                    ' This block runs only when that list holds a name.
+                    resultado = MailClass.GetAcePermissionNT(UsersGroupsListView.Items(primero).Text, GDN, PermisListView.Items(j).SubItems(0).Text)
+                    ' resultado has a fixed layout: 0 allow, 1 deny, 2 fixed allow, 3 fixed deny. The
+                    ' fixed flags only change the colour; the allow and deny flags choose the glyph.
+                    perms(j).fijoA = resultado(2)
+                    perms(j).fijoD = resultado(3)
+                    If resultado(0) = True Then
+                        perms(j).allow = True
+                    Else
+                        perms(j).allow = False
+                    End If
+                    If resultado(1) = True Then
+                        perms(j).deny = True
+                    Else
+                        perms(j).deny = False
+                    End If
+                Catch ex As Exception
 
-                MsgBox("Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message)
+                    MsgBox("Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message)
 
-                logTemp = logTemp & vbNewLine & "Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message
-                loge = True
-                GeneralPanel.Visible = False
-                SecurityPanel.Dock = DockStyle.Fill
-                MembersPanel.Visible = False
-                MemberOfPanel.Visible = False
-                ExchGeneralPanel.Visible = False
-                EchMailPanel.Visible = False
-                ExchAdvFeaturesPanel.Visible = False
-                ManagedByPanel.Visible = False
-                ObjectPanel.Visible = False
-                SecurityPanel.Visible = True
-            End Try
-        Next
-        Dim todosgeneral As Permissions
-        todosgeneral.perms = perms
-        todosgeneral.modificado = False
-        todosgeneral.usuario = UsersGroupsListView.Items(primero).Text
-        TodosPermisos.Add(todosgeneral)
-        UGNameLabel.Text = TodosPermisos(0).usuario
-        ' Each cell gets both text and colour on every path, so no state from an earlier principal
-        ' is left behind. Fixed entries are drawn in dark gray and all others in black.
-        For xx As Integer = 0 To 9
-            If TodosPermisos(0).perms(xx).allow = True Then
-                PermisListView.Items(xx).SubItems(1).Text = Chr(254)
-                If TodosPermisos(0).perms(xx).fijoA = True Then
-                    PermisListView.Items(xx).SubItems(1).ForeColor = Color.DarkGray
+                    logTemp = logTemp & vbNewLine & "Error al obtener el permiso " & PermisListView.Items(j).SubItems(0).Text & "sobre el grupo" & GDN & "concedido a " & UsersGroupsListView.Items(primero).Text & ex.Message
+                    loge = True
+                    GeneralPanel.Visible = False
+                    SecurityPanel.Dock = DockStyle.Fill
+                    MembersPanel.Visible = False
+                    MemberOfPanel.Visible = False
+                    ExchGeneralPanel.Visible = False
+                    EchMailPanel.Visible = False
+                    ExchAdvFeaturesPanel.Visible = False
+                    ManagedByPanel.Visible = False
+                    ObjectPanel.Visible = False
+                    SecurityPanel.Visible = True
+                End Try
+            Next
+            Dim todosgeneral As Permissions
+            todosgeneral.perms = perms
+            todosgeneral.modificado = False
+            todosgeneral.usuario = UsersGroupsListView.Items(primero).Text
+            TodosPermisos.Add(todosgeneral)
+            UGNameLabel.Text = TodosPermisos(0).usuario
+            ' Each cell gets both text and colour on every path, so no state from an earlier principal
+            ' is left behind. Fixed entries are drawn in dark gray and all others in black.
+            For xx As Integer = 0 To 9
+                If TodosPermisos(0).perms(xx).allow = True Then
+                    PermisListView.Items(xx).SubItems(1).Text = Chr(254)
+                    If TodosPermisos(0).perms(xx).fijoA = True Then
+                        PermisListView.Items(xx).SubItems(1).ForeColor = Color.DarkGray
+                    Else
+                        PermisListView.Items(xx).SubItems(1).ForeColor = Color.Black
+                    End If
                 Else
+                    PermisListView.Items(xx).SubItems(1).Text = Chr(168)
                     PermisListView.Items(xx).SubItems(1).ForeColor = Color.Black
                 End If
-            Else
-                PermisListView.Items(xx).SubItems(1).Text = Chr(168)
-                PermisListView.Items(xx).SubItems(1).ForeColor = Color.Black
-            End If
-            If TodosPermisos(0).perms(xx).deny = True Then
-                PermisListView.Items(xx).SubItems(2).Text = Chr(254)
-                If TodosPermisos(0).perms(xx).fijoD = True Then
-                    PermisListView.Items(xx).SubItems(2).ForeColor = Color.DarkGray
+                If TodosPermisos(0).perms(xx).deny = True Then
+                    PermisListView.Items(xx).SubItems(2).Text = Chr(254)
+                    If TodosPermisos(0).perms(xx).fijoD = True Then
+                        PermisListView.Items(xx).SubItems(2).ForeColor = Color.DarkGray
+                    Else
+                        PermisListView.Items(xx).SubItems(2).ForeColor = Color.Black
+                    End If
                 Else
+                    PermisListView.Items(xx).SubItems(2).Text = Chr(168)
                     PermisListView.Items(xx).SubItems(2).ForeColor = Color.Black
                 End If
-            Else
-                PermisListView.Items(xx).SubItems(2).Text = Chr(168)
-                PermisListView.Items(xx).SubItems(2).ForeColor = Color.Black
-            End If
-        Next
+            Next
+        End If
 
         ' The log file is written only when loge is set, in one call with everything gathered in
         ' logTemp. The file goes under the application folder.

@@ -63,10 +63,11 @@ Partial Public Class PropiedadesGrupo
 
     Private Sub PermisListView_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PermisListView.MouseUp
         'Cambiamos el valor de los permisos, los activamos o desactivamos
-        Dim PermisEditar As Integer
+        Dim PermisEditar As Integer = -1
 
         ' Finds the entry whose name is shown in UGNameLabel. There is no Exit For, so the last
-        ' match wins, and if nothing matches PermisEditar stays 0, the first entry.
+        ' match wins; if nothing matches (none is listed, or its rights could not be read), the
+        ' grid is not edited.
         For i = 0 To TodosPermisos.Count - 1
             Dim cadena2 As Permissions
             cadena2 = TodosPermisos.Item(i)
@@ -74,6 +75,7 @@ Partial Public Class PropiedadesGrupo
                 PermisEditar = i
             End If
         Next
+        If PermisEditar = -1 Then Exit Sub
 
         Dim miCelda As MyCell
 

@@ -43,11 +43,10 @@ Partial Public Class UserClass
         Dim grupoDirectoryEntry = New DirectoryEntry()
         grupoDirectoryEntry.Username = Settings.adminLogon
         grupoDirectoryEntry.Password = Settings.adminPassword
-        grupoDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        grupoDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' The same searcher serves the group search and then the user search. Each search sets its
-        ' own Filter and SearchScope, so the second search does not keep the group filter. Both
-        ' the group and the user must exist below the root, because each FindOne result has its
-        ' Path read directly and FindOne returns Nothing when nothing matches.
+        ' own Filter and SearchScope, so the second search does not keep the group filter. When
+        ' either the group or the user is not found, a message says so and nothing is changed.
         Dim grupoDirectorySearcher = New DirectorySearcher(grupoDirectoryEntry)
         Dim grupoResult As SearchResult
         ' The user's primaryGroupID must hold this number, the group's primaryGroupToken, not the
@@ -68,6 +67,10 @@ Partial Public Class UserClass
         grupoDirectorySearcher.SearchScope = SearchScope.Subtree
         'To get the first result of the search
         grupoResult = grupoDirectorySearcher.FindOne
+        If grupoResult Is Nothing Then
+            MsgBox("Error, no existe el grupo " & grupo)
+            Exit Sub
+        End If
         'Asigning the DirectoryEntry to the m result
         grupoDerectoryResult = New DirectoryEntry(grupoResult.Path)
 
@@ -85,12 +88,16 @@ Partial Public Class UserClass
         grupoDirectorySearcher.SearchScope = SearchScope.Subtree
         'To get the first result of the search
         userResult = grupoDirectorySearcher.FindOne
+        If userResult Is Nothing Then
+            MsgBox("Error, no existe el usuario " & Usuario)
+            Exit Sub
+        End If
         'Asigning the DirectoryEntry to the m result
         userDirectoryResult = New DirectoryEntry(userResult.Path)
         'We add the administrator credentials from the settings to be able to modify the user
         userDirectoryResult.Username = Settings.adminLogon
         userDirectoryResult.Password = Settings.adminPassword
-        userDirectoryResult.AuthenticationType = AuthenticationTypes.Delegation
+        userDirectoryResult.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         'Asignment of the primary group of the user as the primarytokenGroup of the group object
         userDirectoryResult.Properties("primaryGroupID").Value = primaryGroupToken
@@ -125,7 +132,7 @@ Partial Public Class UserClass
         usuarioDirectoryEntry.Username = Settings.adminLogon
         usuarioDirectoryEntry.Password = Settings.adminPassword
         'Specify the authentication type means in this case the kind of user that is going to manage the object. Delegation means an admin
-        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Made a new DirectorySearcher for searching the path given by the root object
         Dim usuarioDirectorySearcher As New DirectorySearcher()
@@ -158,7 +165,7 @@ Partial Public Class UserClass
         usuarioDirectoryEntry.Username = Settings.adminLogon
         usuarioDirectoryEntry.Password = Settings.adminPassword
         'Specify the authentication type means in this case the kind of user that is going to manage the object. Delegation means an admin
-        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Made a new DirectorySearcher for searching the path given by the root object
         Dim usuarioDirectorySearcher As New DirectorySearcher()
@@ -203,7 +210,7 @@ Partial Public Class UserClass
             'the username and password are the administrator credentials from the settings
             userObject.Username = Settings.adminLogon
             userObject.Password = Settings.adminPassword
-            userObject.AuthenticationType = AuthenticationTypes.Delegation
+            userObject.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             'For disabling the account we need to get the userAccountControl property value of the object
             'Later on we need to combine the value of the property with 2, that is the value of the bit that is disabling the account 
             'we can only change the userAccountControl property in this way not directly, so we need to prior take the value and then do an
@@ -238,7 +245,7 @@ Partial Public Class UserClass
         usuarioDirectoryEntry.Username = Settings.adminLogon
         usuarioDirectoryEntry.Password = Settings.adminPassword
         'Specify the authentication type means in this case the kind of user that is going to manage the object. Delegation means an admin
-        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Made a new DirectorySearcher for searching the path given by the root object
         Dim usuarioDirectorySearcher As New DirectorySearcher()
@@ -340,7 +347,7 @@ Partial Public Class UserClass
             Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
             usuarioADAux.Username = Settings.adminLogon
             usuarioADAux.Password = Settings.adminPassword
-            usuarioADAux.AuthenticationType = AuthenticationTypes.Delegation
+            usuarioADAux.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             'Creating a new date variable that is going to save the date of the time when the account is going to be expired
             Dim myDou As Date
@@ -400,7 +407,7 @@ Partial Public Class UserClass
             Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
             usuarioADAux.Username = Settings.adminLogon
             usuarioADAux.Password = Settings.adminPassword
-            usuarioADAux.AuthenticationType = AuthenticationTypes.Delegation
+            usuarioADAux.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             'Values to remove the limitations from the expirations of the user
             Dim expiration As Long
             'value sdinternaly to indicate that the user´s account won´t be expired
@@ -452,7 +459,7 @@ Partial Public Class UserClass
             Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
             usuarioADAux.Username = Settings.adminLogon
             usuarioADAux.Password = Settings.adminPassword
-            usuarioADAux.AuthenticationType = AuthenticationTypes.Delegation
+            usuarioADAux.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             'Value of the expiration of the user
             Dim expiration As Date
 
@@ -500,7 +507,7 @@ Partial Public Class UserClass
         usuarioDirectoryEntry.Username = Settings.adminLogon
         usuarioDirectoryEntry.Password = Settings.adminPassword
         'Specify the authentication type means in this case the kind of user that is going to manage the object. Delegation means an admin
-        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        usuarioDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' Made a new DirectorySearcher for searching the path given by the root object
         Dim usuarioDirectorySearcher As New DirectorySearcher()
@@ -525,7 +532,7 @@ Partial Public Class UserClass
             Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
             usuarioADAux.Username = Settings.adminLogon
             usuarioADAux.Password = Settings.adminPassword
-            usuarioADAux.AuthenticationType = AuthenticationTypes.Delegation
+            usuarioADAux.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Try
                 locked = Convert.ToBoolean(usuarioADAux.InvokeGet("IsAccountLocked"))
             Catch err As AccessViolationException

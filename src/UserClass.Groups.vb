@@ -107,7 +107,7 @@ Partial Public Class UserClass
         Dim oRoot As New DirectoryEntry
         oRoot.Username = Settings.adminLogon
         oRoot.Password = Settings.adminPassword
-        oRoot.AuthenticationType = AuthenticationTypes.Delegation
+        oRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         Dim ouDirSearch As New DirectorySearcher(oRoot)
@@ -129,7 +129,7 @@ Partial Public Class UserClass
         colResults.Dispose()
         result.Username = Settings.adminLogon
         result.Password = Settings.adminPassword
-        result.AuthenticationType = AuthenticationTypes.Delegation
+        result.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim value As Object
         Try
@@ -204,7 +204,7 @@ Partial Public Class UserClass
         Dim oRoot As New DirectoryEntry
         oRoot.Username = Settings.adminLogon
         oRoot.Password = Settings.adminPassword
-        oRoot.AuthenticationType = AuthenticationTypes.Delegation
+        oRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         Dim ouDirSearch As New DirectorySearcher(oRoot)
@@ -296,7 +296,7 @@ Partial Public Class UserClass
         Dim oRoot As New DirectoryEntry
         oRoot.Username = Settings.adminLogon
         oRoot.Password = Settings.adminPassword
-        oRoot.AuthenticationType = AuthenticationTypes.Delegation
+        oRoot.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         Dim ouDirSearch As New DirectorySearcher(oRoot)
@@ -326,7 +326,7 @@ Partial Public Class UserClass
             Dim oRoot1 As New DirectoryEntry
             oRoot1.Username = Settings.adminLogon
             oRoot1.Password = Settings.adminPassword
-            oRoot1.AuthenticationType = AuthenticationTypes.Delegation
+            oRoot1.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim ouDirSearch1 As New DirectorySearcher(oRoot1)
             ' A distinguished name can contain characters that are special in a filter, such as
@@ -424,7 +424,7 @@ Partial Public Class UserClass
             Dim oRoot1 As New DirectoryEntry
             oRoot1.Username = Settings.adminLogon
             oRoot1.Password = Settings.adminPassword
-            oRoot1.AuthenticationType = AuthenticationTypes.Delegation
+            oRoot1.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' This entry comes from the current domain of the process's user, not through oRoot1's
             ' admin credentials. The Using block below disposes it on every exit path.

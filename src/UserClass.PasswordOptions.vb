@@ -10,7 +10,7 @@ Partial Public Class UserClass
 
         DirE.Username = Settings.adminLogon
         DirE.Password = Settings.adminPassword
-        DirE.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        DirE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         Dim DirS = New DirectorySearcher(DirE)
         ' search for user
@@ -56,7 +56,7 @@ Partial Public Class UserClass
         ' base your search beginning with the current object 
         DirE.Username = Settings.adminLogon
         DirE.Password = Settings.adminPassword
-        DirE.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        DirE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         Dim DirS = New DirectorySearcher(DirE)
         ' search for user
@@ -92,7 +92,7 @@ Partial Public Class UserClass
         ' base your search beginning with the current object 
         DirE.Username = Settings.adminLogon
         DirE.Password = Settings.adminPassword
-        DirE.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        DirE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         Dim DirS = New DirectorySearcher(DirE)
         ' search for user
@@ -135,7 +135,7 @@ Partial Public Class UserClass
 
         DirE.Username = Settings.adminLogon
         DirE.Password = Settings.adminPassword
-        DirE.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        DirE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         Dim DirS = New DirectorySearcher(DirE)
         ' search for user
@@ -173,7 +173,7 @@ Partial Public Class UserClass
         imp.StartImpersonation(Settings.adminLogon, Settings.userDNSDomain, Settings.adminPassword)
         user.Username = Settings.adminLogon
         user.Password = Settings.adminPassword
-        user.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         ' construct GUID object for "User-Change-Password" extended right
         Dim guidObj As New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
@@ -211,11 +211,11 @@ Partial Public Class UserClass
         Catch ex As System.Data.ConstraintException
             MsgBox("Error al no permitir que el usuario pueda actualizar el password, Esta acción infringe una restricción " + ex.Message)
 
+        Finally
+            ' Impersonation has to cover CommitChanges, which writes the modified security
+            ' descriptor, and ends whether or not it succeeds.
+            imp.EndImpersonation()
         End Try
-
-        ' Impersonation has to cover CommitChanges, which writes the modified security descriptor.
-        ' It is only ended on this path.
-        imp.EndImpersonation()
 
     End Sub
 
@@ -224,7 +224,7 @@ Partial Public Class UserClass
 
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         ' Zero is one of the only values this attribute accepts on write. It forces a password
         ' change at the next logon.
@@ -248,7 +248,7 @@ Partial Public Class UserClass
 
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         ' userAccountControl is a bit mask, so the read-modify-write below keeps every other flag.
         Dim iUserFlags As Integer = CInt(de.Properties("userAccountControl").Value)
@@ -276,7 +276,7 @@ Partial Public Class UserClass
 
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
         ' the important line:
         Dim iUserFlags As Integer = CInt(de.Properties("userAccountControl").Value)
 
@@ -301,7 +301,7 @@ Partial Public Class UserClass
     Public Shared Function ExpirePassword(ByVal de As DirectoryEntry) As Boolean
         de.Username = Settings.adminLogon
         de.Password = Settings.adminPassword
-        de.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
         ' the important line:
         Try
             Dim iUserFlags As Integer = CInt(de.Properties("userAccountControl").Value)
@@ -333,7 +333,7 @@ Partial Public Class UserClass
         Dim AreaRulesEnabled As Boolean
         user.Username = Settings.adminLogon
         user.Password = Settings.adminPassword
-        user.AuthenticationType = AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
+        user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation ' DO NOT CHANGE THIS. 
 
         ' this is the old right to change the password
         Dim guidObj As New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")

@@ -18,9 +18,9 @@ Partial Public Class UserClass
 
         dentry.Password = Settings.adminPassword
 
-        ' The same admin logon, password and Delegation binding are repeated in every method. A
-        ' change to how the tool authenticates has to be made in all five.
-        dentry.AuthenticationType = AuthenticationTypes.Delegation
+        ' The same admin logon, password and Secure Delegation binding are repeated in every
+        ' method. A change to how the tool authenticates has to be made in all five.
+        dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsearcher As New DirectorySearcher(dentry)
         dsearcher.Filter = "(&(objectClass=user) (givenName=" & EscapeLdapFilterValue(UserName) & "))"
         dsearcher.SearchScope = SearchScope.Subtree
@@ -66,7 +66,7 @@ Partial Public Class UserClass
 
         dentry.Password = Settings.adminPassword
 
-        dentry.AuthenticationType = AuthenticationTypes.Delegation
+        dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsearcher As New DirectorySearcher(dentry)
         dsearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         dsearcher.SearchScope = SearchScope.Subtree
@@ -110,7 +110,7 @@ Partial Public Class UserClass
 
         dentry.Password = Settings.adminPassword
 
-        dentry.AuthenticationType = AuthenticationTypes.Delegation
+        dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsearcher As New DirectorySearcher(dentry)
         dsearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         dsearcher.SearchScope = SearchScope.Subtree
@@ -160,7 +160,7 @@ Partial Public Class UserClass
 
         dentry.Password = Settings.adminPassword
 
-        dentry.AuthenticationType = AuthenticationTypes.Delegation
+        dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsearcher As New DirectorySearcher(dentry)
         dsearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         dsearcher.SearchScope = SearchScope.Subtree
@@ -210,7 +210,7 @@ Partial Public Class UserClass
 
         dentry.Password = Settings.adminPassword
 
-        dentry.AuthenticationType = AuthenticationTypes.Delegation
+        dentry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim dsearcher As New DirectorySearcher(dentry)
         dsearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
         dsearcher.SearchScope = SearchScope.Subtree
@@ -224,14 +224,14 @@ Partial Public Class UserClass
             ' identity of the running process.
             deUser.Username = Settings.adminLogon
             deUser.Password = Settings.adminPassword
-            deUser.AuthenticationType = AuthenticationTypes.Delegation
+            deUser.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' VB array bounds are inclusive, so bytes(7) holds eight bytes, the size of one Int64.
             Dim bytes(7) As Byte
             Try
                 Dim bcaADsLargeInteger As ActiveDs.IADsLargeInteger = CType(deUser.Properties(UserProperty).Value, ActiveDs.IADsLargeInteger)
-                Dim low As Integer = bcaADsLargeInteger.LowPart
-                Dim high As Integer = bcaADsLargeInteger.HighPart
+                Dim low As Integer = If(bcaADsLargeInteger Is Nothing, 0, bcaADsLargeInteger.LowPart)
+                Dim high As Integer = If(bcaADsLargeInteger Is Nothing, 0, bcaADsLargeInteger.HighPart)
                 ' The two halves are joined through bytes rather than by arithmetic because
                 ' LowPart is signed. With LowPart = -1 and HighPart = 0, the bytes give
                 ' 4294967295, while HighPart * 2^32 + LowPart would give -1. With HighPart = 1 and

@@ -153,7 +153,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -173,7 +173,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' As in SetUserPropertyBoolR and SetUserPropertyInt, the property is loaded first and
             ' then assigned.
@@ -202,7 +202,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -220,7 +220,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             objDE.Properties(UserProperty).Value = Datos
 
@@ -255,7 +255,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -274,7 +274,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' RefreshCache loads only this attribute, so the cached collection holds the server's
             ' current values before they are replaced.
@@ -311,7 +311,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -329,7 +329,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             objDE.RefreshCache(New String() {UserProperty})
 
@@ -363,7 +363,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
 
@@ -384,7 +384,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
             ' Add appends datos to the values already held, where assigning Value would replace
@@ -427,7 +427,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -442,7 +442,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Cont = objDE.Properties(UserProperty).Count
 
@@ -483,7 +483,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -533,7 +533,7 @@ Partial Public Class UserClass
 
         objRootDSE.Username = adminLogon
         objRootDSE.Password = adminPassword
-        objRootDSE.AuthenticationType = AuthenticationTypes.Delegation
+        objRootDSE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         objSearcher = New DirectorySearcher(objRootDSE)
         objSearcher.Filter = "(&(objectClass=user) (sAMAccountName=" & EscapeLdapFilterValue(UserName) & "))"
@@ -554,7 +554,7 @@ Partial Public Class UserClass
 
             objDE.Username = adminLogon
             objDE.Password = adminPassword
-            objDE.AuthenticationType = AuthenticationTypes.Delegation
+            objDE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             objDE.Properties(UserProperty).Clear()
 

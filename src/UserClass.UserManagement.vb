@@ -68,12 +68,12 @@ Partial Public Class UserClass
             Dim entry As DirectoryEntry = New DirectoryEntry(newUserDn)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim entriesUsers As DirectoryEntry = entry.Children.Add("CN=" + FullName, "User")
             entriesUsers.Username = Settings.adminLogon
             entriesUsers.Password = Settings.adminPassword
-            entriesUsers.AuthenticationType = AuthenticationTypes.Delegation
+            entriesUsers.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             entriesUsers.Properties("givenname").Value = sFirstName
             entriesUsers.Properties("SAMAccountName").Value = sUserName
             entriesUsers.Properties("userPrincipalName").Value = sUserName + "@" + Settings.userDNSDomain
@@ -104,7 +104,7 @@ Partial Public Class UserClass
                 Dim userEntry As DirectoryEntry = New DirectoryEntry(result.Path)
                 userEntry.Username = Settings.adminLogon
                 userEntry.Password = Settings.adminPassword
-                userEntry.AuthenticationType = AuthenticationTypes.Delegation
+                userEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 'special password set method
                 Dim parameters As Object() = New Object(0) {}
@@ -169,9 +169,9 @@ Partial Public Class UserClass
         Else
 
             If Not UserExists("Copia de " + Usuario) Then
-                ' The fixed initial password must be changed at first logon, because pwdLastSet is
-                ' set to 0 further down.
-                CreateAdAccount2("Copia de " + Usuario, "123456", "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
+                ' Each copy gets its own random initial password, which the administrator resets
+                ' before handing the account over; pwdLastSet is set to 0 further down.
+                CreateAdAccount2("Copia de " + Usuario, Guid.NewGuid().ToString(), "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
                 Try
                     SetUserProperty("Copia de " + Usuario, "DisplayName", "Copia de" + GetUserProperty(Usuario, "DisplayName"))
                 Catch ex As Exception
@@ -388,7 +388,7 @@ Partial Public Class UserClass
                 Dim user As New DirectoryEntry(Results(0).Path)
                 user.Username = Settings.adminLogon
                 user.Password = Settings.adminPassword
-                user.AuthenticationType = AuthenticationTypes.Delegation
+                user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 Dim parameters As Object() = New Object(0) {}
                 parameters(0) = sPassword

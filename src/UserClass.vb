@@ -72,7 +72,7 @@ Partial Public Class UserClass
             'Aseguramos permisos de acceso completo
             AdE.Username = Settings.adminLogon
             AdE.Password = Settings.adminPassword
-            AdE.AuthenticationType = AuthenticationTypes.Delegation
+            AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim SearchAD As New DirectorySearcher(AdE)
             ' The argument UserDN is matched against cn here. Several users can share a cn, and
@@ -118,12 +118,12 @@ Partial Public Class UserClass
             'Aseguramos permisos de acceso completo
             AdE.Username = Settings.adminLogon
             AdE.Password = Settings.adminPassword
-            AdE.AuthenticationType = AuthenticationTypes.Delegation
+            AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' Debería ser la raíz, dependiendo de la empresa, domino, dominio de confianza,etc
             AdE.Path = "LDAP://" + Settings.ldapServerName + "/" + Settings.ADRoot
             AdE.Username = Settings.adminLogon
             AdE.Password = Settings.adminPassword
-            AdE.AuthenticationType = AuthenticationTypes.Delegation
+            AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Return AdE
         Catch ex1 As AccessViolationException
@@ -151,7 +151,7 @@ Partial Public Class UserClass
             de = New DirectoryEntry
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' The searcher's default scope is the whole subtree below the search root.
             Dim objSearcher As New System.DirectoryServices.DirectorySearcher()
@@ -191,7 +191,7 @@ Partial Public Class UserClass
         'Aseguramos permisos de acceso completo
         AdE.Username = Settings.adminLogon
         AdE.Password = Settings.adminPassword
-        AdE.AuthenticationType = AuthenticationTypes.Delegation
+        AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim SearchAD As New DirectorySearcher(AdE)
         ' The filter has no objectClass clause, so any object with this sAMAccountName can match,
@@ -235,7 +235,7 @@ Partial Public Class UserClass
         'Aseguramos permisos de acceso completo
         AdE.Username = Settings.adminLogon
         AdE.Password = Settings.adminPassword
-        AdE.AuthenticationType = AuthenticationTypes.Delegation
+        AdE.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim SearchAD As New DirectorySearcher(AdE)
         SearchAD.Filter = "(&(objectClass=user) (sAMAccountName=" + EscapeLdapFilterValue(UserName) + "))"

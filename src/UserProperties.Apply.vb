@@ -2215,8 +2215,7 @@ Partial Public Class UserProperties
                         objtrans.modificado = False
                         objtrans.usuario = TodosPermisos(k).usuario
                         objtrans.perms = TodosPermisos(k).perms
-                        TodosPermisos.RemoveAt(k)
-                        TodosPermisos.Add(objtrans)
+                        TodosPermisos(k) = objtrans
                     End If
                 Next
                 ' The flag is reset after every flagged entry was compared.

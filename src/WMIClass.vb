@@ -302,6 +302,8 @@ Public Class WMIClass
 
             Catch ex4 As DuplicateNameException
                 MsgBox("Error al renombrar el perfíl, ya existe un perfíl con ese nombre " & ex4.Message)
+            Finally
+                imp.EndImpersonation()
             End Try
         Catch ex As Management.ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & ex.Message)
@@ -333,11 +335,14 @@ Public Class WMIClass
             imp.StartImpersonation(Settings.adminLogon, Settings.userDNSDomain, Settings.adminPassword)
             Dim direccion As String = "\\" & computer & "\" & "C$\Documents and Settings\" & name
             If IO.Directory.Exists(direccion) Then
+                imp.EndImpersonation()
                 Return True
             End If
             If IO.File.Exists(direccion) Then
+                imp.EndImpersonation()
                 Return False
             End If
+            imp.EndImpersonation()
             Return False
         Catch ex As Management.ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & ex.Message)

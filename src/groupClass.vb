@@ -8,9 +8,9 @@ Imports System.Management
 ''' <summary>
 ''' Shared helpers that search and edit directory groups. Each method builds its own DirectoryEntry
 ''' and DirectorySearcher, and most of them bind with the admin credentials from Settings and
-''' Delegation authentication. Errors are shown with MsgBox and not rethrown. A Function whose Catch
-''' runs returns the default of its type (False, 0 or Nothing), because the Catch blocks never
-''' assign a result. Exceptions of types that are not listed in a Catch reach the caller.
+''' Secure and Delegation authentication. Errors are shown with MsgBox and not rethrown. A
+''' Function whose Catch runs returns the default of its type (False, 0 or Nothing), because the
+''' Catch blocks never assign a result. Exceptions of types that are not listed in a Catch reach the caller.
 ''' </summary>
 Public Class groupClass
 
@@ -23,7 +23,7 @@ Public Class groupClass
         ' domain.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher()
@@ -75,11 +75,11 @@ Public Class groupClass
             Dim entry As New DirectoryEntry()
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             entry.Path = "LDAP://" & Settings.ldapServerName & "/" & Settings.ADRoot
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
-            entry.AuthenticationType = AuthenticationTypes.Delegation
+            entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             dirEntry = entry
 
         Catch e As System.FormatException
@@ -124,7 +124,7 @@ Public Class groupClass
             ' The new group is created under RootNode with these credentials.
             RootNode.Username = Settings.adminLogon
             RootNode.Password = Settings.adminPassword
-            RootNode.AuthenticationType = AuthenticationTypes.Delegation
+            RootNode.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' sGroupName is used as it is for both the relative name and sAMAccountName. It must
             ' be a plain name without DN special characters such as commas or equals signs.
@@ -202,7 +202,7 @@ Public Class groupClass
         ' use an empty Path. The group is matched on cn, not on sAMAccountName.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher()
@@ -489,7 +489,7 @@ Public Class groupClass
             Dim grupo As New DirectoryEntry(resultCol(0).Path)
             grupo.Username = Settings.adminLogon
             grupo.Password = Settings.adminPassword
-            grupo.AuthenticationType = AuthenticationTypes.Delegation
+            grupo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Dim members As Object = grupo.Invoke("Members", Nothing)
 
@@ -499,7 +499,7 @@ Public Class groupClass
                 Dim entradaMiembro As New DirectoryEntry(member)
                 entradaMiembro.Username = Settings.adminLogon
                 entradaMiembro.Password = Settings.adminPassword
-                entradaMiembro.AuthenticationType = AuthenticationTypes.Delegation
+                entradaMiembro.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 Dim nombre As String = entradaMiembro.Name
 
@@ -539,7 +539,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         Dim mySearcher As New DirectorySearcher()
 
@@ -612,7 +612,7 @@ Public Class groupClass
         Dim myDirectoryEntry2 As New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & Settings.ADRoot)
         myDirectoryEntry2.Username = Settings.adminLogon
         myDirectoryEntry2.Password = Settings.adminPassword
-        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcherR As New DirectorySearcher(myDirectoryEntry2)
         Dim mySearcher2 As New DirectorySearcher(myDirectoryEntry2)
 
@@ -635,7 +635,7 @@ Public Class groupClass
                 Dim grupo As New DirectoryEntry(objResult.Path)
                 grupo.Username = Settings.adminLogon
                 grupo.Password = Settings.adminPassword
-                grupo.AuthenticationType = AuthenticationTypes.Delegation
+                grupo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 ' Loads the current member list right before it is rebuilt. Values that other
                 ' clients add between this read and CommitChanges are not in the list that gets
@@ -703,7 +703,7 @@ Public Class groupClass
 
         myDirectoryEntry2.Username = Settings.adminLogon
         myDirectoryEntry2.Password = Settings.adminPassword
-        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim mySearcherR As New DirectorySearcher(myDirectoryEntry2)
         Dim mySearcher2 As New DirectorySearcher(myDirectoryEntry2)
 
@@ -731,7 +731,7 @@ Public Class groupClass
 
                 grupo.Username = Settings.adminLogon
                 grupo.Password = Settings.adminPassword
-                grupo.AuthenticationType = AuthenticationTypes.Delegation
+                grupo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 grupo.RefreshCache(New String() {"member"})
                 If grupo.Properties("member").Value.GetType() <> GetType(String) Then
@@ -821,7 +821,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -885,7 +885,7 @@ Public Class groupClass
         ' readable text.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
@@ -946,7 +946,7 @@ Public Class groupClass
         ' no credentials set, so it binds as the current Windows user.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
@@ -1003,7 +1003,7 @@ Public Class groupClass
         ' value, and Object() for several.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(Grupo) & "))"
@@ -1059,7 +1059,7 @@ Public Class groupClass
         ' nothing matches and when sAMAccountName is unset.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
 
@@ -1109,7 +1109,7 @@ Public Class groupClass
         ' DN. Nested parents further up are not expanded.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1126,7 +1126,7 @@ Public Class groupClass
         Dim myDirectoryEntry2 As New DirectoryEntry()
         myDirectoryEntry2.Username = Settings.adminLogon
         myDirectoryEntry2.Password = Settings.adminPassword
-        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry2.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher2 As New DirectorySearcher(myDirectoryEntry2)
@@ -1177,7 +1177,7 @@ Public Class groupClass
         ' listed. When the group is not found, the list is empty and a message is shown.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1196,7 +1196,7 @@ Public Class groupClass
             Dim groupMembersDSA As New DirectoryEntry
             groupMembersDSA.Username = Settings.adminLogon
             groupMembersDSA.Password = Settings.adminPassword
-            groupMembersDSA.AuthenticationType = AuthenticationTypes.Delegation
+            groupMembersDSA.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             ' Buscamos los miembros del grupo
             Dim mySearcher2 As New DirectorySearcher(groupMembersDSA)
@@ -1211,7 +1211,7 @@ Public Class groupClass
                         Dim group As New DirectoryEntry(resul.Path)
                         group.Username = Settings.adminLogon
                         group.Password = Settings.adminPassword
-                        group.AuthenticationType = AuthenticationTypes.Delegation
+                        group.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
                         GroupMembers.Add(group.Properties("sAMAccountName").Value.ToString())
                     Catch E As FormatException
                         MsgBox("Error al acceder a los miembros del grupo, Error de formato del nombre de login al obtener los miembros del grupo  " & GName & e.Message)
@@ -1253,7 +1253,7 @@ Public Class groupClass
         ' When the group is not found, the function shows "Vacio" and returns False.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1305,7 +1305,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1358,7 +1358,7 @@ Public Class groupClass
         ' Catch clauses handle.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1413,7 +1413,7 @@ Public Class groupClass
         ' The result is "" when the group is not found.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1434,12 +1434,12 @@ Public Class groupClass
         Else
             de = New DirectoryEntry(resultCol(0).Path)
             ByteArray = New Byte(7) {}
-            ' The attribute must be set on the group. This cast and the reads of LowPart and
-            ' HighPart run before the Try and before the IsNot Nothing test, so none of the Catch
-            ' clauses below cover them.
+            ' This cast and the reads of LowPart and HighPart run before the Try, so none of the
+            ' Catch clauses below cover them. A missing value gives zeros here and "" from the
+            ' IsNot Nothing test below.
             eAccountExpires = CType(de.Properties(GProperty).Value, ActiveDs.IADsLargeInteger)
-            LLow = eAccountExpires.LowPart
-            LHigh = eAccountExpires.HighPart
+            LLow = If(eAccountExpires Is Nothing, 0, eAccountExpires.LowPart)
+            LHigh = If(eAccountExpires Is Nothing, 0, eAccountExpires.HighPart)
             ' The two halves are put back together as one 64-bit value. LowPart fills bytes 0 to 3
             ' and HighPart fills bytes 4 to 7, and BitConverter reads them back in the
             ' little-endian order of the Windows machines this runs on. For example, HighPart 1
@@ -1491,7 +1491,7 @@ Public Class groupClass
         ' The value is matched against cn, not against distinguishedName.
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1553,7 +1553,7 @@ Public Class groupClass
         Dim RootUserEntry As New DirectoryEntry("LDAP://RootDSE")
         RootUserEntry.Username = Settings.adminLogon
         RootUserEntry.Password = Settings.adminPassword
-        RootUserEntry.AuthenticationType = AuthenticationTypes.Delegation
+        RootUserEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create the LDAP path of the configuration context, needed by the DirectoryEntry
         Dim LDAPPath As String = "LDAP://" + RootUserEntry.Properties("configurationNamingContext").Value
         Const routingGroupPropertyName As String = "cn"
@@ -1562,7 +1562,7 @@ Public Class groupClass
         Dim paramDirectoryEntry As New DirectoryEntry(LDAPPath)
         paramDirectoryEntry.Username = Settings.adminLogon
         paramDirectoryEntry.Password = Settings.adminPassword
-        paramDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        paramDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         Dim paramDirectorySearcher As New DirectorySearcher(paramDirectoryEntry)
         paramDirectorySearcher.Filter = "(&(objectCategory=msExchOrganizationContainer))"
         paramDirectorySearcher.SearchScope = SearchScope.Subtree
@@ -1635,7 +1635,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1654,7 +1654,7 @@ Public Class groupClass
 
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             de.Properties(GProperty).Value = Datos
             Try
@@ -1684,7 +1684,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
@@ -1702,7 +1702,7 @@ Public Class groupClass
             'Realizamos esta operación con el usuario administrador del dominio
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             ' Reloads this one attribute from the server right before Add, so the commit starts
             ' from the current values.
             de.RefreshCache(New String() {GProperty})
@@ -1741,7 +1741,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
@@ -1757,7 +1757,7 @@ Public Class groupClass
 
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             de.Properties(GProperty).Clear()
 
             Try
@@ -1785,7 +1785,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
         ' create instance of the DirectorySearcher for the search object
         Dim mySearcher As New DirectorySearcher(myDirectoryEntry)
         mySearcher.Filter = "(&(objectClass=group) (sAMAccountName=" & EscapeLdapFilterValue(GName) & "))"
@@ -1807,7 +1807,7 @@ Public Class groupClass
 
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
             Try
                 de.CommitChanges()
@@ -1837,7 +1837,7 @@ Public Class groupClass
         Dim myDirectoryEntry As New DirectoryEntry()
         myDirectoryEntry.Username = Settings.adminLogon
         myDirectoryEntry.Password = Settings.adminPassword
-        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Delegation
+        myDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
 
         ' create instance of the DirectorySearcher for the search object
@@ -1859,7 +1859,7 @@ Public Class groupClass
 
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
-            de.AuthenticationType = AuthenticationTypes.Delegation
+            de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             de.Properties(GProperty).Value = Datos
             Try
                 de.CommitChanges()

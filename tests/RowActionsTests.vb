@@ -19,6 +19,12 @@ Public Class RowActionsTests
         f.Close()
     End Sub
 
+    ' A click in the Allow column of a permissions grid's second row.
+    Private Sub ClickAllow(lv As ListView)
+        lv.FocusedItem = lv.Items(1)
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lv, {New MouseEventArgs(MouseButtons.Left, 1, 310, 5, 0)})
+    End Sub
+
     ' Lets the windows shown by a step run their own steps (up to ten seconds).
     Private Sub WaitUntil(condition As Func(Of Boolean), Optional seconds As Double = 10)
         Dim t = Now.AddSeconds(seconds)
@@ -40,6 +46,37 @@ Public Class RowActionsTests
                       WaitUntil(Function() shown.Count = 3)
                   End Sub)
         Same("Luis|Ventas|FS01", String.Join("|", shown), "windows shown")
+    End Sub
+
+    ' Properties of a group and a computer whose DACL lists no one open with no trustee shown; a
+    ' click on a right edits nothing, and an edit in the group's window enables Aplicar.
+    Public Sub PropertiesOfObjectsWithAnEmptyDaclOpen()
+        Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
+        For Each cn In {"Ventas", "FS01"}
+            Dim i = text.IndexOf("D:(", text.IndexOf("dn: CN=" & cn & ",")) + 2
+            text = text.Remove(i, text.IndexOf(vbLf, i) - i)
+        Next
+        File.WriteAllText(Stubs.DirectoryStore.FilePath, text)
+        Stubs.DirectoryStore.Reload()
+        Dim shown As New List(Of String)
+        Ui.OnShown(Of PropiedadesGrupo)(Sub(f)
+                                             Dim untouched = f.ApplyButton.Enabled
+                                             ClickAllow(f.PermisListView)
+                                             f.AliasTextBox.Text &= "x"
+                                             Closed(f, shown, f.NameTextBox.Text & f.UsersGroupsListView.Items.Count & " " & untouched & " " & f.ApplyButton.Enabled)
+                                         End Sub)
+        Ui.OnShown(Of PropiedadesEquipo)(Sub(f)
+                                              f.SecurityStripButton.PerformClick()
+                                              ClickAllow(f.PermisListView)
+                                              Closed(f, shown, f.NameTextBox.Text & f.UsersGroupsListView.Items.Count)
+                                          End Sub)
+        InEmpresa(Sub(a)
+                      Ui.RowMenu(a, "Ventas", "Propiedades")
+                      Ui.RowMenu(a, "FS01", "Propiedades")
+                      WaitUntil(Function() shown.Count = 2)
+                  End Sub)
+        Ui.Check()
+        Same("Ventas0 False True|FS010", String.Join("|", shown), "windows shown")
     End Sub
 
     ' A right click on a row opens that row's own menu, its items drawn on it each time it
@@ -202,18 +239,32 @@ Public Class RowActionsTests
         Same("CN=FS02," & Empresa, GenericClass.GetDN("FS01$"), "computer DN")
     End Sub
 
-    ' Copy: a user, a group and a computer are copied into the current container.
+    ' Copy: a user, a group and a computer are copied into the current container; each user copy
+    ' gets a password of its own.
     Public Sub CopyMakesACopyOfEachKind()
         Dim before = 0, after = 0
         InEmpresa(Sub(a)
                       before = a.DataGridView1.Rows.Count
+                      Ui.RowMenu(a, "Ana Garcia", "Copiar")
                       Ui.RowMenu(a, "Luis Martin", "Copiar")
                       Ui.RowMenu(a, "Ventas", "Copiar")
                       Ui.RowMenu(a, "FS01", "Copiar")
                       after = a.DataGridView1.Rows.Count
                   End Sub)
-        Same(before + 3, after, "rows after copying")
+        Same(before + 4, after, "rows after copying")
+        Dim ldif = File.ReadAllText(Stubs.DirectoryStore.FilePath)
+        Dim password = Function(cn As String) Text.RegularExpressions.Regex.Match(ldif, "dn: CN=" & cn & ",(?:(?!dn: ).*\n)*?unicodePwd:: (\S+)").Groups(1).Value
+        Holds(password("Copia de Ana Garcia") <> password("Copia de Luis Martin"), "passwords of the copies differ")
         Same("Comercial|Departamento de ventas|Servidor de ficheros y correo", UserClass.GetUserProperty("Copia de lmartin", "description") & "|" & groupClass.GetGroupProperty("Copia de Ventas", "description") & "|" & GenericClass.GetComputerProperty("Copia de FS01$", "description"), "copies' descriptions")
+    End Sub
+
+    ' Copy of a computer whose copy cannot be created (a group holds its name) stops there.
+    Public Sub CopyOfAComputerThatCannotBeCreatedStops()
+        InEmpresa(Sub(a)
+                      groupClass.CreateGroup("Copia de FS01", "Global", "Security", Empresa)
+                      Ui.RowMenu(a, "FS01", "Copiar")
+                  End Sub)
+        Same("Error al crear al equipo.", String.Join("|", Ui.Messages), "messages")
     End Sub
 
     Private Const Store As String = "CN=Mailbox Store (FS01),CN=First Storage Group,CN=InformationStore,CN=FS01,CN=Servers,CN=First Administrative Group,CN=Administrative Groups,CN=Corp,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=corp,DC=example"

@@ -300,6 +300,26 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Security: a right ticked for each of two listed trustees is granted to each by Aplicar.
+    Public Sub SecurityAppliesTheChangesOfEachTrustee()
+        Dim trustees = {"Authenticated Users", "SELF"}, rights(1) As String
+        Props("Ana Garcia",
+              Sub(f)
+                  f.SecurityToolStripButton.PerformClick()
+                  For t = 0 To 1
+                      f.UsersGroupsListView.SelectedItems.Clear()
+                      f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = trustees(t)).Selected = True
+                      Click(f.UsersGroupsListView)
+                      rights(t) = f.PermisListView.Items(2 + t).Text
+                      Cell(f.PermisListView, 2 + t, 320)
+                  Next
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Dim ana = "CN=Ana Garcia," & Empresa
+        Holds(MailClass.GetAcePermissionUserNT(trustees(0), ana, rights(0))(0) AndAlso MailClass.GetAcePermissionUserNT(trustees(1), ana, rights(1))(0), "each right allowed")
+        Quiet()
+    End Sub
+
     ' Delivery restrictions: sizes, authenticated senders only and "only from" a sender added
     ' through UsuarioA, saved with Aceptar and shown on reopening.
     Public Sub DeliveryRestrictionsSaveAndShow()

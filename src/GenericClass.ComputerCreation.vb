@@ -84,10 +84,10 @@ Partial Public Class GenericClass
         Dim NameTEMP As String = Microsoft.VisualBasic.Left([Computer], [Computer].Length - 1)
 
         Dim NewComputerName As String = "Copia de " & NameTEMP
-        ' "Copia de " takes 9 of the 20 characters, so the source name without "$" can be at most
-        ' 11 characters.
-        If NewComputerName.Length > 20 Then
-            MsgBox("No se puede copiar el usuario porque su nombre de Login no puede pasar de once caracteres")
+        ' "Copia de " takes 9 of the 20 characters and the stored account name adds "$", so the
+        ' source name without "$" can be at most 10 characters.
+        If NewComputerName.Length > 19 Then
+            MsgBox("No se puede copiar el usuario porque su nombre de Login no puede pasar de diez caracteres")
         ''Comprobar si el usuario ya existe
         ElseIf ComputerExists(NewComputerName) = True Then
             MsgBox("El equipo " & NewComputerName & "ya existe")

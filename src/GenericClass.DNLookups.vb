@@ -81,6 +81,9 @@ Partial Public Class GenericClass
         ' RootDSE.
         P = "LDAP://" + deSrv.Properties("configurationNamingContext").Value    'Conformamos la cadena del Servidor LDAP con su origen
         deSrv = New System.DirectoryServices.DirectoryEntry(P)                  'Creamos el objeto entrada
+        deSrv.Username = Settings.adminLogon
+        deSrv.Password = Settings.adminPassword
+        deSrv.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Secure Or System.DirectoryServices.AuthenticationTypes.Delegation
         deSrch = New System.DirectoryServices.DirectorySearcher(deSrv)          'Creamos el objeto buscador
         deSrch.Filter = "(&(objectCategory=msExchExchangeServer))"              'El filtro a utilizar solo desde el servidor
         deSrch.SearchScope = System.DirectoryServices.SearchScope.Subtree        'El nivel de búsqueda

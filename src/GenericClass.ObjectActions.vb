@@ -97,6 +97,9 @@ Partial Public Class GenericClass
         Else
             ' Only the first match is moved, even if several objects are returned.
             Dim user As DirectoryEntry = New DirectoryEntry(results(0).Path)
+            user.Username = Settings.adminLogon
+            user.Password = Settings.adminPassword
+            user.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Try
                 user.MoveTo(New DirectoryEntry("LDAP://" & Settings.ldapServerName & "/" & newOU, Settings.adminLogon, Settings.adminPassword, AuthenticationTypes.Secure))
 
@@ -289,6 +292,10 @@ Partial Public Class GenericClass
         ADSearch2.SearchScope = DirectoryServices.SearchScope.Subtree
 
         Dim resultados2 As SearchResultCollection = ADSearch2.FindAll()
+        If resultados2.Count = 0 Then
+            MsgBox("No encuentro " & Name)
+            Exit Sub
+        End If
 
         Dim entradaUsuario As New DirectoryEntry(resultados2(0).Path)
 
@@ -303,8 +310,13 @@ Partial Public Class GenericClass
 
             For Each resLinear As SearchResult In resultados
                 Dim myUserEntry As New DirectoryEntry(resLinear.Path)
-                ' Loads the member attribute fresh from the server before it is rebuilt.
+                myUserEntry.Username = Settings.adminLogon
+                myUserEntry.Password = Settings.adminPassword
+                myUserEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+                ' Loads the member attribute fresh from the server before it is rebuilt. A group
+                ' without members has nothing to remove.
                 myUserEntry.RefreshCache(New String() {"member"})
+                If myUserEntry.Properties("member").Count = 0 Then Continue For
                 ' A multi-valued member attribute comes back as an Object array, a single value as
                 ' a String.
                 If myUserEntry.Properties("member").Value.GetType IsNot GetType(String) Then

@@ -11,7 +11,10 @@ Partial Public Class PropiedadesEquipo
             End If
         Next
         If posi = -1 Then Exit Sub
+        ' A release with no focused row, or right of the last column (Col 0), names no cell.
+        If PermisListView.FocusedItem Is Nothing Then Exit Sub
         Dim seleccion As MyCell = WhichCell(PermisListView, e.X, e.Y)
+        If seleccion.Col = 0 Then Exit Sub
         Dim Row = seleccion.Row
         Dim Col = seleccion.Col
 

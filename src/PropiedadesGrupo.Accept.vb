@@ -945,7 +945,8 @@ Partial Public Class PropiedadesGrupo
                 ' "SMTP:" plus the first item's text at position 0 and "smtp:" plus the second
                 ' item's text at position 1.
                 Dim mailcount As Integer = 0
-                Dim array As List(Of Object) = New List(Of Object)(CType(groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses"), Object()))
+                Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                Dim array As List(Of Object) = New List(Of Object)(If(TypeOf proxyValue Is String, New Object() {proxyValue}, CType(proxyValue, Object())))
 
 
                 Try

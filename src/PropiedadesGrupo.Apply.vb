@@ -679,7 +679,8 @@ Partial Public Class PropiedadesGrupo
                 ' gaps. For example, two non-SMTP entries take positions 0 and 1, and the first
                 ' list-view row then takes 2.
                 Dim index = 0
-                Dim emailaddress As New List(Of Object)(CType(groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses"), Object()))
+                Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                Dim emailaddress As New List(Of Object)(If(TypeOf proxyValue Is String, New Object() {proxyValue}, CType(proxyValue, Object())))
                 Try
                     ' proxyAddresses is emptied before it is rebuilt. If the clear fails, the
                     ' inserts below still run.

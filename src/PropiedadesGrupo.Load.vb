@@ -103,12 +103,12 @@ Partial Public Class PropiedadesGrupo
             Dim tipogrupo As String
             tipogrupo = groupClass.GetGroupProperty(Grupo, "groupType")
 
-            ' tipogrupo is a String compared with numbers, so VB converts it before comparing, and
-            ' a non-numeric value throws into the Catch. The sign bit (Int32.MinValue) marks a
-            ' security group, and 4, 2 and 8 are the domain-local, global and universal scope
-            ' bits. Example: Int32.MinValue + 2 = -2147483646 is a global security group, and
-            ' plain 2 is a global distribution group.
-            If tipogrupo = Int32.MinValue + 4 Or tipogrupo = Int32.MinValue + 2 Or tipogrupo = Int32.MinValue + 8 Then
+            ' tipogrupo is a String converted to a number, and a non-numeric value throws into the
+            ' Catch. The sign bit (Int32.MinValue) marks a security group, and 4, 2 and 8 are the
+            ' domain-local, global and universal scope bits, tested as bits because a built-in
+            ' group also carries bit 1. Example: Int32.MinValue + 2 = -2147483646 is a global
+            ' security group, and plain 2 is a global distribution group.
+            If (CInt(tipogrupo) And Int32.MinValue) <> 0 Then
                 SecurityRadioButton.Checked = True
                 DistributionRadioButton.Enabled = False
             Else
@@ -116,14 +116,13 @@ Partial Public Class PropiedadesGrupo
                 DistributionRadioButton.Checked = True
             End If
 
-            ' Any groupType that is not 4 or 2 (with or without the sign bit) falls to Universal.
-            ' Only the matching scope stays enabled, so the user cannot switch scope from this
-            ' form.
-            If tipogrupo = Int32.MinValue + 4 Or tipogrupo = 4 Then
+            ' Any groupType without bit 4 or 2 falls to Universal. Only the matching scope stays
+            ' enabled, so the user cannot switch scope from this form.
+            If (CInt(tipogrupo) And 4) <> 0 Then
                 DomLocalRadioButton.Checked = True
                 DomGlobalRadioButton.Enabled = False
                 DomUniversalRadioButton.Enabled = False
-            ElseIf tipogrupo = Int32.MinValue + 2 Or tipogrupo = 2 Then
+            ElseIf (CInt(tipogrupo) And 2) <> 0 Then
                 DomLocalRadioButton.Enabled = False
                 DomGlobalRadioButton.Checked = True
                 DomUniversalRadioButton.Enabled = False
@@ -622,7 +621,9 @@ Partial Public Class PropiedadesGrupo
                 Try
                     ' The mail address is read again here rather than taken from emailTextBox, so
                     ' this tab does not depend on the General read having succeeded.
-                    Dim proxy() As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    ' A single address comes back as a String and several as an Object array.
+                    Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
+                    Dim proxy() As Object = If(TypeOf proxyValue Is String, New Object() {proxyValue}, proxyValue)
                     Dim emailtemp As String
                     emailtemp = groupClass.GetGroupProperty(Grupo, "mail")
 

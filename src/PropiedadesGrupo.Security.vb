@@ -79,7 +79,10 @@ Partial Public Class PropiedadesGrupo
 
         Dim miCelda As MyCell
 
+        ' A release with no focused row, or right of the last column (Col 0), names no cell.
+        If PermisListView.FocusedItem Is Nothing Then Exit Sub
         miCelda = WhichCell(PermisListView, e.X, e.Y)
+        If miCelda.Col = 0 Then Exit Sub
 
         ' Dark grey marks an inherited right (fijoA or fijoD). Such a cell never toggles, and the
         ' whole click is ignored.

@@ -265,19 +265,19 @@ Partial Public Class UserClass
         If usuarios.Count = 0 Then
             Console.WriteLine("usuario no existe")
         Else
-            Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
+            Dim usuarioADAux As DirectoryEntry = usuarios(0).GetDirectoryEntry()
             ' Children.Remove deletes the object in the directory at once, with no CommitChanges.
-            ' Only the first match is removed, and an error from the delete is not caught here.
-            usuarioDirectoryEntry.Children.Remove(usuarioADAux)
+            ' Only the first match is removed, through the container that holds it, and an error
+            ' from the delete is not caught here.
+            usuarioADAux.Parent.Children.Remove(usuarioADAux)
         End If
     End Sub
     'Method to unlock an user
     Public Shared Sub UnlockUser(ByVal UserName As String)
         'Made a directory entry object of the root of the ldap path
         Dim usuarioDirectoryEntry = New DirectoryEntry()
-        ' This root entry has no AuthenticationType set, and the user entry opened below gets no
-        ' credentials of its own. The unlock is therefore written under the identity the tool runs
-        ' as, not the account from Settings.
+        ' This root entry has no AuthenticationType set. The user entry opened below binds with the
+        ' account from Settings, so the unlock is written under that account.
         usuarioDirectoryEntry.Username = Settings.adminLogon
         usuarioDirectoryEntry.Password = Settings.adminPassword
 
@@ -301,6 +301,9 @@ Partial Public Class UserClass
         Else
             'Casting of the object for setting the lock property
             Dim usuarioADAux As New DirectoryEntry(usuarios(0).Path)
+            usuarioADAux.Username = Settings.adminLogon
+            usuarioADAux.Password = Settings.adminPassword
+            usuarioADAux.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             'In this case the value to unlock the user is false
             usuarioADAux.InvokeSet("IsAccountLocked", New Object() {False})
             'We comit the changes to the property to be able to save for changing reasons

@@ -102,6 +102,9 @@ Partial Public Class UserClass
         Dim src As SearchResultCollection
         src = DirS.FindAll()
         Dim entry As New DirectoryEntry(src(0).Path)
+        entry.Username = Settings.adminLogon
+        entry.Password = Settings.adminPassword
+        entry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
         If Not bool Then
             ' Assigning Nothing removes the attribute instead of writing an empty value.

@@ -162,9 +162,11 @@ Partial Public Class UserClass
             Dim objDirectoryEntry As DirectoryEntry = Nothing
             Using Collection As SearchResultCollection = objSearcher.FindAll()
             ' UserName must match an existing user. With no result, Item(0) throws, and that
-            ' exception is not among those caught here. The new entry is built from the path
-            ' alone, so it binds with the current Windows user rather than the admin account.
+            ' exception is not among those caught here. The new entry binds with the admin account.
             objDirectoryEntry = New DirectoryEntry(Collection.Item(0).Path)
+            objDirectoryEntry.Username = Settings.adminLogon
+            objDirectoryEntry.Password = Settings.adminPassword
+            objDirectoryEntry.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
             Return objDirectoryEntry
             End Using
 

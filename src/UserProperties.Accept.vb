@@ -913,6 +913,7 @@ Partial Public Class UserProperties
             ' set. If both text boxes are filled, the mapped-drive block writes homeDirectory
             ' last, so its value is the one kept.
             If Hlocpath = True Or HConnectPath = True Then
+                Dim homeRechazada As Boolean = False
 
                 If Not HlocPathTextBox.Text = "" Then
                     If AddressCheck(HlocPathTextBox.Text, "local") Then
@@ -961,6 +962,7 @@ Partial Public Class UserProperties
                     Else
                         MsgBox("La dirección de la Home no se ha asignado porque no tiene el formato adecuado")
                         HlocPathTextBox.Text = ""
+                        homeRechazada = True
                         Hlocpath = False
                         cambioslog = cambioslog & vbCrLf & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
                     End If
@@ -1068,6 +1070,7 @@ Partial Public Class UserProperties
                     Else
                         MsgBox("La dirección de la Home no se ha asignado porque no tiene el formato adecuado")
                         TextBox3.Text = ""
+                        homeRechazada = True
                         HConnectPath = False
                         cambioslog = cambioslog & vbCrLf & "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
                     End If
@@ -1075,9 +1078,9 @@ Partial Public Class UserProperties
                     HConnectPath = False
                 End If
 
-                ' When both home boxes are empty, homeDirectory and homeDrive are both cleared.
-                ' This test also runs after an invalid path has emptied its box.
-                If TextBox3.Text = "" And HlocPathTextBox.Text = "" Then
+                ' When both home boxes are empty, homeDirectory and homeDrive are both cleared. A
+                ' path refused above empties its box but keeps the stored home.
+                If TextBox3.Text = "" And HlocPathTextBox.Text = "" And Not homeRechazada Then
                     cambioslog = cambioslog & vbCrLf & "Borrada la dirección del directorio home"
                     Try
                         ClearUserProperty(Usuario, "homeDirectory")

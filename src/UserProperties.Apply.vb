@@ -833,8 +833,9 @@ Partial Public Class UserProperties
             ' homeDrive. The connected drive is handled second and writes homeDirectory and
             ' homeDrive again, so when both boxes hold a value the connected drive is what
             ' remains. When both boxes are empty, both attributes are cleared at the end of the
-            ' block.
+            ' block, unless a path was refused there.
             If Hlocpath = True Or HConnectPath = True Then
+                Dim homeRechazada As Boolean = False
                 If HlocPathTextBox.Text <> "" Then
                     If AddressCheck(HlocPathTextBox.Text, "local") = True Then
                         Cambios = Cambios + vbCrLf + "Cambio en la dirección del directorio home" + HlocPathTextBox.Text
@@ -878,6 +879,7 @@ Partial Public Class UserProperties
                     Else
                         MsgBox("La dirección de la Home no se ha asignado porque no tiene el formato adecuado")
                         HlocPathTextBox.Text = ""
+                        homeRechazada = True
                         Hlocpath = False
                         Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
 
@@ -974,6 +976,7 @@ Partial Public Class UserProperties
                     Else
                         MsgBox("La dirección de la Home no se ha asignado porque no tiene el formato adecuado")
                         TextBox3.Text = ""
+                        homeRechazada = True
                         HConnectPath = False
                         Cambios = Cambios + vbCrLf + "Error: al asignar la dirección de la Home, no tiene el formato adecuado "
                     End If
@@ -983,9 +986,9 @@ Partial Public Class UserProperties
 
                 End If
 
-                ' This runs after both branches. Only when both boxes are empty are homeDirectory
-                ' and homeDrive cleared.
-                If TextBox3.Text = "" And HlocPathTextBox.Text = "" Then
+                ' This runs after both branches. Only when both boxes are empty, and neither path
+                ' was refused, are homeDirectory and homeDrive cleared.
+                If TextBox3.Text = "" And HlocPathTextBox.Text = "" And Not homeRechazada Then
                     Cambios = Cambios + vbCrLf + "Borrada la dirección del directorio home" + HlocPathTextBox.Text
                     Try
                         UserClass.ClearUserProperty(Usuario, "homeDirectory")

@@ -407,10 +407,10 @@ Partial Public Class UserProperties
 
         Try
             Dim expirationdate As Date = UserClass.GetExpirationTime(Usuario)
-            ' A date of today or later selects the end-of date option and shows that date. Any
-            ' earlier date, including one already passed, selects Never and leaves the picker
-            ' disabled. expira is set only in the first case.
-            If expirationdate >= Date.Today Then
+            ' A set date, even one already passed, selects the end-of date option and shows that
+            ' date. Never is 1/1/1970 (less the two hours) and a failed read is 1/1/0001; both
+            ' select Never and leave the picker disabled. expira is set only in the first case.
+            If expirationdate > #1/1/1970# Then
                 AcExNeverRadioButton.Checked = False
                 AcExEofRadioButton.Checked = True
                 expira = True

@@ -8,7 +8,10 @@ Partial Public Class UserProperties
         Next
         ' A trustee whose permissions could not be read has no entry, so its grid is not edited.
         If seleccionado2 = -1 Then Exit Sub
+        ' A release with no focused row, or right of the last column (Col 0), names no cell.
+        If PermisListView.FocusedItem Is Nothing Then Exit Sub
         Dim Columna As MyCell = WhichCell(PermisListView, e.X, e.Y)
+        If Columna.Col = 0 Then Exit Sub
         ' Col - 1 turns the 1-based column from WhichCell into a subitem index.
         If PermisListView.Items(Columna.Row).SubItems(Columna.Col - 1).ForeColor <> Color.DarkGray Then
             If Columna.Col = 2 Or Columna.Col = 3 Then

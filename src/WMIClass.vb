@@ -67,8 +67,8 @@ Public Class WMIClass
 
             ' Connect to remote machine.  
             wmi = GetObject("winmgmts:{impersonationLevel=impersonate}!\\" & computer & "\root\cimv2")
-            ' We want all of the logon sessions  
-            logons = wmi.ExecQuery("Select * from Win32_LogonSession Where LogonType = 0")
+            ' We want the interactive logon sessions (LogonType 2)
+            logons = wmi.ExecQuery("Select * from Win32_LogonSession Where LogonType = 2")
             ' We need to associate each logon with the the client that  
             ' requested the logon  
             For Each logon In logons

@@ -562,6 +562,9 @@ Public Class groupClass
             Dim agregar As Boolean = False
             If resultCol.Count > 0 Then
                 Dim grupo As New DirectoryEntry(resultCol(0).Path)
+                grupo.Username = Settings.adminLogon
+                grupo.Password = Settings.adminPassword
+                grupo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
                 If grupo.Properties("member").Value.GetType() <> GetType(String) Then
 
@@ -1801,13 +1804,12 @@ Public Class groupClass
         Else
             de = New DirectoryEntry(resultCol(0).Path)
 
-            ' Reading Properties binds the entry, and here that happens before the credentials
-            ' below are assigned. In SetGroupPropertyRemove the order is the other way round.
-            de.Properties(GProperty).Clear()
-
+            ' Reading Properties binds the entry, so the credentials are assigned first.
             de.Username = Settings.adminLogon
             de.Password = Settings.adminPassword
             de.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
+
+            de.Properties(GProperty).Clear()
 
             Try
                 de.CommitChanges()

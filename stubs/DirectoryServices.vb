@@ -199,6 +199,13 @@ Namespace System.DirectoryServices
             End Get
         End Property
 
+        ''' <summary>The container of this object, bound with the same credentials.</summary>
+        Public ReadOnly Property Parent As DirectoryEntry
+            Get
+                Return New DirectoryEntry(PathOf(Stubs.DirectoryStore.ParentDn(Bind().Dn)), Username, Password, AuthenticationType)
+            End Get
+        End Property
+
         Public ReadOnly Property Children As DirectoryEntries
             Get
                 Return New DirectoryEntries(Me)

@@ -191,13 +191,15 @@ Public Class ComputerPropertiesTests
         Holds(Not MailClass.GetDaclNamesNT("PC01$").Contains("Account Operators"), "Account Operators removed")
     End Sub
 
-    ' Unticking a right of a trustee also unticks its full control (row 0), which Aceptar then removes.
+    ' Unticking a right of a trustee also unticks its full control (row 0), which Aceptar then
+    ' removes. A release right of the last column changes nothing.
     Public Sub SecurityUntickingARightDropsFullControl()
         Props(Sub(f)
                   f.SecurityStripButton.PerformClick()
                   f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Domain Admins").Selected = True
                   Raise(f.UsersGroupsListView, "OnClick", EventArgs.Empty)
                   f.PermisListView.FocusedItem = f.PermisListView.Items(3)
+                  Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 370, 5, 0))
                   For i = 1 To 2
                       Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 300, 5, 0))
                   Next

@@ -324,13 +324,15 @@ Public Class GroupPropertiesTests
     End Sub
 
     ' Security: unticking a right of the trustee being edited (not the first listed) also drops
-    ' that trustee's full control, and no other trustee's rights, on screen and on Aceptar.
+    ' that trustee's full control, and no other trustee's rights, on screen and on Aceptar. A
+    ' release right of the last column edits nothing.
     Public Sub UntickingARightEditsTheSelectedTrustee()
         Dim shown = ""
         Props("Ventas",
               Sub(f)
                   f.SecurityToolStripButton.PerformClick()
                   ClickTrustee(f, "Domain Admins")
+                  Handler("PermisListView_MouseUp").Invoke(f, {f.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, 395, 5, 0)})
                   ClickRight(f, 1)
                   ClickRight(f, 1)
                   ClickTrustee(f, "Account Operators")
@@ -383,6 +385,48 @@ Public Class GroupPropertiesTests
         Same("El formato del mail no es el adecuado|No se puede eliminar la dirección de correo primaria", String.Join("|", Ui.Messages), "messages")
         Dim proxies = CType(groupClass.GetGroupPropertyObject("Todos", "proxyAddresses"), Object()).Cast(Of String)().OrderBy(Function(x) x)
         Same("SMTP:todos@corp.example X400:c=US;a= ;p=Corp;o=Exchange;s=todos;", String.Join(" ", proxies), "proxyAddresses")
+    End Sub
+
+    ' E-mail addresses of a group with a single address: it is listed, and one added with the
+    ' email dialog is saved beside it with Aplicar.
+    Public Sub SingleAddressIsListedAndKept()
+        Dim shown = ""
+        File.WriteAllText(Stubs.DirectoryStore.FilePath, File.ReadAllText(Stubs.DirectoryStore.FilePath).Replace("proxyAddresses: X400:c=US;a= ;p=Corp;o=Exchange;s=todos;" & vbLf, ""))
+        Stubs.DirectoryStore.Reload()
+        Ui.OnShown(Of email)(Sub(d)
+                                 d.mailTextBox.Text = "plantilla@corp.example"
+                                 d.AcceptButton.PerformClick()
+                             End Sub)
+        Props("Todos",
+              Sub(f)
+                  f.DireccionesDeCorreoToolStripMenuItem.PerformClick()
+                  shown = Items(f.emailListView)
+                  f.NewmailButton.PerformClick()
+                  f.ApplyButton.PerformClick()
+              End Sub)
+        Same("todos@corp.example", shown, "listed")
+        Dim proxies = CType(groupClass.GetGroupPropertyObject("Todos", "proxyAddresses"), Object()).Cast(Of String)().OrderBy(Function(x) x)
+        Same("smtp:plantilla@corp.example SMTP:todos@corp.example", String.Join(" ", proxies), "proxyAddresses")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
+    End Sub
+
+    ' General: a built-in group (groupType with its builtin bit) shows as a domain local
+    ' security group.
+    Public Sub BuiltinGroupShowsItsTypeAndScope()
+        Dim shown = "", arbol As Arbol = Nothing
+        Ui.OnShown(Of PropiedadesGrupo)(Sub(f)
+                                            shown = f.SecurityRadioButton.Checked & " " & f.DomLocalRadioButton.Checked
+                                            f.Close()
+                                            arbol.Close()
+                                        End Sub)
+        Ui.OnShown(Of Arbol)(Sub(a)
+                                 arbol = a
+                                 Ui.Container(a, "CN=Builtin,DC=corp,DC=example")
+                                 Ui.RowMenu(a, "Account Operators", "Propiedades")
+                             End Sub)
+        Ui.Open(0)
+        Same("True True", shown, "security, domain local")
+        Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
 End Class

@@ -67,6 +67,16 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
+    ' Account: an expiry date already passed is shown as that date, not as "never".
+    Public Sub AccountPanelShowsAPastExpiry()
+        Dim shown = ""
+        File.WriteAllText(Stubs.DirectoryStore.FilePath, File.ReadAllText(Stubs.DirectoryStore.FilePath).Replace("accountExpires: 134431488000000000", "accountExpires: 133957584000000000"))
+        Stubs.DirectoryStore.Reload()
+        Props("Luis Martin", Sub(f) shown = f.AcExEofRadioButton.Checked & " " & f.ExDateTimePicker.Value.ToString("yyyy-MM-dd"))
+        Same("True 2025-06-30", shown, "expiry shown")
+        Quiet()
+    End Sub
+
     ' Account: unchecking "Cuenta bloqueada" alone enables Aplicar and unlocks; "must change
     ' password" sets pwdLastSet to 0.
     Public Sub AccountPanelUnlocksAndForcesPasswordChange()
@@ -545,9 +555,11 @@ Public Class UserPropertiesTests
     End Sub
 
     ' Refused input: "must change password" with "never expires", an expiry date that is not in the
-    ' future, a profile path in the wrong form. Nothing of it is written.
+    ' future, a profile path and a home path (with Aplicar, then Aceptar) in the wrong form.
+    ' Nothing of it is written, and the stored home stays.
     Public Sub AccountAndProfileRefuseWrongInput()
         Dim mustChange = True
+        Dim wrongHome = "La dirección de la Home no se ha asignado porque no tiene el formato adecuado"
         Props("Ana Garcia",
               Sub(f)
                   f.AccountToolStripButton.PerformClick()
@@ -559,10 +571,16 @@ Public Class UserPropertiesTests
                   f.AcExEofRadioButton.PerformClick()
                   f.ExDateTimePicker.Value = Date.Today
                   f.DirpefilTextBox.Text = "\\FS01\Perfiles\ana"
+                  f.TextBox3.Text = "\\FS01\Datos_ana"
                   f.ApplyButton.PerformClick()
+              End Sub,
+              Sub(f)
+                  f.TextBox3.Text = "\\FS01\Datos_ana"
+                  f.AcceptButton.PerformClick()
               End Sub)
         Holds(Not mustChange, "must change unchecked")
-        Same("Has establecido que el password nunca expira." & vbCrLf & "El usuario no deberá cambiar el password al acceder la siguiente vez.|La fecha en la que la cuenta puede expirar debe ser por lo menos mañana|La dirección del perfil no se ha asignado porque no tiene el formato adecuado", String.Join("|", Ui.Messages), "messages")
+        Same("Has establecido que el password nunca expira." & vbCrLf & "El usuario no deberá cambiar el password al acceder la siguiente vez.|La fecha en la que la cuenta puede expirar debe ser por lo menos mañana|La dirección del perfil no se ha asignado porque no tiene el formato adecuado|" & wrongHome & "|" & wrongHome, String.Join("|", Ui.Messages), "messages")
+        Same("\\FS01\Datos\agarcia H:", UserClass.GetUserProperty("agarcia", "homeDirectory") & " " & UserClass.GetUserProperty("agarcia", "homeDrive"), "home kept")
         Holds(UserClass.GetUserPropertyInt("agarcia", "pwdLastSet") <> 0, "no forced change")
         Holds(UserClass.GetExpirationTime("agarcia") < Date.Today, "account does not expire")
         Same("\\FS01\Perfiles\agarcia", UserClass.GetUserProperty("agarcia", "profilePath"), "profile path kept")
@@ -612,7 +630,8 @@ Public Class UserPropertiesTests
         Same(5, UserClass.GetUserPropertyInteger("agarcia", "msExchOmaAdminWirelessEnable"), "msExchOmaAdminWirelessEnable")
     End Sub
 
-    ' Security: an inherited Deny is shown greyed and cannot be changed.
+    ' Security: an inherited Deny is shown greyed and cannot be changed; a release right of the
+    ' last column changes nothing either.
     Public Sub InheritedDenyIsGreyed()
         Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
         Dim i = text.IndexOf("nTSecurityDescriptor:", text.IndexOf("dn: CN=Ana Garcia,"))
@@ -625,6 +644,7 @@ Public Class UserPropertiesTests
                   f.SecurityToolStripButton.PerformClick()
                   Same("Account Operators", f.UGNameLabel.Text, "first trustee shown")
                   Cell(f.PermisListView, 1, 360)
+                  Cell(f.PermisListView, 1, 395)
                   shown = f.PermisListView.Items(1).SubItems(2).ForeColor.Name & " " & AscW(f.PermisListView.Items(1).SubItems(2).Text) & " " & f.ApplyButton.Enabled
               End Sub)
         Same("DarkGray 254 False", shown, "inherited deny")

@@ -945,8 +945,7 @@ Partial Public Class PropiedadesGrupo
                 ' "SMTP:" plus the first item's text at position 0 and "smtp:" plus the second
                 ' item's text at position 1.
                 Dim mailcount As Integer = 0
-                Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
-                Dim array As List(Of Object) = New List(Of Object)(If(TypeOf proxyValue Is String, New Object() {proxyValue}, CType(proxyValue, Object())))
+                Dim array As List(Of Object) = New List(Of Object)(CType(groupClass.GetGroupPropertyArray(Grupo, "proxyAddresses"), Object()))
 
 
                 Try

@@ -679,8 +679,7 @@ Partial Public Class PropiedadesGrupo
                 ' gaps. For example, two non-SMTP entries take positions 0 and 1, and the first
                 ' list-view row then takes 2.
                 Dim index = 0
-                Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
-                Dim emailaddress As New List(Of Object)(If(TypeOf proxyValue Is String, New Object() {proxyValue}, CType(proxyValue, Object())))
+                Dim emailaddress As New List(Of Object)(CType(groupClass.GetGroupPropertyArray(Grupo, "proxyAddresses"), Object()))
                 Try
                     ' proxyAddresses is emptied before it is rebuilt. If the clear fails, the
                     ' inserts below still run.

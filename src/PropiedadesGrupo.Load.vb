@@ -621,9 +621,7 @@ Partial Public Class PropiedadesGrupo
                 Try
                     ' The mail address is read again here rather than taken from emailTextBox, so
                     ' this tab does not depend on the General read having succeeded.
-                    ' A single address comes back as a String and several as an Object array.
-                    Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
-                    Dim proxy() As Object = If(TypeOf proxyValue Is String, New Object() {proxyValue}, proxyValue)
+                    Dim proxy() As Object = groupClass.GetGroupPropertyArray(Grupo, "proxyAddresses")
                     Dim emailtemp As String
                     emailtemp = groupClass.GetGroupProperty(Grupo, "mail")
 

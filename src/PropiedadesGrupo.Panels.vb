@@ -437,8 +437,7 @@ Partial Public Class PropiedadesGrupo
         If NType = "" Or Nmail = "" Then
             MsgBox("faltan datos")
         ElseIf MailClass.EmailAddressCheck(Nmail) = True Then
-            Dim proxyValue As Object = groupClass.GetGroupPropertyObject(Grupo, "proxyAddresses")
-            Dim email As Object() = If(TypeOf proxyValue Is String, New Object() {proxyValue}, proxyValue)
+            Dim email As Object() = groupClass.GetGroupPropertyArray(Grupo, "proxyAddresses")
 
             ' Duplicates are checked against the proxyAddresses stored in the directory, in
             ' "type:address" form. Addresses added to the list but not yet applied are not

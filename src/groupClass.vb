@@ -1051,6 +1051,16 @@ Public Class groupClass
     End Function
 
     ''' <summary>
+    ''' Los valores de un atributo multivalor: GetGroupPropertyObject devuelve un solo valor como
+    ''' String y varios como Object(), y aquí un solo valor también llega como Object().
+    ''' </summary>
+    Public Shared Function GetGroupPropertyArray(ByVal Grupo As String, ByVal Propiedad As String) As Object()
+        Dim valor As Object = GetGroupPropertyObject(Grupo, Propiedad)
+        If TypeOf valor Is String Then Return New Object() {valor}
+        Return valor
+    End Function
+
+    ''' <summary>
     ''' Devuelve el atributo logon del grupo
     ''' </summary>
     ''' <param name="UserDN">Grupo del que se quiere obtener el nombre de login</param>

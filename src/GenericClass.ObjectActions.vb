@@ -234,6 +234,10 @@ Partial Public Class GenericClass
         ADSearch.SearchScope = DirectoryServices.SearchScope.Subtree
 
         result = ADSearch.FindOne
+        If result Is Nothing Then
+            MsgBox("Error, no existe el grupo " & grupo)
+            Exit Sub
+        End If
 
         Dim groupEntry As New DirectoryEntry(result.Path)
         groupEntry.Username = Settings.adminLogon
@@ -252,6 +256,10 @@ Partial Public Class GenericClass
         ADSearch.SearchScope = DirectoryServices.SearchScope.Subtree
 
         Dim resultado As SearchResult = ADSearch.FindOne()
+        If resultado Is Nothing Then
+            MsgBox("Error, no existe " & Name)
+            Exit Sub
+        End If
 
         Dim myUserEntry As New DirectoryEntry(resultado.Path)
         myUserEntry.Username = Settings.adminLogon

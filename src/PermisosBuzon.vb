@@ -97,6 +97,11 @@ Public Class PermisosBuzon
             MsgBox("Error al obtener los objetos que poseen permisos sobre el buzón del usuario " + ex.Message)
             Log = Log + vbNewLine + "Error al obtener los objetos que poseen permisos sobre el buzón del usuario " + Usuario + ex.Message
             err = True
+            ' With no list of names there is nothing to show: the error is logged and the window
+            ' closes.
+            GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", Log, False, MessageBoxIcon.Information)
+            Me.Close()
+            Exit Sub
         End Try
 
         For i As Integer = 0 To toReturn.Count - 1
@@ -258,6 +263,8 @@ Public Class PermisosBuzon
 
             'Obtenemos la columna y la fila seleccionada
             Cell = WhichCell(UsersView, e.X, e.Y)
+            ' A release right of the last column (Col 0) names no cell.
+            If Cell.Col = 0 Then Exit Sub
 
             'Click no se puede hacer sobre permisos no asignables
             If UsersView.Items(Cell.Row).SubItems(Cell.Col - 1).ForeColor <> Color.DarkGray Then
@@ -510,6 +517,8 @@ Public Class PermisosBuzon
                 For i As Integer = 0 To 4
                     UsersView.Items(i).SubItems(1).Text = Chr(168)
                     UsersView.Items(i).SubItems(2).Text = Chr(168)
+                    UsersView.Items(i).SubItems(1).ForeColor = Color.Black
+                    UsersView.Items(i).SubItems(2).ForeColor = Color.Black
                 Next
 
                 AcceptButton.Enabled = True
@@ -928,16 +937,14 @@ Public Class PermisosBuzon
                     End Try
                 Next
             End If
-            ' Rows are cleared in every case. The columns and cached permissions are dropped only
-            ' when no write failed.
-            UsersListView.Items.Clear()
-            UsersView.Items.Clear()
             Cursor = Cursors.Default
             GenericClass.Log(My.Application.Info.DirectoryPath & "\Log", Log, False, MessageBoxIcon.Information)
 
-            ' Any failed write keeps the dialog open after its error boxes. With none, the form
-            ' closes.
+            ' Any failed write keeps the dialog open after its error boxes, with its rows. With
+            ' none, the rows, columns and cached permissions are dropped and the form closes.
             If Not err Then
+                UsersListView.Items.Clear()
+                UsersView.Items.Clear()
                 UsersView.Clear()
                 UsersListView.Clear()
                 TodosPermisos.Clear()

@@ -54,6 +54,10 @@ Partial Public Class PropiedadesEquipo
                                 ' sAMAccountName is written separately from the rename and always
                                 ' gets a trailing "$" appended to the typed name.
                                 GenericClass.SetComputerProperty(Equipo, "sAMAccountName", NameTextBox.Text + "$")
+                                ' From here on, every lookup uses Equipo, so it takes the new
+                                ' account name once that is written. The trailing "$" matches what
+                                ' was written to sAMAccountName, e.g. "PC01" becomes "PC01$".
+                                Equipo = NameTextBox.Text + "$"
                             Catch ex As Exception When DescriptionTextBox.Text = ""
                                 MsgBox("Error al asignar el nombre de Login al equipo" & ex.Message)
                                 registro = registro + vbNewLine + "Error: al asignar el nombre de Login al equipo " & ex.Message
@@ -68,10 +72,6 @@ Partial Public Class PropiedadesEquipo
                             End Try
                             Namechanged = False
                             NameLabel.Text = NameTextBox.Text
-                            ' From here on, every lookup uses Equipo, so it must hold the new
-                            ' account name before the later sections run. The trailing "$" matches
-                            ' what was written to sAMAccountName, e.g. "PC01" becomes "PC01$".
-                            Equipo = NameTextBox.Text + "$"
                             ' The distinguished name is read again after the rename because the DN
                             ' contains the object's name and changes with it. The ACE calls
                             ' further down use equip, so they need the new value.

@@ -60,7 +60,11 @@ Partial Public Class PropiedadesEquipo
                                 ' A computer's login name is its name followed by "$", for example
                                 ' PC01 becomes PC01$. It is set separately from the rename above.
                                 GenericClass.SetComputerProperty(Equipo, "sAMAccountName", NameTextBox.Text & "$")
-
+                                ' Equipo holds the account name with the trailing "$", and it
+                                ' takes the new name only once it is written, so every later step
+                                ' in this click looks up the renamed computer. For example, a new
+                                ' name of PC01 gives "PC01$".
+                                Equipo = NameTextBox.Text & "$"
 
                             Catch ex As Exception
                                 MsgBox("Error al asignar el nombre de Login al equipo" & ex.Message)
@@ -78,11 +82,7 @@ Partial Public Class PropiedadesEquipo
 
                             Namechanged = False
                             NameLabel.Text = NameTextBox.Text
-                            ' Equipo holds the account name with the trailing "$", so every later
-                            ' step in this click looks up the renamed computer. For example, a new
-                            ' name of PC01 gives "PC01$".
-                            Equipo = NameTextBox.Text & "$"
-                            ' The distinguished name is read again under the new account name. The
+                            ' The distinguished name is read again under Equipo's account name. The
                             ' ACE calls further down use dn, and renaming the computer changes its
                             ' name in the directory.
                             dn = GenericClass.GetComputerProperty(Equipo, "distinguishedName")

@@ -385,6 +385,8 @@ Partial Public Class PropiedadesEquipo
                 For i = 0 To 19
                     PermisListView.Items(i).SubItems(1).Text = Chr(168)
                     PermisListView.Items(i).SubItems(2).Text = Chr(168)
+                    PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
+                    PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                 Next
                 PermisListView.Items(1).SubItems(1).Text = Chr(254)
                 For j = 1 To 4

@@ -105,6 +105,9 @@ Partial Public Class PropiedadesGrupo
                     End Try
                     Try
                         groupClass.SetGroupProperty(Grupo, "sAMAccountName", NameTextBox.Text)
+                        ' From here on, every later section addresses the group by Grupo, which
+                        ' takes the new name once sAMAccountName holds it.
+                        Grupo = NameTextBox.Text
                     Catch ex As Exception
                         MsgBox("Error al asignar el nombre de Login al grupo " & ex.Message)
                         LogString = LogString & vbNewLine & "Error: al asignar el nombre de Login al grupo " & ex.Message
@@ -120,10 +123,8 @@ Partial Public Class PropiedadesGrupo
                         ObjectPanel.Visible = False
                         SecurityPanel.Visible = False
                     End Try
-                    ' From here on, every later section addresses the group by the new name. This
-                    ' assignment, the label and the DN re-read below run whether or not the two
-                    ' writes above threw.
-                    Grupo = NameTextBox.Text
+                    ' The label and the DN re-read below run whether or not the two writes above
+                    ' threw.
                     NameLabel.Text = NameTextBox.Text
                     ' The cn is part of the distinguished name, so the DN read at the start no
                     ' longer matches after a rename. The permission steps at the end pass

@@ -68,6 +68,9 @@ Partial Public Class PropiedadesGrupo
                     Try
 
                         groupClass.SetGroupProperty(Grupo, "sAMAccountName", NameTextBox.Text)
+                        ' Every later section finds the group through Grupo, so it takes the
+                        ' new name once sAMAccountName holds it.
+                        Grupo = NameTextBox.Text
                     Catch ex As Exception
 
                         MsgBox("Error al asignar el nombre de Login al grupo " & ex.Message)
@@ -77,10 +80,8 @@ Partial Public Class PropiedadesGrupo
 
                     End Try
 
-                    ' Grupo and NameLabel take the new name even when the cn rename or the
-                    ' sAMAccountName write failed. Every later section finds the group through
-                    ' Grupo, so from here on they all use the new name.
-                    Grupo = NameTextBox.Text
+                    ' NameLabel takes the new name even when the cn rename or the sAMAccountName
+                    ' write failed.
                     NameLabel.Text = NameTextBox.Text
                     'Actualizar la ruta al objeto para que  no se produzcan más errores al cambiar los atributos
                     DNOU = groupClass.GetGroupProperty(Grupo, "distinguishedName")

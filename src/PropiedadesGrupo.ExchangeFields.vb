@@ -176,6 +176,8 @@ Partial Public Class PropiedadesGrupo
                 For k = 0 To 9
                     PermisListView.Items(k).SubItems(1).Text = Chr(168)
                     PermisListView.Items(k).SubItems(2).Text = Chr(168)
+                    PermisListView.Items(k).SubItems(1).ForeColor = Color.Black
+                    PermisListView.Items(k).SubItems(2).ForeColor = Color.Black
                 Next
                 PermisListView.Items(1).SubItems(1).Text = Chr(254)
                 PermisListView.Items(8).SubItems(1).Text = Chr(254)

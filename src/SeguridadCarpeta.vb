@@ -377,6 +377,8 @@ Public Class SeguridadCarpeta
                 End If
             Next
             Dim cell As MyCell = WhichCell(UsersView, e.X, e.Y)
+            ' A release right of the last column (Col 0) names no cell.
+            If cell.Col = 0 Then Exit Sub
             ' DarkGray marks a cell whose fijoA or fijoD flag was set when it was read. A click on
             ' such a cell changes nothing in the grid, though permisChange is already set above.
             If Not UsersView.Items(cell.Row).SubItems(cell.Col - 1).ForeColor = Color.DarkGray Then

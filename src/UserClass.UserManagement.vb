@@ -115,9 +115,10 @@ Partial Public Class UserClass
                     userEntry.Invoke("SetPassword", parameters)
                 Catch ex As System.Reflection.TargetInvocationException
                     ' After a rejection the account and the ';'-joined path go to RemoveFromOU,
-                    ' and the commit and EnableAccount2 below still run.
+                    ' and nothing more is done to the removed account.
                     GenericClass.RemoveFromOU(sUserName, ldapfullname)
                     MsgBox("El usuario no cumple con los requisitos de seguridad para las contraseñas")
+                    Exit Sub
                 End Try
                 Try
                     userEntry.CommitChanges()

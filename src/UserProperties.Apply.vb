@@ -257,6 +257,7 @@ Partial Public Class UserProperties
                         ' The UPN is the new login name, then "@", then Settings.userDNSDomain.
                         UserClass.SetUserProperty(Usuario, "sAMAccountName", LogonNameTextBox.Text())
                         Usuario = LogonNameTextBox.Text
+                        logonname = LogonNameTextBox.Text()
                         UserClass.SetUserProperty(Usuario, "userPrincipalName", LogonNameTextBox.Text + "@" + Settings.userDNSDomain)
                     Catch excep As Exception When LogonNameTextBox.Text() = ""
                         falloAlAplicar = True
@@ -289,9 +290,6 @@ Partial Public Class UserProperties
                         Me.MemberOfPanel.Visible = False
                         Me.SecurityPanel.Visible = False
                     End Try
-                    ' Usuario and logonname take the new text even when the writes above threw.
-                    Usuario = LogonNameTextBox.Text
-                    logonname = LogonNameTextBox.Text()
                 End If
             End If
             ' Cambio de Oficina

@@ -347,6 +347,8 @@ Partial Public Class UserProperties
                 For i As Integer = 0 To 27
                     PermisListView.Items(i).SubItems(1).Text = Chr(168)
                     PermisListView.Items(i).SubItems(2).Text = Chr(168)
+                    PermisListView.Items(i).SubItems(1).ForeColor = Color.Black
+                    PermisListView.Items(i).SubItems(2).ForeColor = Color.Black
                 Next
                 PermisListView.Items(1).SubItems(1).Text = Chr(254)
                 For i As Integer = 0 To 8

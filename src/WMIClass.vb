@@ -124,15 +124,15 @@ Public Class WMIClass
                 Dim fso As Object
                 Dim fld As Object
                 fso = CreateObject("Scripting.FileSystemObject") : fld = fso.GetFolder(dirs)
-                ' A folder whose FileSystemObject Attributes value is above 21 is treated as a
+                ' A folder whose FileSystemObject Attributes carry the System bit is treated as a
                 ' system folder and left unchanged. Every folder routine in this class uses the
-                ' same threshold.
-                If fld.Attributes > 21 Then
+                ' same test.
+                If (fld.Attributes And FileAttribute.System) <> 0 Then
                     MsgBox("No se pueden modificar las carpertas de sistema")
                 Else
                     Try
                         IO.Directory.CreateDirectory(dirs & "\" & nombre)
-                    Catch ex As AccessViolationException
+                    Catch ex As UnauthorizedAccessException
                         MsgBox("Error al crear la nueva carpeta, no tiene permisos para crear carpetas " & ex.Message)
 
                     Catch ex2 As ArgumentNullException
@@ -141,7 +141,7 @@ Public Class WMIClass
                     Catch ex3 As FormatException
                         MsgBox("Error al crear la nueva carpeta, el formato de la dirección en la que crear la carpeta no es válido " & ex3.Message)
 
-                    Catch ex4 As DuplicateNameException
+                    Catch ex4 As IO.IOException
                         MsgBox("Error al crear la nueva carpeta, ya existe una carpeta con ese nombre " & ex4.Message)
                     End Try
                 End If
@@ -178,11 +178,11 @@ Public Class WMIClass
                 Dim fso As Object
                 Dim fld As Object
                 fso = CreateObject("Scripting.FileSystemObject") : fld = fso.GetFolder(dirs)
-                If Not (fld.Attributes > 21) Then
+                If (fld.Attributes And FileAttribute.System) = 0 Then
                     Try
                         ' The delete is recursive, so all files and subfolders go with the folder.
                         IO.Directory.Delete(dirs, True)
-                    Catch ex As AccessViolationException
+                    Catch ex As UnauthorizedAccessException
                         MsgBox("Error al eliminar la nueva carpeta, no tiene permisos para eliminar carpetas " & ex.Message)
 
                     Catch ex2 As ArgumentNullException
@@ -225,7 +225,7 @@ Public Class WMIClass
                 Dim fso As Object
                 Dim fld As Object
                 fso = CreateObject("Scripting.FileSystemObject") : fld = fso.GetFolder("\\" & dir)
-                If Not (fld.Attributes > 21) Then
+                If (fld.Attributes And FileAttribute.System) = 0 Then
                     Dim res As String = ""
                     For i As Integer = 0 To dirs.Length - 2
                         res &= "\" & dirs(i)
@@ -235,7 +235,7 @@ Public Class WMIClass
                         ' The two backslashes of the target come from the "\" here plus the one
                         ' res starts with.
                         IO.Directory.Move("\\" & dir, "\" & finaldir & "\" & nuevo)
-                    Catch ex As AccessViolationException
+                    Catch ex As UnauthorizedAccessException
                         MsgBox("Error al renombrar la nueva carpeta, no tiene permisos para renombrar carpetas " & ex.Message)
 
                     Catch ex2 As ArgumentNullException
@@ -244,7 +244,7 @@ Public Class WMIClass
                     Catch ex3 As FormatException
                         MsgBox("Error al renombrar la nueva carpeta, el formato de la dirección de la carpeta a renombrar no es válido " & ex3.Message)
 
-                    Catch ex4 As DuplicateNameException
+                    Catch ex4 As IO.IOException
                         MsgBox("Error al renombrar la nueva carpeta, ya existe una carpeta con ese nombre " & ex4.Message)
                     End Try
                 Else
@@ -271,7 +271,7 @@ Public Class WMIClass
             Dim fso As Object
             Dim fld As Object
             fso = CreateObject("Scripting.FileSystemObject") : fld = fso.GetFolder(dir)
-            If fld.Attributes > 21 Then editable = False
+            If (fld.Attributes And FileAttribute.System) <> 0 Then editable = False
             imp.EndImpersonation()
             Return editable
         Catch ex As Management.ManagementException
@@ -375,7 +375,7 @@ Public Class WMIClass
                 Dim fso As Object
                 Dim fld As Object
                 fso = CreateObject("Scripting.FileSystemObject") : fld = fso.GetFolder(direccion)
-                If Not (fld.Attributes > 21) Then
+                If (fld.Attributes And FileAttribute.System) = 0 Then
                     Dim items As Object, item As Object
                     items = fld.files : Dim folename As String
                     For Each item In items

@@ -566,7 +566,8 @@ Public Class groupClass
                 grupo.Password = Settings.adminPassword
                 grupo.AuthenticationType = AuthenticationTypes.Secure Or AuthenticationTypes.Delegation
 
-                If grupo.Properties("member").Value.GetType() <> GetType(String) Then
+                ' A group without members has no Value; its first member is added here too.
+                If grupo.Properties("member").Value Is Nothing OrElse grupo.Properties("member").Value.GetType() <> GetType(String) Then
 
                     ' The Contains check runs against the values loaded when the entry was first
                     ' read, and the RefreshCache below reloads member just before the Insert.

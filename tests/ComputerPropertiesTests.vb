@@ -95,18 +95,25 @@ Public Class ComputerPropertiesTests
         Same(New Date(2023, 9, 15, 8, 30, 0, DateTimeKind.Utc).ToLocalTime(), created, "created, in local time")
     End Sub
 
-    ' Security lists the trustees and their rights; a trustee added through Añadir gets its rights on Aplicar.
+    ' Security lists the trustees and their rights; a trustee added through Añadir, after one with
+    ' inherited (greyed) rights was shown, gets its rights and one more ticked on Aplicar.
     Public Sub SecurityGrantsAnAddedTrustee()
-        Dim trustees As String = ""
+        Dim trustees As String = "", right As String = ""
         Pick("Soporte")
         Props(Sub(f)
                   f.SecurityStripButton.PerformClick()
                   trustees = String.Join(",", f.UsersGroupsListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                  f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "Administrators").Selected = True
+                  Raise(f.UsersGroupsListView, "OnClick", EventArgs.Empty)
                   f.AddPButton.PerformClick()
+                  right = f.PermisListView.Items(2).Text
+                  f.PermisListView.FocusedItem = f.PermisListView.Items(2)
+                  Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 300, 5, 0))
                   f.ApplyButton.PerformClick()
               End Sub)
         Holds(trustees.Contains("Authenticated Users,Domain Admins"), "trustees listed: " & trustees)
         Holds(MailClass.GetAcePermissionComputerNT("Soporte", PC01, "Lectura")(0), "Soporte may read")
+        Holds(MailClass.GetAcePermissionComputerNT("Soporte", PC01, right)(0), "Soporte may " & right)
     End Sub
 
     ' Ticking a right of a trustee already in the ACL is saved by Aceptar (modificado).

@@ -233,14 +233,15 @@ Public Class GroupPropertiesTests
         Holds(CLng(changed) > 4022, "update sequence number raised: " & changed)
     End Sub
 
-    ' Security: a trustee picked with Añadir gets the default read rights and Escritura
-    ' ticked, saved with Aceptar.
+    ' Security: a trustee picked with Añadir, after one with inherited (greyed) rights was
+    ' shown, gets the default read rights and Escritura ticked, saved with Aceptar.
     Public Sub SecurityChangesAreSaved()
         Dim shown = ""
         Pick("lmartin")
         Props("Ventas",
               Sub(f)
                   f.SecurityToolStripButton.PerformClick()
+                  ClickTrustee(f, "Administrators")
                   f.AddPButton.PerformClick()
                   ClickRight(f, 2)
                   f.AcceptButton.PerformClick()

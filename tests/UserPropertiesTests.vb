@@ -424,9 +424,13 @@ Public Class UserPropertiesTests
     End Sub
 
     ' Mailbox rights (a window shown without waiting): a user picked with Añadir is given full
-    ' mailbox access with Aplicar, shown on reopening.
+    ' mailbox access with Aplicar, shown on reopening, though the trustee shown before had that
+    ' right inherited (greyed). A release right of the last column changes nothing.
     Public Sub MailboxRightsAddTrustee()
         Dim shown = ""
+        Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
+        File.WriteAllText(Stubs.DirectoryStore.FilePath, text.Replace("(0;0x2;0x1;;;S-1-5-21-1004336348-1177238915-682003330-1102)", "(0;0x12;0x1;;;S-1-5-21-1004336348-1177238915-682003330-1102)"))
+        Stubs.DirectoryStore.Reload()
         Pick("plopez")
         Props("Ana Garcia",
               Sub(f)
@@ -434,6 +438,7 @@ Public Class UserPropertiesTests
                   Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
                   d.AddButton.PerformClick()
                   Cell(d.UsersView, 4, 230)
+                  Cell(d.UsersView, 4, 330)
                   d.ApplyButton.PerformClick()
                   d.Close()
                   f.MailboxRightsButton.PerformClick()
@@ -469,6 +474,40 @@ Public Class UserPropertiesTests
         Holds(before.Contains("lmartin") AndAlso Not shown.Contains("lmartin"), "listed before: " & before & ", on reopening: " & shown)
         Holds(Not MailClass.GetDaclNames("agarcia").Contains("lmartin"), "lmartin's rights removed")
         Quiet()
+    End Sub
+
+    ' Mailbox rights: a write of Aceptar that fails (the picked user was deleted meanwhile) keeps
+    ' the window open with its rows; rights that cannot be read (the owner was deleted) are
+    ' reported and the window closes.
+    Public Sub MailboxRightsFailuresKeepRowsOrClose()
+        Dim rows = "", stays = False, stillOpen = True
+        Dim delete = Sub(dn As String)
+                         Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
+                         Dim i = text.IndexOf("dn: " & dn)
+                         File.WriteAllText(Stubs.DirectoryStore.FilePath, text.Remove(i, text.IndexOf(vbLf & vbLf, i) + 1 - i))
+                         Stubs.DirectoryStore.Reload()
+                     End Sub
+        Pick("plopez")
+        Props("Ana Garcia",
+              Sub(f)
+                  Dialog(f.OpcionesAvanzadasToolStripMenuItem, f.MailboxRightsButton)
+                  Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  d.AddButton.PerformClick()
+                  Cell(d.UsersView, 4, 230)
+                  delete("CN=Pedro Lopez,")
+                  d.AcceptButton.PerformClick()
+                  rows = d.UsersView.Items.Count & " " & d.UsersListView.Items.Count
+                  stays = d.Visible
+                  d.CancelButton.PerformClick()
+                  delete("CN=Ana Garcia,")
+                  f.MailboxRightsButton.PerformClick()
+                  Ui.Pump()
+                  stillOpen = Application.OpenForms.OfType(Of PermisosBuzon)().Any(Function(x) x.Visible)
+              End Sub)
+        Holds(stays, "window open after the failed write")
+        Same("5 3", rows, "rights and trustees still listed")
+        Holds(Not stillOpen, "window closed after the failed read")
+        Holds(Ui.Messages.Last().StartsWith("Error al obtener los objetos que poseen permisos sobre el buzón del usuario"), "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
     ' Security of a user, group and computer (Aplicar on one object, Aceptar on another) and a
@@ -631,14 +670,15 @@ Public Class UserPropertiesTests
     End Sub
 
     ' Security: an inherited Deny is shown greyed and cannot be changed; a release right of the
-    ' last column changes nothing either.
+    ' last column changes nothing either. A trustee added next gets that cell black and clickable.
     Public Sub InheritedDenyIsGreyed()
         Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
         Dim i = text.IndexOf("nTSecurityDescriptor:", text.IndexOf("dn: CN=Ana Garcia,"))
         i = text.IndexOf(vbLf, i)
         File.WriteAllText(Stubs.DirectoryStore.FilePath, text.Insert(i, "(1;0x12;0x20014;;;S-1-5-32-548)"))
         Stubs.DirectoryStore.Reload()
-        Dim shown = ""
+        Dim shown = "", added = ""
+        Pick("cdiaz")
         Props("Ana Garcia",
               Sub(f)
                   f.SecurityToolStripButton.PerformClick()
@@ -646,8 +686,12 @@ Public Class UserPropertiesTests
                   Cell(f.PermisListView, 1, 360)
                   Cell(f.PermisListView, 1, 395)
                   shown = f.PermisListView.Items(1).SubItems(2).ForeColor.Name & " " & AscW(f.PermisListView.Items(1).SubItems(2).Text) & " " & f.ApplyButton.Enabled
+                  f.AddPButton.PerformClick()
+                  Cell(f.PermisListView, 1, 360)
+                  added = f.PermisListView.Items(1).SubItems(2).ForeColor.Name & " " & AscW(f.PermisListView.Items(1).SubItems(2).Text)
               End Sub)
         Same("DarkGray 254 False", shown, "inherited deny")
+        Same("Black 254", added, "deny of the added trustee")
         Quiet()
     End Sub
 

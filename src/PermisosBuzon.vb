@@ -943,8 +943,6 @@ Public Class PermisosBuzon
             ' Any failed write keeps the dialog open after its error boxes, with its rows. With
             ' none, the rows, columns and cached permissions are dropped and the form closes.
             If Not err Then
-                UsersListView.Items.Clear()
-                UsersView.Items.Clear()
                 UsersView.Clear()
                 UsersListView.Clear()
                 TodosPermisos.Clear()

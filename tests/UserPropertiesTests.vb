@@ -481,11 +481,9 @@ Public Class UserPropertiesTests
     ' reported and the window closes.
     Public Sub MailboxRightsFailuresKeepRowsOrClose()
         Dim rows = "", stays = False, stillOpen = True
-        Dim delete = Sub(dn As String)
-                         Dim text = File.ReadAllText(Stubs.DirectoryStore.FilePath)
-                         Dim i = text.IndexOf("dn: " & dn)
-                         File.WriteAllText(Stubs.DirectoryStore.FilePath, text.Remove(i, text.IndexOf(vbLf & vbLf, i) + 1 - i))
-                         Stubs.DirectoryStore.Reload()
+        Dim delete = Sub(cn As String)
+                         Dim entry As New DirectoryServices.DirectoryEntry("LDAP://localhost/CN=" & cn & "," & Empresa)
+                         entry.Parent.Children.Remove(entry)
                      End Sub
         Pick("plopez")
         Props("Ana Garcia",
@@ -494,12 +492,12 @@ Public Class UserPropertiesTests
                   Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
                   d.AddButton.PerformClick()
                   Cell(d.UsersView, 4, 230)
-                  delete("CN=Pedro Lopez,")
+                  delete("Pedro Lopez")
                   d.AcceptButton.PerformClick()
                   rows = d.UsersView.Items.Count & " " & d.UsersListView.Items.Count
                   stays = d.Visible
                   d.CancelButton.PerformClick()
-                  delete("CN=Ana Garcia,")
+                  delete("Ana Garcia")
                   f.MailboxRightsButton.PerformClick()
                   Ui.Pump()
                   stillOpen = Application.OpenForms.OfType(Of PermisosBuzon)().Any(Function(x) x.Visible)

@@ -272,10 +272,9 @@ Public Class PermisosBuzon
                 ' Only the Allow (2) and Deny (3) columns toggle. A click on the name column still
                 ' marks the entry modified and enables the buttons.
                 If Cell.Col = 2 Or Cell.Col = 3 Then
-                    ' bOWCheck is kept per row and shared by the Allow and Deny columns and by
-                    ' every principal. When it is set, a click clears the clicked cell; otherwise
+                    ' A click clears the clicked cell when it shows a tick (Chr(254)); otherwise
                     ' the click sets it.
-                    If bOWCheck(Cell.Row) Then
+                    If UsersView.Items(Cell.Row).SubItems(Cell.Col - 1).Text = Chr(254) Then
                         UsersView.Items(Cell.Row).SubItems(Cell.Col - 1).Text = Chr(168)
                         If Cell.Col = 2 Then
                             TodosPermisos(iPermis).perms(Cell.Row).allow = False

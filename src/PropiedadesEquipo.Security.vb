@@ -25,9 +25,8 @@ Partial Public Class PropiedadesEquipo
             ' and 3 is deny (SubItems(2)). Chr(254) marks a ticked cell and Chr(168) a cleared one
             ' throughout this class.
             If Col = 2 Or Col = 3 Then
-                ' bOWCheck holds one flag per row shared by the allow and deny columns, so a click
-                ' toggles it whichever of the two was clicked.
-                If bOWCheck(Row) = True Then 'Si esta marcado vuelve a desmarcar
+                ' The clicked box is cleared when it shows a tick and ticked otherwise.
+                If PermisListView.Items(Row).SubItems(Col - 1).Text = Chr(254) Then 'Si esta marcado vuelve a desmarcar
                     'Cambiar el primer check de allow or deny
                     PermisListView.Items(Row).SubItems(Col - 1).Text = Chr(168) 'Check desmarcar
                     ' Unticking any row also clears the tick drawn on row 0 in the same column,

@@ -1351,8 +1351,10 @@ Partial Public Class PropiedadesGrupo
             If primera = False Then
                 If managedbychanged Then
 
-                    ' Empty text removes the manager by clearing managedBy.
+                    ' Empty text removes the manager by clearing managedBy. The former manager is read
+                    ' first, so its right to change the members can be revoked below.
                     If ManagerTextBox.Text = "" Then
+                        Dim formerManager As String = groupClass.GetGroupProperty(Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Grupo, "managedBy")
                         Catch ex As Exception
@@ -1374,7 +1376,7 @@ Partial Public Class PropiedadesGrupo
                         LogString = LogString & vbNewLine & "Eliminar el administrador del grupo"
 
                         If ChangelistCheckBox.Checked Then
-                            Dim mngr As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim mngr As String = UserClass.GetUserlogonN(formerManager)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(mngr, Grupo, False)
                             Catch ex As Exception When mngr = ""

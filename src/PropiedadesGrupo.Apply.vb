@@ -922,6 +922,9 @@ Partial Public Class PropiedadesGrupo
                 If managedbychanged Then
                     If ManagerTextBox.Text = "" Then
                         'Hay que eliminar el usuario si no se ha puesto ninguno de los que hya disponibles
+                        ' The former manager is read first, so its right to change the members can be
+                        ' revoked below.
+                        Dim formerManager As String = groupClass.GetGroupProperty(Grupo, "managedBy")
                         Try
                             groupClass.ClearGroupProperty(Grupo, "managedBy")
                         Catch ex As Exception
@@ -934,7 +937,7 @@ Partial Public Class PropiedadesGrupo
                         End Try
                         logMessage &= vbCrLf & "Eliminar el administrador del grupo"
                         If ChangelistCheckBox.Checked Then
-                            Dim userlogon As String = UserClass.GetUserlogonN(ManagerTextBox.Text)
+                            Dim userlogon As String = UserClass.GetUserlogonN(formerManager)
                             Try
                                 MailClass.SetManagerCanChangeMembershipList(userlogon, Grupo, False)
                             Catch ex As Exception When userlogon = ""

@@ -88,10 +88,8 @@ Partial Public Class PropiedadesGrupo
         ' whole click is ignored.
         If PermisListView.Items(miCelda.Row).SubItems(miCelda.Col - 1).ForeColor <> Color.DarkGray Then
             If miCelda.Col = 2 Or miCelda.Col = 3 Then
-                ' bOWCheck holds one flag per row, shared by both columns and by every user or
-                ' group. True means the next click on that row clears the cell, and False means it
-                ' sets it.
-                If bOWCheck(miCelda.Row) = True Then
+                ' The clicked cell is cleared when it shows a tick (Chr(254)) and set otherwise.
+                If PermisListView.Items(miCelda.Row).SubItems(miCelda.Col - 1).Text = Chr(254) Then
                     PermisListView.Items(miCelda.Row).SubItems(miCelda.Col - 1).Text = Chr(168)
                     If miCelda.Col = 2 Then
                         PermisListView.Items(0).SubItems(1).Text = Chr(168)

@@ -52,8 +52,8 @@ Public Class SeguridadCarpeta
     ''' </summary>
     Private primero As Boolean
     ''' <summary>
-    ''' One toggle per UsersView row, read by UsersView_MouseUp to choose between ticking and
-    ''' clearing.
+    ''' One flag per UsersView row, set by UsersView_MouseUp when it ticks a cell and cleared when
+    ''' it clears one.
     ''' </summary>
     Private bOWCheck() As Boolean
     ''' <summary>
@@ -384,11 +384,9 @@ Public Class SeguridadCarpeta
             If Not UsersView.Items(cell.Row).SubItems(cell.Col - 1).ForeColor = Color.DarkGray Then
                 Dim uncheck As Boolean
                 If cell.Col = 2 Or cell.Col = 3 Then
-                    ' Whether this click ticks or clears depends on bOWCheck for the row, not on
-                    ' the glyph shown. The flag is shared by the Allow and Deny columns and by all
-                    ' accounts, and it starts False. So the first click on a row after load always
-                    ' ticks, even on a row loaded as ticked.
-                    uncheck = bOWCheck(cell.Row)
+                    ' Whether this click ticks or clears depends on the glyph shown in the
+                    ' clicked cell: a tick (Chr(254)) is cleared, an empty box is ticked.
+                    uncheck = (UsersView.Items(cell.Row).SubItems(cell.Col - 1).Text = Chr(254))
                     If uncheck Then
                         UsersView.Items(cell.Row).SubItems(cell.Col - 1).Text = Chr(168)
                         UsersView.Items(0).SubItems(cell.Col - 1).Text = Chr(168)

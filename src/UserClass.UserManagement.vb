@@ -64,7 +64,7 @@ Partial Public Class UserClass
             Dim newUserDn As String = "LDAP://" + ldapfullname
             Dim rootDE As DirectoryEntry = New DirectoryEntry()
             ' The unit is bound by its whole path, so it may sit at any depth. If it does not
-            ' exist, the Add below throws and the outer Catch ends the sub.
+            ' exist, the Add below throws and the outer Catch passes the error on.
             Dim entry As DirectoryEntry = New DirectoryEntry(newUserDn)
             entry.Username = Settings.adminLogon
             entry.Password = Settings.adminPassword
@@ -136,9 +136,9 @@ Partial Public Class UserClass
             End If
 
         Catch ex As Exception
-            ' Errors not handled above, including a unit that Find cannot locate, go only to the
-            ' console and the user sees no message.
-            Console.WriteLine(ex)
+            ' Errors not handled above, including a unit that Find cannot locate, go on to the
+            ' caller, which reports them.
+            Throw
         End Try
 
 
@@ -172,7 +172,12 @@ Partial Public Class UserClass
             If Not UserExists("Copia de " + Usuario) Then
                 ' Each copy gets its own random initial password, which the administrator resets
                 ' before handing the account over; pwdLastSet is set to 0 further down.
-                CreateAdAccount2("Copia de " + Usuario, Guid.NewGuid().ToString(), "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
+                Try
+                    CreateAdAccount2("Copia de " + Usuario, Guid.NewGuid().ToString(), "Copia de " + Usuario, OU_AC, "Copia de " + GetUserProperty(Usuario, "cn"))
+                Catch ex As Exception
+                    MsgBox("Error al crear el usuario " + ex.Message)
+                    Exit Sub
+                End Try
                 Try
                     SetUserProperty("Copia de " + Usuario, "DisplayName", "Copia de" + GetUserProperty(Usuario, "DisplayName"))
                 Catch ex As Exception
@@ -353,8 +358,8 @@ Partial Public Class UserClass
             End If
         End If
 
-        ' This line and the log write run on every path, including a name that is too long or a
-        ' copy that already exists, so the log always ends with "usuario copiado".
+        ' This line and the log write run on every path but a failed creation, including a name
+        ' that is too long or a copy that already exists.
         user_log += vbNewLine + "usuario copiado"
         GenericClass.Log(My.Application.Info.DirectoryPath + "\Log", user_log, False, MessageBoxIcon.Asterisk)
     End Sub

@@ -15,10 +15,8 @@ Partial Public Class UserProperties
         ' Col - 1 turns the 1-based column from WhichCell into a subitem index.
         If PermisListView.Items(Columna.Row).SubItems(Columna.Col - 1).ForeColor <> Color.DarkGray Then
             If Columna.Col = 2 Or Columna.Col = 3 Then
-                ' bOWCheck is indexed by row only, so the allow and deny columns of one row share
-                ' a single toggle state. A True value means the next click clears the box rather
-                ' than sets it.
-                If bOWCheck(Columna.Row) = True Then
+                ' The clicked box is cleared when it shows a tick (Chr(254)) and ticked otherwise.
+                If PermisListView.Items(Columna.Row).SubItems(Columna.Col - 1).Text = Chr(254) Then
                     PermisListView.Items(Columna.Row).SubItems(Columna.Col - 1).Text = Chr(168)
                     ' Clearing any single permission also clears row 0 in the same column, because
                     ' All permissions no longer holds.

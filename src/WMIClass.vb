@@ -191,6 +191,8 @@ Public Class WMIClass
                     Catch ex3 As FormatException
                         MsgBox("Error al eliminar la nueva carpeta, el formato de la dirección de la carpeta no es válido " & ex3.Message)
 
+                    Catch ex4 As IO.IOException
+                        MsgBox("Error al eliminar la nueva carpeta, la carpeta o uno de sus archivos está en uso " & ex4.Message)
                     End Try
                 Else
                     MsgBox("No se pueden modificar las carpertas de sistema")
@@ -263,8 +265,8 @@ Public Class WMIClass
     ''' <param name="dir">La ruta a la carepta en la que se está intentando actuar</param>
     ''' <returns>True si la carpeta Se puede modificar, False si es una carpeta de sistema </returns>
     Public Shared Function editableFolder(dir As String) As Boolean
+        Dim imp As New Impersonation
         Try
-            Dim imp As New Impersonation
             imp.StartImpersonation(Settings.adminLogon, Settings.userDNSDomain, Settings.adminPassword)
             Dim editable As Boolean = True
             Dim dirs() As String = dir.Split("\"c)
@@ -276,6 +278,9 @@ Public Class WMIClass
             Return editable
         Catch ex As Management.ManagementException
             MessageBox.Show("An error occured while querying for WMI data: " & ex.Message)
+        Catch ex As Runtime.InteropServices.COMException
+            ' A folder that can't be opened, such as one no longer there, is not editable.
+            imp.EndImpersonation()
         End Try
     End Function
 
@@ -557,8 +562,9 @@ Public Class WMIClass
             MsgBox("Error al obtener los permisos,  acceder a al ubicación física del dato en el large integer " & ex13.Message)
         Catch ex12 As MissingFieldException
             MsgBox("Error al obtener los permisos, al acceder a al ubicación física del dato, no existe " & ex12.Message)
+        Finally
+            imp.EndImpersonation()
         End Try
-        imp.EndImpersonation()
         Return usersList
     End Function
 

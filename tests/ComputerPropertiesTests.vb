@@ -207,9 +207,7 @@ Public Class ComputerPropertiesTests
                   Raise(f.UsersGroupsListView, "OnClick", EventArgs.Empty)
                   f.PermisListView.FocusedItem = f.PermisListView.Items(3)
                   Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 370, 5, 0))
-                  For i = 1 To 2
-                      Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 300, 5, 0))
-                  Next
+                  Raise(f.PermisListView, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 300, 5, 0))
                   f.AcceptButton.PerformClick()
               End Sub)
         Dim full = MailClass.GetAcePermissionComputerNT("Domain Admins", PC01, "Control total")

@@ -124,9 +124,15 @@ Public Class GroupPropertiesTests
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
-    ' Managed by: a user picked with Añadir becomes the manager who may change the members, saved with Aceptar.
+    ' Managed by: a user picked with Añadir becomes the manager who may change the members, saved with
+    ' Aceptar. Quitar takes that right back from the former manager, with Aplicar and with Aceptar.
     Public Sub ManagerChangesAreSaved()
-        Dim shown = ""
+        Dim shown = "", saved = ""
+        Dim clear = Sub(f As PropiedadesGrupo, save As Button)
+                        f.ManagedByToolStripButton.PerformClick()
+                        f.ClearButton.PerformClick()
+                        save.PerformClick()
+                    End Sub
         Pick("lmartin")
         Props("Ventas",
               Sub(f)
@@ -135,10 +141,18 @@ Public Class GroupPropertiesTests
                   f.ChangelistCheckBox.Checked = True
                   f.AcceptButton.PerformClick()
               End Sub,
-              Sub(f) shown = f.ManagerTextBox.Text & " " & f.ChangelistCheckBox.Checked)
-        Same("CN=Luis Martin," & Empresa, groupClass.GetGroupProperty("Ventas", "managedBy"), "managedBy")
-        Holds(MailClass.managerCanChangeMembershipList("lmartin", "Ventas"), "the manager may change the members")
+              Sub(f)
+                  shown = f.ManagerTextBox.Text & " " & f.ChangelistCheckBox.Checked
+                  saved = groupClass.GetGroupProperty("Ventas", "managedBy") & " " & MailClass.managerCanChangeMembershipList("lmartin", "Ventas")
+                  clear(f, f.ApplyButton)
+              End Sub)
+        Same("CN=Luis Martin," & Empresa & " True", saved, "managedBy and the right saved")
         Same("CN=Luis Martin," & Empresa & " True", shown, "shown on reopening")
+        Holds(Not MailClass.managerCanChangeMembershipList("lmartin", "Ventas"), "right taken back with Aplicar")
+        groupClass.SetGroupProperty("Ventas", "managedBy", "CN=Ana Garcia," & Empresa)
+        MailClass.SetManagerCanChangeMembershipList("agarcia", "Ventas", True)
+        Props("Ventas", Sub(f) clear(f, f.AcceptButton))
+        Holds(Not MailClass.managerCanChangeMembershipList("agarcia", "Ventas"), "right taken back with Aceptar")
         Same(0, Ui.Messages.Count, "messages: " & String.Join(" | ", Ui.Messages))
     End Sub
 
@@ -335,7 +349,6 @@ Public Class GroupPropertiesTests
                   ClickTrustee(f, "Domain Admins")
                   Handler("PermisListView_MouseUp").Invoke(f, {f.PermisListView, New MouseEventArgs(MouseButtons.Left, 1, 395, 5, 0)})
                   ClickRight(f, 1)
-                  ClickRight(f, 1)
                   ClickTrustee(f, "Account Operators")
                   shown = AllowedRows(f)
                   ClickTrustee(f, "Domain Admins")
@@ -359,7 +372,6 @@ Public Class GroupPropertiesTests
               Sub(f)
                   f.SecurityToolStripButton.PerformClick()
                   ClickTrustee(f, "lmartin")
-                  ClickRight(f, 7)
                   ClickRight(f, 7)
                   f.AcceptButton.PerformClick()
               End Sub)

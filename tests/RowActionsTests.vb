@@ -267,6 +267,12 @@ Public Class RowActionsTests
         Same("Error al crear al equipo.", String.Join("|", Ui.Messages), "messages")
     End Sub
 
+    ' Copy of a user whose copy cannot be created (its container is gone) stops there.
+    Public Sub CopyOfAUserThatCannotBeCreatedStops()
+        UserClass.CopyUser("agarcia", "OU=Sevilla," & Empresa)
+        Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).StartsWith("Error al crear el usuario "), "messages: " & String.Join("|", Ui.Messages))
+    End Sub
+
     Private Const Store As String = "CN=Mailbox Store (FS01),CN=First Storage Group,CN=InformationStore,CN=FS01,CN=Servers,CN=First Administrative Group,CN=Administrative Groups,CN=Corp,CN=Microsoft Exchange,CN=Services,CN=Configuration,DC=corp,DC=example"
 
     ' Opens the row's Exchange tasks, picks the task and runs the given panel steps; a wizard left

@@ -128,6 +128,7 @@ Public Class SharesTests
     ' Seguridad opens the selected folder's security window, whose load reads the folder's ACL
     ' through WMIClass.getElementsP. Mono refuses that read (README): the job stops there on this
     ' machine, where the window reports the failed read and closes, and Recursos compartidos goes on.
+    ' Once the folder is gone, Seguridad refuses it with a message.
     Public Sub FolderSecurityReachesTheAclRead()
         Dim name = Unique(), copied = ""
         IO.Directory.CreateDirectory(Datos & name)
@@ -135,13 +136,16 @@ Public Class SharesTests
             OpenShares(Sub(f)
                            Folder(f, "Datos\" & name)
                            f.SeguridadToolStripMenuItem.PerformClick()
+                           IO.Directory.Delete(Datos & name)
+                           f.SeguridadToolStripMenuItem.PerformClick()
                            f.CopiarDirecciónDeLaCarpetaAlPortapapelesToolStripMenuItem.PerformClick()
                            copied = Clipboard.GetText()
                        End Sub)
         Finally
-            IO.Directory.Delete(Datos & name)
+            If IO.Directory.Exists(Datos & name) Then IO.Directory.Delete(Datos & name)
         End Try
-        Holds(Ui.Messages.Count = 1 AndAlso Ui.Messages(0).StartsWith("Error al obtener los objetos que poseen permisos sobre la carpeta "), "ACL read reported: " & String.Join("|", Ui.Messages))
+        Holds(Ui.Messages.Count = 2 AndAlso Ui.Messages(0).StartsWith("Error al obtener los objetos que poseen permisos sobre la carpeta "), "ACL read reported: " & String.Join("|", Ui.Messages))
+        Same("Para esa carpeta no se pueden cambiar los permisos", Ui.Messages.Last(), "a folder gone refused")
         Same(Datos & name, copied, "path copied after the report")
     End Sub
 

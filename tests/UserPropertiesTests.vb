@@ -310,7 +310,7 @@ Public Class UserPropertiesTests
         Quiet()
     End Sub
 
-    ' Security: a right ticked for each of two listed trustees is granted to each by Aplicar.
+    ' Security: the same right ticked for each of two listed trustees is granted to each by Aplicar.
     Public Sub SecurityAppliesTheChangesOfEachTrustee()
         Dim trustees = {"Authenticated Users", "SELF"}, rights(1) As String
         Props("Ana Garcia",
@@ -320,8 +320,8 @@ Public Class UserPropertiesTests
                       f.UsersGroupsListView.SelectedItems.Clear()
                       f.UsersGroupsListView.Items.Cast(Of ListViewItem)().First(Function(x) x.Text = trustees(t)).Selected = True
                       Click(f.UsersGroupsListView)
-                      rights(t) = f.PermisListView.Items(2 + t).Text
-                      Cell(f.PermisListView, 2 + t, 320)
+                      rights(t) = f.PermisListView.Items(2).Text
+                      Cell(f.PermisListView, 2, 320)
                   Next
                   f.ApplyButton.PerformClick()
               End Sub)
@@ -448,6 +448,21 @@ Public Class UserPropertiesTests
               End Sub)
         Holds(MailClass.GetAcePermission("plopez", "agarcia", "Acceso total al buzón")(0), "full mailbox access")
         Holds(shown.Contains("plopez"), "shown on reopening: " & shown)
+        Quiet()
+    End Sub
+
+    ' Mailbox rights: a click on a right shown as allowed clears it, and Aplicar removes it.
+    Public Sub MailboxRightsClickClearsAnAllowedRight()
+        Props("Ana Garcia",
+              Sub(f)
+                  Dialog(f.OpcionesAvanzadasToolStripMenuItem, f.MailboxRightsButton)
+                  Dim d = WindowsApplication1.My.MyProject.Forms.PermisosBuzon
+                  d.UsersListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "lmartin").Selected = True
+                  Cell(d.UsersView, 4, 230)
+                  d.ApplyButton.PerformClick()
+                  d.Close()
+              End Sub)
+        Holds(Not MailClass.GetAcePermission("lmartin", "agarcia", "Acceso total al buzón")(0), "full mailbox access removed")
         Quiet()
     End Sub
 
